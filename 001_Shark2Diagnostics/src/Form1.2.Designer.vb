@@ -1,0 +1,56 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
+    Friend WithEvents TabControlMain As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents TabPage3 As TabPage
+    Friend WithEvents PanelGraphs As Panel
+    Friend WithEvents PanelMetal As Panel
+    Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents CheckBoxMicAdjY As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxMicAdjX As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxSpeed As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxBandPassX As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxBandPassY As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxLowPassY As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxLowPassX As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxRawY As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxRawX As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxFineAdjY As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxFineAdjX As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxDigitalIn As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxDigitalOut As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxCoarseAdjY As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxCoarseAdjX As System.Windows.Forms.CheckBox
+    Friend WithEvents ChartMetalAlarms As System.Windows.Forms.DataVisualization.Charting.Chart
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents LabelDateTime As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents LabelAmpPhase As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents CheckBoxDetM As CheckBox
+    Friend WithEvents PanelConfig As Panel
+    Friend WithEvents GroupBoxUnit As GroupBox
+    Friend WithEvents ComboBoxUnits As ComboBox
+    Friend WithEvents TableLayoutPanel2 As TableLayoutPanel
+    Friend WithEvents Label1 As Label
+    Friend WithEvents CheckBoxClass0 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass9 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass8 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass7 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass6 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass5 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass4 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass3 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass2 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxClass1 As System.Windows.Forms.CheckBox
+    Friend WithEvents ButtonSaveClass As System.Windows.Forms.Button
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents ComboBox1 As ComboBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents NumericUpDownCutOff As NumericUpDown
+End Class
