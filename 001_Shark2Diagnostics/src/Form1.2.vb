@@ -137,11 +137,11 @@ Partial Public Class Form1
         CheckBoxRawX.Checked = (My.Settings.DisplaySelection And SIGNAL_RAW_X) <> 0
         CheckBoxRawY.Checked = (My.Settings.DisplaySelection And SIGNAL_RAW_Y) <> 0
 
-        CheckBoxLowPassX.Checked = (My.Settings.DisplaySelection And SIGNAL_LP_X) <> 0
-        CheckBoxLowPassY.Checked = (My.Settings.DisplaySelection And SIGNAL_LP_Y) <> 0
+        CheckBoxLowPassX.Checked = (My.Settings.DisplaySelection And SIGNAL_LOWPASS_X) <> 0
+        CheckBoxLowPassY.Checked = (My.Settings.DisplaySelection And SIGNAL_LOWPASS_Y) <> 0
 
-        CheckBoxBandPassX.Checked = (My.Settings.DisplaySelection And SIGNAL_BP_X) <> 0
-        CheckBoxBandPassY.Checked = (My.Settings.DisplaySelection And SIGNAL_BP_Y) <> 0
+        CheckBoxBandPassX.Checked = (My.Settings.DisplaySelection And SIGNAL_BANDPASS_X) <> 0
+        CheckBoxBandPassY.Checked = (My.Settings.DisplaySelection And SIGNAL_BANDPASS_Y) <> 0
 
         CheckBoxSpeed.Checked = (My.Settings.DisplaySelection And SIGNAL_SPEED) <> 0
 
@@ -183,36 +183,36 @@ Partial Public Class Form1
 
     Private Sub CheckBoxLowPassX_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxLowPassX.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_LP_X
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_LOWPASS_X
         Else
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_LP_X
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_LOWPASS_X
         End If
         GenerateCharts()
     End Sub
 
     Private Sub CheckBoxLowPassY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxLowPassY.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_LP_Y
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_LOWPASS_Y
         Else
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_LP_Y
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_LOWPASS_Y
         End If
         GenerateCharts()
     End Sub
 
     Private Sub CheckBoxBandPassX_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxBandPassX.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_BP_X
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_BANDPASS_X
         Else
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_BP_X
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_BANDPASS_X
         End If
         GenerateCharts()
     End Sub
 
     Private Sub CheckBoxBandPassY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxBandPassY.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_BP_Y
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_BANDPASS_Y
         Else
-            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_BP_Y
+            My.Settings.DisplaySelection = My.Settings.DisplaySelection And Not SIGNAL_BANDPASS_Y
         End If
         GenerateCharts()
     End Sub

@@ -241,6 +241,7 @@ Partial Public Class Form1
                             LabelClassification.Visible = classComment = "No analysis data found!"
                             LabelClassification.Text = classComment
                             'Cleanup charts to avoid confusion
+                            currentADFileName = ""
                             PanelGraphs.SuspendLayout()
                             PanelGraphs.Controls.Clear()
                         End If

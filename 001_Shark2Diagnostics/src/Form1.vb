@@ -128,7 +128,11 @@ Partial Public Class Form1
     Friend WithEvents ButtonPrev As Button
 
     Public Sub New()
+        ' The designer's checked boxes run their handlers inside InitializeComponent; the stored
+        ' selection is put back so that InitControls reads what the user chose.
+        Dim displaySelection As Integer = My.Settings.DisplaySelection
         InitializeComponent()
+        My.Settings.DisplaySelection = displaySelection
 
         ' Controls lists only the direct children of each container. A control nested inside
         ' another panel is not hooked, so its keys do not reach Main_PreviewKeyDown. This runs
@@ -202,9 +206,9 @@ Partial Public Class Form1
                 Array.Sort(files, New Comparison(Of IO.FileInfo)(AddressOf CompareFileWriteTime))
                 fileNames = New String(files.Count() - 1) {}
                 For Each fi As IO.FileInfo In files
-                    ' Names are rebuilt as dirName & "\" & name. lastCSVFileName only matches if
-                    ' it has exactly this form, compared case-sensitively.
-                    fileNames(i) = dirName & "\" & fi.Name
+                    ' Names are rebuilt from dirName with the system's separator, so they take the
+                    ' form of lastCSVFileName; the comparison is case-sensitive.
+                    fileNames(i) = IO.Path.Combine(dirName, fi.Name)
                     i += 1
                 Next
             Else
