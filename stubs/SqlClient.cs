@@ -66,6 +66,7 @@ namespace System.Data.SqlClient
 
     public sealed class SqlCommand
     {
+        public SqlCommand() { }
         public SqlCommand(string cmdText, SqlConnection connection) { CommandText = cmdText; Connection = connection; }
 
         public string CommandText { get; set; }

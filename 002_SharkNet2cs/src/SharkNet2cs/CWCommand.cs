@@ -375,23 +375,23 @@ namespace SharkNet2cs
                     b = Int32.TryParse(msg.Substring(1, 2), out prodNr);
                     switch (msg[3])//GradeCode
                     {
-                        case 'O': grade = 2; b &= Double.TryParse(msg.Substring(4, 6), out Weights[0]); msgType = 1; break;
-                        case 'P': grade = 1; b &= Double.TryParse(msg.Substring(4, 6), out Weights[0]); msgType = 1; break;
-                        case 'U': grade = 0; b &= Double.TryParse(msg.Substring(4, 6), out Weights[0]); msgType = 1; break;
-                        case 'M': grade = -1; b |= Double.TryParse(msg.Substring(4, 6), out Weights[0]); msgType = 1; break;
+                        case 'O': grade = 2; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
+                        case 'P': grade = 1; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
+                        case 'U': grade = 0; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
+                        case 'M': grade = -1; b |= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
                         case 'A':
                             // The long form holds seven 6-character weights at offsets 4 to 45,
                             // then counters of 6, 4, 4 and 4 characters at 46 to 63, so 64
                             // characters are needed. The short form needs 36: 4 + 3×6 + 6 + 4 + 4.
                             if (msg.Length >= 64)
                             {//40 data bytes in 4 weights + counters
-                                b &= Double.TryParse(msg.Substring(4, 6), out Weights[0]);
-                                b &= Double.TryParse(msg.Substring(10, 6), out Weights[1]);
-                                b &= Double.TryParse(msg.Substring(16, 6), out Weights[2]);
-                                b &= Double.TryParse(msg.Substring(22, 6), out Weights[3]);
-                                b &= Double.TryParse(msg.Substring(28, 6), out Weights[4]);
-                                b &= Double.TryParse(msg.Substring(34, 6), out Weights[5]);
-                                b &= Double.TryParse(msg.Substring(40, 6), out Weights[6]);
+                                b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]);
+                                b &= Double.TryParse(msg.Substring(10, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[1]);
+                                b &= Double.TryParse(msg.Substring(16, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[2]);
+                                b &= Double.TryParse(msg.Substring(22, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[3]);
+                                b &= Double.TryParse(msg.Substring(28, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[4]);
+                                b &= Double.TryParse(msg.Substring(34, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[5]);
+                                b &= Double.TryParse(msg.Substring(40, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[6]);
                                 b &= Int32.TryParse(msg.Substring(46, 6), out Counts[0]);
                                 b &= Int32.TryParse(msg.Substring(52, 4), out Counts[1]);
                                 b &= Int32.TryParse(msg.Substring(56, 4), out Counts[2]);
@@ -399,11 +399,11 @@ namespace SharkNet2cs
                             }
                             else if (msg.Length >= 36)
                             {//20 data bytes in 3 weights + counters
-                                b &= Double.TryParse(msg.Substring(4, 6), out Weights[0]);
-                                b &= Double.TryParse(msg.Substring(10, 6), out Weights[1]);
-                                b &= Double.TryParse(msg.Substring(10, 6), out Weights[2]); //overweight & underweight
-                                b &= Double.TryParse(msg.Substring(16, 6), out Weights[3]);
-                                b &= Double.TryParse(msg.Substring(16, 6), out Weights[4]); //underweight & overweight
+                                b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]);
+                                b &= Double.TryParse(msg.Substring(10, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[1]);
+                                b &= Double.TryParse(msg.Substring(10, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[2]); //overweight & underweight
+                                b &= Double.TryParse(msg.Substring(16, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[3]);
+                                b &= Double.TryParse(msg.Substring(16, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[4]); //underweight & overweight
                                 // The short form has no data for these slots, so they are zeroed
                                 // rather than keeping values from an earlier frame.
                                 Weights[5] = Weights[6] = 0.0;

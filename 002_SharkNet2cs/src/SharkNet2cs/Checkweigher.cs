@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
@@ -207,7 +208,7 @@ namespace SharkNet2cs
                 // A pass product takes the weight field at position 4 as it stands.
                 if (Arr1[0] > Arr[0])
                 {
-                    double.TryParse(CurrMsg.Substring(4, 6), out dw);
+                    double.TryParse(CurrMsg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw);
                     m_WeightCurrent = ScaleWeight(dw);
                     m_Grade = 1;
                 }
@@ -215,8 +216,8 @@ namespace SharkNet2cs
                 {
                     // An under product is placed 0.5 below the field at 4 minus the field at 10,
                     // so after scaling it stays on the under side of that value.
-                    double.TryParse(CurrMsg.Substring(4, 6), out dw);
-                    double.TryParse(CurrMsg.Substring(10, 6), out dw_tare);
+                    double.TryParse(CurrMsg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw);
+                    double.TryParse(CurrMsg.Substring(10, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw_tare);
                     m_WeightCurrent = ScaleWeight(dw - dw_tare);
                     m_WeightCurrent -= 0.5;
                     m_Grade = 0;
@@ -225,8 +226,8 @@ namespace SharkNet2cs
                 {
                     // An over product is placed 0.5 above the sum of the field at 4 and the field
                     // at 22 (long messages) or 16 (short ones).
-                    double.TryParse(CurrMsg.Substring(4, 6), out dw);
-                    double.TryParse(CurrMsg.Substring((CurrMsg.Length >= 64) ? 22 : 16, 6), out dw10);
+                    double.TryParse(CurrMsg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw);
+                    double.TryParse(CurrMsg.Substring((CurrMsg.Length >= 64) ? 22 : 16, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw10);
                     m_WeightCurrent = ScaleWeight(dw + dw10);
                     m_WeightCurrent += 0.5;
                     m_Grade = 2;

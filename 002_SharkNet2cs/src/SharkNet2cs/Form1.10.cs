@@ -438,7 +438,7 @@ namespace SharkNet2cs
             Administrators = (int)WellKnownSidType.BuiltinAdministratorsSid,
             Anonymous = (int)WellKnownSidType.AnonymousSid,
             AuthenticatedUser = (int)WellKnownSidType.AuthenticatedUserSid,
-            CertificateServicesDCOMAccess = (int)WellKnownSidType.WinBuiltinCertSvcDComAccessGroup,
+            CertificateServicesDCOMAccess = 78, // WellKnownSidType.WinBuiltinCertSvcDComAccessGroup, not in net48
             CreatorGroup = (int)WellKnownSidType.CreatorGroupSid,
             CreatorGroupServer = (int)WellKnownSidType.CreatorGroupServerSid,
             CreatorOwner = (int)WellKnownSidType.CreatorOwnerSid,
@@ -448,7 +448,7 @@ namespace SharkNet2cs
             EnterpriseDomainControllers = (int)WellKnownSidType.EnterpriseControllersSid,
             EveryOne = (int)WellKnownSidType.WorldSid,
             Guest = (int)WellKnownSidType.AccountGuestSid,
-            IisIUsrGroup = (int)WellKnownSidType.WinBuiltinIUsersSid,
+            IisIUsrGroup = 62, // WellKnownSidType.WinBuiltinIUsersSid, not in net48
             Interactive = (int)WellKnownSidType.InteractiveSid,
             LocalService = (int)WellKnownSidType.LocalServiceSid,
             LocalSystem = (int)WellKnownSidType.LocalSystemSid,
@@ -456,7 +456,7 @@ namespace SharkNet2cs
             Network = (int)WellKnownSidType.NetworkSid,
             NtlmAuthentication = (int)WellKnownSidType.NtlmAuthenticationSid,
             Null = (int)WellKnownSidType.NullSid,
-            Owner = (int)WellKnownSidType.WinCreatorOwnerRightsSid,
+            Owner = 71, // WellKnownSidType.WinCreatorOwnerRightsSid, not in net48
             PerformanceLoggingUsers = (int)WellKnownSidType.BuiltinPerformanceLoggingUsersSid,
             PerformanceMonitoringUsers = (int)WellKnownSidType.BuiltinPerformanceMonitoringUsersSid,
             Proxy = (int)WellKnownSidType.ProxySid,
@@ -466,7 +466,7 @@ namespace SharkNet2cs
             SChannelAuthentication = (int)WellKnownSidType.SChannelAuthenticationSid,
             Self = (int)WellKnownSidType.SelfSid,
             Service = (int)WellKnownSidType.ServiceSid,
-            SystemLogOrAnalyticsUsers = (int)WellKnownSidType.WinBuiltinEventLogReadersGroup,
+            SystemLogOrAnalyticsUsers = 76, // WellKnownSidType.WinBuiltinEventLogReadersGroup, not in net48
             Terminal = (int)WellKnownSidType.TerminalServerSid,
             This_Organization = (int)WellKnownSidType.ThisOrganizationSid,
             Users = (int)WellKnownSidType.BuiltinUsersSid,
@@ -833,7 +833,7 @@ namespace SharkNet2cs
 
         private void Form1_FormClosed(object sender, FormClosedEventArgs e)
         {
-            EnableStandby();
+            try { EnableStandby(); } catch (Exception ex) { LogMessageToFile("EnableStandby() : " + ex.Message); }
         }
 
         private void timerMemoryLog_Tick(object sender, EventArgs e)

@@ -2,7 +2,6 @@ using Ionic.Zip;
 using Microsoft.Reporting.WinForms;
 using Microsoft.Win32;
 using RichTextBoxPrintCtrl;
-using SHARKNET;
 using SharkNet2cs.Properties;
 using SharkUnits;
 using System;

@@ -49,8 +49,6 @@ namespace SharkNet2cs
         private DateTime LastErrorDateTime = DateTime.MinValue;
         private DateTime lastMetalAlarmTime = DateTime.Now;
 
-        public SharkNet2cs.EmailPushService.EmailPushServiceControl emailPushServiceControl = null;
-
         #region Variables and Initialization for SharkNETControl
         private DateTime LastFullScreenRefresh = DateTime.MinValue;
         private DateTime FullScreenRefresh = DateTime.MinValue;
@@ -86,7 +84,6 @@ namespace SharkNet2cs
         Random XrayRND = new Random();
         #endregion
         #region Consts
-        string[] cmd_args;
         public int trialDays = 30;
         #endregion
 
@@ -455,7 +452,7 @@ namespace SharkNet2cs
                 timerMonitorScrolling.Enabled = true;
                 timerMonitorScrolling.Start();
 
-                SuppressStandby();
+                try { SuppressStandby(); } catch (Exception ex) { LogMessageToFile("SuppressStandby() : " + ex.Message); }
 
                 try
                 {

@@ -110,7 +110,7 @@ namespace SharkNet2cs
       }
       catch (Exception ex)
       {
-        this.LogMessageToFile("AddTranslationParameters() : " + ex.Message);
+        LogMessageToFile("AddTranslationParameters() : " + ex.Message);
       }
     }
 
@@ -128,7 +128,7 @@ namespace SharkNet2cs
       }
       catch (Exception ex)
       {
-        this.LogMessageToFile("DrawVisualStyleElementListViewGroup1() : " + ex.Message);
+        LogMessageToFile("DrawVisualStyleElementListViewGroup1() : " + ex.Message);
       }
     }
 
@@ -211,7 +211,7 @@ namespace SharkNet2cs
           return;
         this.lastErrorMessage = ex.Message;
         this.LastErrorDateTime = DateTime.Now;
-        this.LogMessageToFile(" updateReports(" + num1.ToString() + ") : " + ex.Message);
+        LogMessageToFile(" updateReports(" + num1.ToString() + ") : " + ex.Message);
       }
     }
 
@@ -227,7 +227,7 @@ namespace SharkNet2cs
       }
       catch (Exception ex)
       {
-        this.LogMessageToFile("MfsForm_VisibleChanged() : " + ex.Message);
+        LogMessageToFile("MfsForm_VisibleChanged() : " + ex.Message);
       }
     }
 
@@ -320,7 +320,7 @@ namespace SharkNet2cs
       }
       catch (Exception ex)
       {
-        this.LogMessageToFile("MetalTimeUnitConversion() : " + ex.Message);
+        LogMessageToFile("MetalTimeUnitConversion() : " + ex.Message);
       }
     }
 
@@ -368,7 +368,7 @@ namespace SharkNet2cs
       }
       catch (Exception ex)
       {
-        this.LogMessageToFile("AdjustDateTimePickers() : " + ex.Message);
+        LogMessageToFile("AdjustDateTimePickers() : " + ex.Message);
       }
       finally
       {
@@ -448,7 +448,7 @@ namespace SharkNet2cs
       }
       catch (Exception ex)
       {
-        this.LogMessageToFile("tabControl1_Selected() " + Properties.Resources.LogException + ex.Message);
+        LogMessageToFile("tabControl1_Selected() " + Properties.Resources.LogException + ex.Message);
       }
     }
 
@@ -490,7 +490,7 @@ namespace SharkNet2cs
       }
       catch (Exception ex)
       {
-        this.LogMessageToFile("FillBatchesListView() : " + ex.Message);
+        LogMessageToFile("FillBatchesListView() : " + ex.Message);
       }
     }
 

@@ -204,10 +204,10 @@ namespace SharkNet2cs
                 this.timerLoops++;
                 // The last cursor position and time are kept so that idle time can be measured
                 // from the last mouse move.
-                if ((Cursor.Position.X != this.lastCursorPos.X) || (Cursor.Position.Y != this.lastCursorPos.Y))
+                if ((System.Windows.Forms.Cursor.Position.X != this.lastCursorPos.X) || (System.Windows.Forms.Cursor.Position.Y != this.lastCursorPos.Y))
                 {
-                    this.lastCursorPos.X = Cursor.Position.X;
-                    this.lastCursorPos.Y = Cursor.Position.Y;
+                    this.lastCursorPos.X = System.Windows.Forms.Cursor.Position.X;
+                    this.lastCursorPos.Y = System.Windows.Forms.Cursor.Position.Y;
                     this.lastMouseMoveTime = DateTime.Now;
                 }
 
@@ -381,7 +381,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("SaveParameterSheet() : " + exception.Message);
+                LogMessageToFile("SaveParameterSheet() : " + exception.Message);
             }
         }
         public int StrVersionToInt(string version)
@@ -411,7 +411,7 @@ namespace SharkNet2cs
             catch (Exception exception)
             {
                 MessageBox.Show(SharkNet2cs.Properties.Resources.UnitsDeleteBoxNotPossible + "\n" + exception.Message, SharkNet2cs.Properties.Resources.UnitsAddBoxCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-                this.LogMessageToFile("addNewUnitToolStripMenuItem_Click()" + exception.Message);
+                LogMessageToFile("addNewUnitToolStripMenuItem_Click()" + exception.Message);
             }
         }
         private void deleteToolStripMenuItem_Click(object sender, EventArgs e)
@@ -442,7 +442,7 @@ namespace SharkNet2cs
             catch (Exception exception)
             {
                 MessageBox.Show(SharkNet2cs.Properties.Resources.UnitsDeleteBoxNotPossible + "\n" + exception.Message, SharkNet2cs.Properties.Resources.UnitsDeleteBoxCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-                this.LogMessageToFile("deleteToolStripMenuItem_Click(): " + exception.Message);
+                LogMessageToFile("deleteToolStripMenuItem_Click(): " + exception.Message);
             }
         }
         private void exitToolStripMenuItem_Click(object sender, EventArgs e)
@@ -565,7 +565,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("treeView1_AfterSelect() : " + exception.Message);
+                LogMessageToFile("treeView1_AfterSelect() : " + exception.Message);
             }
         }
         public void switchTimeFormat()
@@ -599,7 +599,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("switchTimeFormat() : " + exception.Message);
+                LogMessageToFile("switchTimeFormat() : " + exception.Message);
             }
         }
         private bool checkDateTimePickerValue()
@@ -648,7 +648,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("datePickerStart_ValueChanged(): " + exception.Message);
+                LogMessageToFile("datePickerStart_ValueChanged(): " + exception.Message);
             }
         }
         private void timePickerStart_ValueChanged(object sender, EventArgs e)
@@ -670,7 +670,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("timePickerStart_ValueChanged(): " + exception.Message);
+                LogMessageToFile("timePickerStart_ValueChanged(): " + exception.Message);
             }
         }
         private void datePickerEnd_ValueChanged(object sender, EventArgs e)
@@ -706,7 +706,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("datePickerEnd_ValueChanged(): " + exception.Message);
+                LogMessageToFile("datePickerEnd_ValueChanged(): " + exception.Message);
             }
         }
         private void timePickerEnd_ValueChanged(object sender, EventArgs e)
@@ -728,7 +728,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("timePickerEnd_ValueChanged() : " + exception.Message);
+                LogMessageToFile("timePickerEnd_ValueChanged() : " + exception.Message);
             }
         }
         private void numericUpDownTime_ValueChanged(object sender, EventArgs e)
@@ -745,7 +745,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("numericUpDownTime_ValueChanged() : " + exception.Message);
+                LogMessageToFile("numericUpDownTime_ValueChanged() : " + exception.Message);
             }
         }
         private void checkBoxTime_CheckedChanged(object sender, EventArgs e)
@@ -765,7 +765,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("checkBoxTime_CheckedChanged(): " + exception.Message);
+                LogMessageToFile("checkBoxTime_CheckedChanged(): " + exception.Message);
             }
         }
         private void reportViewerEvents_Load(object sender, EventArgs e)
@@ -779,7 +779,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("metalReportViewer_ReportRefresh() : " + exception.Message);
+                LogMessageToFile("metalReportViewer_ReportRefresh() : " + exception.Message);
             }
         }
         private void eventReportViewer_ReportRefresh(object sender, CancelEventArgs e)
@@ -790,7 +790,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("eventReportViewer_ReportRefresh() : " + exception.Message);
+                LogMessageToFile("eventReportViewer_ReportRefresh() : " + exception.Message);
             }
         }
         private void paraReportViewer_ReportRefresh(object sender, CancelEventArgs e)
@@ -801,7 +801,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("paraReportViewer_ReportRefresh() : " + exception.Message);
+                LogMessageToFile("paraReportViewer_ReportRefresh() : " + exception.Message);
             }
         }
         private void aboutToolStripMenuItem_Click(object sender, EventArgs e)
@@ -813,7 +813,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("aboutToolStripMenuItem_Click(): " + exception.Message);
+                LogMessageToFile("aboutToolStripMenuItem_Click(): " + exception.Message);
             }
         }
         private void startStopSoftwareModeEntry(int bMode)
@@ -831,7 +831,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("startStopSoftwareMode() :" + exception.Message);
+                LogMessageToFile("startStopSoftwareMode() :" + exception.Message);
             }
         }
         private void startAllUnits()
@@ -854,13 +854,13 @@ namespace SharkNet2cs
                     }
                     if (!flag)
                     {
-                        this.LogMessageToFile("startAllUnits() :" + SharkNet2cs.Properties.Resources.NotAllUnitsCouldBeStarted);
+                        LogMessageToFile("startAllUnits() :" + SharkNet2cs.Properties.Resources.NotAllUnitsCouldBeStarted);
                     }
                 }
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("startAllUnits() :" + exception.Message);
+                LogMessageToFile("startAllUnits() :" + exception.Message);
             }
         }
         private void startAllToolStripMenuItem_Click(object sender, EventArgs e)
@@ -872,7 +872,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("startAllToolStripMenuItem_Click() : " + exception.Message);
+                LogMessageToFile("startAllToolStripMenuItem_Click() : " + exception.Message);
             }
         }
         private void stopAllUnits()
@@ -887,7 +887,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("stopAllUnits() : " + exception.Message);
+                LogMessageToFile("stopAllUnits() : " + exception.Message);
             }
         }
         private void stopAllToolStripMenuItem_Click(object sender, EventArgs e)
@@ -898,7 +898,7 @@ namespace SharkNet2cs
             }
             catch (Exception exception)
             {
-                this.LogMessageToFile("stopAllToolStripMenuItem_Click() : " + exception.Message);
+                LogMessageToFile("stopAllToolStripMenuItem_Click() : " + exception.Message);
             }
         }
         private string ReplaceSHARKNET2String(string Text)

@@ -1,10 +1,8 @@
 using Microsoft.Reporting.WinForms;
 using RichTextBoxPrintCtrl;
-using SharkNet2cs.Database;
 using SharkNet2cs.Properties;
 using SharkUnits;
-using SharkUnits.Coordinator;
-using SharkUnits.Shark2Data;
+using static SharkUnits.Coordinator;
 using System;
 using System.ComponentModel;
 using System.Data;
@@ -48,7 +46,7 @@ namespace SharkNet2cs
 					{
 						this._coordinator.StopUnit(i);
 					}
-					this.LogMessageToFile("<- Sharknet2 stopped.");
+					LogMessageToFile("<- Sharknet2 stopped.");
 					// A viewer instance records no software mode change or shutdown state; only
 					// the controlling instance writes these.
 					if (!this.IsSharkNetViewer)
@@ -75,7 +73,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("Form1_FormClosing() : " + ex.Message);
+				LogMessageToFile("Form1_FormClosing() : " + ex.Message);
 			}
 		}
 
@@ -87,7 +85,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("IFSreportViewer_ReportRefresh() : " + ex.Message);
+				LogMessageToFile("IFSreportViewer_ReportRefresh() : " + ex.Message);
 			}
 		}
 
@@ -106,7 +104,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("button6_Click() : " + ex.Message);
+				LogMessageToFile("button6_Click() : " + ex.Message);
 			}
 		}
 
@@ -139,7 +137,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("button4_Click(): " + ex.Message);
+				LogMessageToFile("button4_Click(): " + ex.Message);
 			}
 		}
 
@@ -202,7 +200,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("EnableDisableControls() : " + ex.Message);
+				LogMessageToFile("EnableDisableControls() : " + ex.Message);
 			}
 		}
 
@@ -252,7 +250,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("button5_Click() : " + ex.Message);
+				LogMessageToFile("button5_Click() : " + ex.Message);
 			}
 		}
 
@@ -343,7 +341,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("configurationToolStripMenuItem_Click() : " + ex.Message);
+				LogMessageToFile("configurationToolStripMenuItem_Click() : " + ex.Message);
 			}
 		}
 
@@ -357,7 +355,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("checkBoxOther_CheckedChanged() : " + ex.Message);
+				LogMessageToFile("checkBoxOther_CheckedChanged() : " + ex.Message);
 			}
 		}
 
@@ -371,7 +369,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("checkBoxProduct_CheckedChanged() : " + ex.Message);
+				LogMessageToFile("checkBoxProduct_CheckedChanged() : " + ex.Message);
 			}
 		}
 
@@ -385,7 +383,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("checkBoxParameter_CheckedChanged() : " + ex.Message);
+				LogMessageToFile("checkBoxParameter_CheckedChanged() : " + ex.Message);
 			}
 		}
 
@@ -399,7 +397,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("checkBoxError_CheckedChanged() : " + ex.Message);
+				LogMessageToFile("checkBoxError_CheckedChanged() : " + ex.Message);
 			}
 		}
 
@@ -413,7 +411,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("checkBoxPVS_CheckedChanged() : " + ex.Message);
+				LogMessageToFile("checkBoxPVS_CheckedChanged() : " + ex.Message);
 			}
 		}
 
@@ -427,7 +425,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("checkBoxMetal_CheckedChanged() : " + ex.Message);
+				LogMessageToFile("checkBoxMetal_CheckedChanged() : " + ex.Message);
 			}
 		}
 
@@ -453,7 +451,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("buttonParaSave_Click() : " + ex.Message);
+				LogMessageToFile("buttonParaSave_Click() : " + ex.Message);
 			}
 		}
 
@@ -480,7 +478,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("buttonParaLoad_Click() : " + ex.Message);
+				LogMessageToFile("buttonParaLoad_Click() : " + ex.Message);
 			}
 		}
 
@@ -513,7 +511,7 @@ namespace SharkNet2cs
             }
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("buttonParaTransfer_Click(): " + ex.Message);
+				LogMessageToFile("buttonParaTransfer_Click(): " + ex.Message);
 			}
 			finally
 			{
@@ -543,7 +541,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("DownloadShark2Report(): " + ex.Message);
+				LogMessageToFile("DownloadShark2Report(): " + ex.Message);
 			}
 		}
 
@@ -562,7 +560,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("comboBoxTime_SelectedIndexChanged(): " + ex.Message);
+				LogMessageToFile("comboBoxTime_SelectedIndexChanged(): " + ex.Message);
 			}
 		}
 
@@ -607,7 +605,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("drawMetalStatistics(): " + ex.Message);
+				LogMessageToFile("drawMetalStatistics(): " + ex.Message);
 			}
 		}
 
@@ -623,7 +621,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("pictureBoxAllMetal_Paint_1(): " + ex.Message);
+				LogMessageToFile("pictureBoxAllMetal_Paint_1(): " + ex.Message);
 			}
 		}
 
@@ -635,7 +633,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("pictureBoxAllMetal_Paint_1(): " + ex.Message);
+				LogMessageToFile("pictureBoxAllMetal_Paint_1(): " + ex.Message);
 			}
 		}
 
@@ -649,7 +647,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("checkBoxActions_CheckedChanged(): " + ex.Message);
+				LogMessageToFile("checkBoxActions_CheckedChanged(): " + ex.Message);
 			}
 		}
 
@@ -731,7 +729,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("pictureBoxS2Screen_Click(): " + ex.Message);
+				LogMessageToFile("pictureBoxS2Screen_Click(): " + ex.Message);
 			}
 		}
 
@@ -773,7 +771,7 @@ namespace SharkNet2cs
 			catch (Exception ex)
 			{
 				MessageBox.Show(ex.Message, Resources.ApplicationCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-				this.LogMessageToFile("configureToolStripMenuItem_Click_1(): " + ex.Message);
+				LogMessageToFile("configureToolStripMenuItem_Click_1(): " + ex.Message);
 			}
 		}
 
@@ -793,7 +791,7 @@ namespace SharkNet2cs
 			}
 			catch (Exception ex)
 			{
-				this.LogMessageToFile("notifyIcon1_MouseClick(): " + ex.Message);
+				LogMessageToFile("notifyIcon1_MouseClick(): " + ex.Message);
 			}
 		}
 

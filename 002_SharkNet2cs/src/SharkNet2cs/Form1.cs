@@ -135,6 +135,16 @@ namespace SharkNet2cs
         private int LastCountEvents;
 
         private bool StartReconnect;
+        private DateTime nextTimeSync;
+        private int syncBoardIDTicks;
+        private int updateDelayTicks;
+        private int timerLoops;
+        private System.Drawing.Point lastCursorPos;
+        private int afterSelectEventCount;
+        private int lastPicMoveX;
+        private int lastPicMoveY;
+        private delegate void SetTextCallback(RichTextBox richTextBox, string text);
+        private delegate void SetBitmapToPictureBoxCallback(PictureBox _pictureBox, System.Drawing.Bitmap _bmp);
 
         public int printIFSdirect;
         private int CombiTuBoardIdMetal;

@@ -1434,7 +1434,7 @@ namespace SharkUnits
                                     _unitConfig[i].new_password = 2;
                                 }
                             }
-                            _unitConfig[ThreadNr].pw_par_idx = _unitConfig[ThreadNr].pw_par_idx = 0;
+                            _unitConfig[ThreadNr].pw_par_idx = _unitConfig[ThreadNr].pw_par_hash = 0;
                             _unitConfig[ThreadNr].new_password = 0;
                         }
                     }

@@ -165,6 +165,15 @@ namespace SharkUnits
 		public const int UNIT_TYPE_XRAY_XIA_DATABASE = 22;
 		public const int UNIT_TYPE_XRAY_XPB_DATABASE = 23;
 
+		/// <summary>The X-ray unit types by name, valued as the constants above.</summary>
+		public enum _unitType
+		{
+			XrayUnitCheyneyCIS = UNIT_TYPE_XRAY_G160_DATABASE,
+			XrayUnitCheyneyOnPrem = UNIT_TYPE_XRAY_G20_G40_DATABASE,
+			XrayUnitXIACIS = UNIT_TYPE_XRAY_XIA_DATABASE,
+			XrayUnitXIAOnPrem = UNIT_TYPE_XRAY_XPB_DATABASE
+		}
+
 		public int		sharkNetNr;
 		public int		ThreadNr;
 		public int		comPort;

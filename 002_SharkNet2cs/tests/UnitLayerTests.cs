@@ -1,0 +1,239 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Text;
+using System.Threading;
+using Shark1Interface;
+using Shark2Interface;
+using SharkNet2cs;
+using SharkUnits;
+using Xunit;
+
+// The tests set process-wide environment variables (data folder, serial TCP base), so they run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace SharkNet2cs.Tests
+{
+    /// <summary>Starts the unit stand-in (UnitSim.exe, copied next to the tests) once for the tests that talk to units.</summary>
+    public class UnitSimFixture : IDisposable
+    {
+        public const int TcpBase = 49300;
+        private readonly Process _sim;
+        private readonly StringBuilder _out = new StringBuilder();
+
+        public UnitSimFixture()
+        {
+            string DataDir = Environment.GetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY");
+            if (string.IsNullOrEmpty(DataDir))
+            {
+                DataDir = Path.Combine(Path.GetTempPath(), "unitlayer-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+                Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", DataDir);
+            }
+            Directory.CreateDirectory(DataDir);
+            Environment.SetEnvironmentVariable("SHARKNET2_SERIAL_TCP_BASE", TcpBase.ToString());
+            string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UnitSim.exe");
+            _sim = Process.Start(new ProcessStartInfo("mono", "\"" + exe + "\" --seconds 900 --base " + TcpBase +
+                " COM1=shark2:1 COM2=shark2:2 COM3=shark2:3 COM4=shark1:4")
+            { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true });
+            _sim.OutputDataReceived += (s, e) => { lock (_out) _out.AppendLine(e.Data); };
+            _sim.BeginOutputReadLine();
+            Assert.True(UnitLayerTests.WaitFor(() => Output.Contains("COM4 on"), 20000), "UnitSim did not start");
+        }
+
+        public string Output { get { lock (_out) return _out.ToString(); } }
+
+        public void Command(string line)
+        {
+            _sim.StandardInput.WriteLine(line);
+            _sim.StandardInput.Flush();
+        }
+
+        public void Dispose()
+        {
+            try { _sim.StandardInput.Close(); if (!_sim.WaitForExit(5000)) _sim.Kill(); } catch { }
+        }
+    }
+
+    public class UnitLayerTests : IClassFixture<UnitSimFixture>, IDisposable
+    {
+        private readonly UnitSimFixture _sim;
+        private readonly Coordinator _co = new Coordinator();
+
+        public UnitLayerTests(UnitSimFixture sim)
+        {
+            _sim = sim;
+        }
+
+        public void Dispose()
+        {
+            for (int i = 0; i < Coordinator.MAX_UNITS; i++) _co.StopUnit(i);
+        }
+
+        public static bool WaitFor(Func<bool> condition, int ms = 15000)
+        {
+            DateTime end = DateTime.Now.AddMilliseconds(ms);
+            while (DateTime.Now < end)
+            {
+                if (condition()) return true;
+                Thread.Sleep(100);
+            }
+            return condition();
+        }
+
+        /// <summary>Configures and starts a unit as Form1's startSingleUnit does.</summary>
+        private UnitConfiguration StartUnit(int thread, int nr, int type, int com, int analysis = 0)
+        {
+            UnitConfiguration c = new UnitConfiguration();
+            c.sharkNetNr = nr;
+            c.ThreadNr = thread;
+            c.baudRate = 230400;
+            c.comPort = com;
+            c.unitType = type;
+            c.polling_time = 1000;
+            c.analysisDataHours = analysis;
+            Assert.True(_co.ConfigureUnit(c));
+            Assert.True(_co.StartUnit(thread));
+            return _co.UnitConfig[thread];
+        }
+
+        private void Connected(int thread)
+        {
+            Assert.True(WaitFor(() => _co.SharkUnitConnection(thread) && _co.GetUnitStatus(thread) == 1), "unit did not connect");
+        }
+
+        [Fact]
+        public void Shark2ConnectsAndReportsStatus()
+        {
+            StartUnit(0, 1, 2, 1);
+            Connected(0);
+            Assert.Equal(0x0000534B00000001L, _co.GetUniqueID(0));
+            Assert.Equal("1.52c", _co.GetVersionSoftware(0));
+            Assert.True(_co.GetUnitTotalCounter(0) >= 0);
+            Assert.True(_co.GetUnitMetalCounter(0) >= 0);
+        }
+
+        [Fact]
+        public void MetalCounterResetReachesTheUnit()
+        {
+            StartUnit(0, 1, 2, 1);
+            Connected(0);
+            _sim.Command("1 metal");
+            Assert.True(WaitFor(() => _co.GetUnitMetalCounter(0) >= 1));
+            _co.ResetMetalCounter(0);
+            Assert.True(WaitFor(() => _co.GetUnitMetalCounter(0) == 0));
+        }
+
+        [Fact]
+        public void MetalEventAndAnalysisDataAreRecorded()
+        {
+            UnitConfiguration uc = StartUnit(0, 2, 2, 2, 1);
+            Connected(0);
+            _sim.Command("2 metal 400");
+            Assert.True(WaitFor(() => uc.metal_amplitude == 400));
+            Assert.Contains(_co.GetMetalSignalList(), m => m.UnitNr == 2);
+            Assert.True(_co.GetDBStatus(0));
+
+            string dir = Environment.GetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY") + "DiagnosticsData";
+            Assert.True(WaitFor(() => Directory.Exists(dir) && Directory.GetFiles(dir, "Unit002_*.csv").Length > 0));
+            string[] lines = null;
+            Assert.True(WaitFor(() => (lines = File.ReadAllLines(Directory.GetFiles(dir, "Unit002_*.csv")[0])).Length > 2));
+            Assert.Equal(Shark2.ANALYSIS_CSV_HEADER, lines[0]);
+            string[] f = lines[1].Split(';');
+            Assert.Equal(20, f.Length);
+            Convert.ToDateTime(f[0]);
+            Assert.Equal("2", f[1]);
+        }
+
+        [Fact]
+        public void ConfigurationReadSavedAndWrittenBackWithCrcCheck()
+        {
+            UnitConfiguration uc = StartUnit(0, 3, 2, 3);
+            Connected(0);
+            Assert.True(_co.StartConfigRead(0));
+            Assert.True(WaitFor(() => _co.GetConfigPos(0) >= 0x8400, 30000));
+
+            string file = Path.GetTempFileName();
+            Assert.True(_co.SaveConfiguration(0, file, "test"));
+            int[] data = new int[33792];
+            using (BinaryReader r = new BinaryReader(File.OpenRead(file)))
+            {
+                for (int i = 0; i < data.Length; i++) data[i] = r.ReadInt32();
+                Assert.Equal(new Crc16().ComputeChecksum(data), r.ReadUInt16());
+            }
+            File.Delete(file);
+            long fileUid = ((long)(uint)data[32779] << 32) | (uint)data[32780];
+            Assert.Equal(_co.GetUniqueID(0), fileUid);
+
+            int old = data[100];
+            data[100] = old + 1;
+            ushort crc = new Crc16().ComputeChecksum(data);
+            Assert.True(_co.StartConfigWrite(0, data, (ushort)(crc ^ 0x5555)));
+            Assert.True(WaitFor(() => !uc.saveConfig, 60000));
+            Assert.True(_co.StartConfigRead(0));
+            Assert.True(WaitFor(() => _co.GetConfigPos(0) >= 0x8400, 30000));
+            Assert.Equal(old, uc.configData[100]);      // a wrong CRC is refused
+
+            Assert.True(_co.StartConfigWrite(0, data, crc));
+            Assert.True(WaitFor(() => !uc.saveConfig, 60000));
+            Assert.True(_co.StartConfigRead(0));
+            Assert.True(WaitFor(() => _co.GetConfigPos(0) >= 0x8400, 30000));
+            Assert.Equal(old + 1, uc.configData[100]);
+        }
+
+        [Fact]
+        public void SilentUnitTimesOutAndComesBack()
+        {
+            UnitConfiguration uc = StartUnit(0, 2, 2, 2);
+            uc.time_out_secs = 2;
+            Connected(0);
+            _sim.Command("2 silent 7");
+            Assert.True(WaitFor(() => _co.GetUnitStatus(0) == 5 && !_co.SharkUnitConnection(0)));
+            Connected(0);
+        }
+
+        [Fact]
+        public void Shark1PollSetsStatus()
+        {
+            StartUnit(0, 4, 1, 4);
+            Connected(0);
+            _sim.Command("4 status 1");
+            Assert.True(WaitFor(() => _co.GetUnitStatus(0) == 5));
+        }
+
+        [Fact]
+        public void ParameterSheetFillsTheReportTable()
+        {
+            StartUnit(0, 1, 2, 1);
+            Connected(0);
+            _sim.Command("1 sheet");
+            Assert.True(WaitFor(() => _co.ParameterSheetReady(0)));
+            Assert.Equal("1001", _co.ParameterSheetDeviceNo(0));
+            SharkNetIIDataSet.ParamSheetDataTable table = new SharkNetIIDataSet.ParamSheetDataTable();
+            _co.GetParameterSheetData(0).FillDataTable(ref table);
+            Assert.Contains(table, r => r.ParaNr == 0x6f && r.ParaValue == "ENGLISH");
+        }
+
+        [Fact]
+        public void ShortOrBrokenFramesChangeNothing()
+        {
+            UnitConfiguration uc = new UnitConfiguration();
+            uc.sharkNetNr = 1;
+            Shark2 shark2 = new Shark2(uc);
+            shark2.ProcessMessage("#0000010000000500000009");                  // status frame cut short
+            shark2.ProcessMessage("#0104" + "0000" + new string('1', 100) + "!"); // config section cut short
+            shark2.ProcessMessage("#000B00000001" + "FF00" + "!");              // screen row that decodes to 255 bytes, not 40
+            Assert.Equal(2, uc.parse_errors);
+            Assert.Equal(255, uc.screenBMP.GetPixel(0, 0).R);
+            Assert.Equal(0, uc.uid);
+            Assert.Equal(-1, uc.metal_counter);
+            Assert.True(uc.configData.All(v => v == 0));
+
+            Shark1 shark1 = new Shark1(uc);
+            shark1.ProcessMessage("#,0,2,1,&");                                 // reply of another unit
+            Assert.Equal(2, uc.status);
+            shark1.ProcessMessage("#,0,1,1,&");
+            Assert.Equal(1, uc.status);
+        }
+    }
+}
