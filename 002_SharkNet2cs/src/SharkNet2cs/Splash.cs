@@ -11,10 +11,12 @@ namespace SharkNet2cs
     public class Splash : Form
     {
         private readonly Timer closeTimer = new Timer { Interval = 3000 };
+        private bool painted;
 
         public Splash()
         {
             FormBorderStyle = FormBorderStyle.None;
+            Text = "SHARKNET 2 LIGHT";
             StartPosition = FormStartPosition.CenterScreen;
             ShowInTaskbar = false;
             BackColor = Color.White;
@@ -35,6 +37,7 @@ namespace SharkNet2cs
             };
             Controls.Add(title);
             Controls.Add(version);
+            title.Paint += (s, e) => painted = true;
             title.Click += (s, e) => Dismiss();
             version.Click += (s, e) => Dismiss();
             Click += (s, e) => Dismiss();
@@ -46,6 +49,19 @@ namespace SharkNet2cs
             base.OnShown(e);
             if (Modal)
                 closeTimer.Start();
+        }
+
+        protected override void SetVisibleCore(bool value)
+        {
+            base.SetVisibleCore(value);
+            // Form1 shows it before its message loop runs and hides it when loaded: its window's events are
+            // handled here until it is drawn (at most a second), or it is never drawn.
+            DateTime end = DateTime.Now.AddSeconds(1);
+            while (Visible && !Modal && !painted && DateTime.Now < end)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(10);
+            }
         }
 
         private void Dismiss()
