@@ -15,13 +15,18 @@ namespace SharkNet2cs
         {
             Application.EnableVisualStyles();
             Application.SetCompatibleTextRenderingDefault(false);
-            Form1 form = new Form1();
-            form.cmd_args = args;
-            Application.Run(form);
-            if (form.bRestartApplication)
+            if (Run(new Form1(), args))
             {
                 Application.Restart();
             }
+        }
+
+        /// <summary>Runs the main window with the arguments until it closes; true when it asks for a new start.</summary>
+        internal static bool Run(Form1 form, string[] args)
+        {
+            form.cmd_args = args;
+            Application.Run(form);
+            return form.bRestartApplication;
         }
     }
 }
