@@ -301,6 +301,20 @@ namespace SharkNet2cs.Tests
             }
         }
 
+        [Fact]
+        public void FailedLoadIsLoggedUnlessQuietComesFirst()
+        {
+            // A unit number that is no number fails each of the three tries to load the units (5 s apart).
+            File.WriteAllText(_dir + "devices.csv", Devices.Replace("\r\n3;10;", "\r\nx;10;"));
+            Gui gui = Start(false, "-quiet", "-id", "1");
+            Exit(gui);
+            Assert.DoesNotContain(Resources.InitializationFailed, Log);
+
+            gui = Start(false, "-id", "1", "-quiet");
+            Exit(gui);
+            Assert.Contains(Resources.InitializationFailed, Log);
+        }
+
         private static void ChooseLanguage(Gui gui, string language)
         {
             gui.Post(() => gui.Field<ToolStripMenuItem>("configurationToolStripMenuItem").PerformClick());
