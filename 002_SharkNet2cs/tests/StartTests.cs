@@ -138,8 +138,11 @@ namespace SharkNet2cs.Tests
             try
             {
                 Assert.Equal("IXVILOR SHARKNET 2 LIGHT - REMOTE MAINTENANCE", gui.On(() => gui.Form.Text));
-                // The constructor ran to its end: the splash is hidden and the dates come from the settings.
-                Assert.False(gui.On(() => gui.Field<Form>("splashForm").Visible));
+                // The splash was drawn while loading and is hidden now; the constructor ran to its end, with the dates
+                // from the settings.
+                Form splash = gui.Field<Form>("splashForm");
+                Assert.True((bool)typeof(Splash).GetField("painted", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(splash));
+                Assert.False(gui.On(() => splash.Visible));
                 Assert.Equal(Settings.Default.FilterStatisticsDate, gui.On(() => gui.Field<DateTimePicker>("dateTimePickerStatisticsProdFilter").Value));
                 Assert.True(gui.On(() => gui.Field<MenuStrip>("toolStrip1Menu").Visible && gui.Field<ToolStrip>("toolStrip2Buttons").Items.Count > 0));
 
