@@ -759,7 +759,8 @@ namespace SharkNet2cs
 						unitActive = this.SNETDevices[unitTableRow].UnitActive,
 						databaseName = this.SNETDevices[unitTableRow].DatabaseName,
 						imgDirectory = this.SNETDevices[unitTableRow].ImageDirectory,
-						analysisDataSend = this.SNETDevices[unitTableRow].AnalysisDataSend
+						analysisDataSend = this.SNETDevices[unitTableRow].AnalysisDataSend,
+						uid = this.SNETDevices[unitTableRow].UID
 					}.ShowDialog();
 					this.FillTreeView();
 				}
