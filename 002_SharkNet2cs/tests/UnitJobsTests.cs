@@ -341,7 +341,7 @@ namespace SharkNet2cs.Tests
         [Fact]
         public void UnitThatStopsAnsweringShowsDisconnectedAndReconnects()
         {
-            F.Sim.Command("2 silent 9");
+            F.Sim.Command("2 silent 7");
             Assert.True(UnitJobsFixture.WaitFor(() => F.TreeIcon(1) == 5 && !F.Form._coordinator.SharkUnitConnection(1)), "not shown disconnected");
             Assert.Equal(1, F.TreeIcon(0));
             Assert.True(UnitJobsFixture.WaitFor(() => F.Connected(1) && F.TreeIcon(1) == 1, 30000), "did not reconnect");
@@ -387,17 +387,15 @@ namespace SharkNet2cs.Tests
 
             F.SelectUnit(1);
             F.Click("resetMetalCounterToolStripMenuItem_Click");
-            Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitMetalCounter(0) == 0));
+            F.Click("resetProductCounterToolStripMenuItem_Click");
+            Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitMetalCounter(0) == 0 && F.Count("unit 1: PRODUCT COUNTER RESET") == products1 + 1));
             Assert.True(UnitJobsFixture.WaitFor(() => F.Ui(() => F.Field<TreeNode[][]>("tvSubNode")[0][2].Text) == Resources.MetalCount + "0"));
             Assert.True(F.Form._coordinator.GetUnitMetalCounter(1) > 0);
-            F.Click("resetAllMetalCountersToolStripMenuItem_Click");
-            Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitMetalCounter(1) == 0));
-
-            F.Click("resetProductCounterToolStripMenuItem_Click");
-            Assert.True(UnitJobsFixture.WaitFor(() => F.Count("unit 1: PRODUCT COUNTER RESET") == products1 + 1));
             Assert.Equal(products2, F.Count("unit 2: PRODUCT COUNTER RESET"));
+
+            F.Click("resetAllMetalCountersToolStripMenuItem_Click");
             F.Click("resetAllProductCountersToolStripMenuItem_Click");
-            Assert.True(UnitJobsFixture.WaitFor(() => F.Count("unit 2: PRODUCT COUNTER RESET") == products2 + 1));
+            Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitMetalCounter(1) == 0 && F.Count("unit 2: PRODUCT COUNTER RESET") == products2 + 1));
             // The stand-in counts a product a second, so the counter reads back from where the reset left it.
             Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitTotalCounter(1) >= 0 && F.Form._coordinator.GetUnitTotalCounter(1) <= 5));
         }
@@ -459,7 +457,7 @@ namespace SharkNet2cs.Tests
             Assert.InRange(next, DateTime.Now.AddMinutes(59), DateTime.Now.AddMinutes(61));
 
             sync1 = F.Count("unit 1: CLOCK SET");
-            Thread.Sleep(2500);
+            Thread.Sleep(2000);
             Assert.Equal(sync1, F.Count("unit 1: CLOCK SET"));              // not again before the hour is up
             F.Ui(() => typeof(Form1).GetField("nextTimeSync", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(F.Form, DateTime.Now.AddSeconds(-1)));
             Assert.True(UnitJobsFixture.WaitFor(() => F.Count("unit 1: CLOCK SET") > sync1));

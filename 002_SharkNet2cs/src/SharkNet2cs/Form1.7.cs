@@ -762,6 +762,15 @@ namespace SharkNet2cs
             }
         }
 
+        // Mono takes a menu's mnemonic letter (File, Options, About) without Alt; on the remote screen the letters
+        // belong to the unit (tabControl1_KeyPress).
+        protected override bool ProcessMnemonic(char charCode)
+        {
+            if (tabControl1.Focused && tabControl1.SelectedTab == tabPage7 && (ModifierKeys & Keys.Alt) == 0)
+                return false;
+            return base.ProcessMnemonic(charCode);
+        }
+
         private void tabControl1_KeyDown(object sender, KeyEventArgs e)
         {
             if (tabControl1.SelectedTab.Name == "tabPage7")
