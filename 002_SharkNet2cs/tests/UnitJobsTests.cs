@@ -56,15 +56,23 @@ namespace SharkNet2cs.Tests
             }) { IsBackground = true };
             _ui.SetApartmentState(ApartmentState.STA);
             _ui.Start();
-            Assert.True(UnitLayerTests.WaitFor(() => Form != null && Form.IsHandleCreated && Ui(() => Form.Visible), 60000), "Form1 did not start");
-            Assert.True(WaitFor(() => Connected(0) && Connected(1), 30000), "units did not connect");
+            try
+            {
+                Assert.True(WaitFor(() => Form != null && Form.IsHandleCreated && Ui(() => Form.Visible), 60000), "Form1 did not start");
+                Assert.True(WaitFor(() => Connected(0) && Connected(1), 30000), "units did not connect");
+            }
+            catch
+            {
+                Dispose();      // xunit does not dispose a fixture whose constructor failed
+                throw;
+            }
         }
 
         public void Dispose()
         {
             try
             {
-                Ui(() => { Form.forcedAppClose = true; Form.Close(); });
+                if (Form != null && Form.IsHandleCreated) Ui(() => { Form.forcedAppClose = true; Form.Close(); });
                 _ui.Join(15000);
             }
             catch { }
@@ -440,6 +448,12 @@ namespace SharkNet2cs.Tests
             Assert.True(UnitJobsFixture.WaitFor(() => F.Count("unit 1: KEY " + ((int)MyMenuState.mIncrement).ToString("X4")) > 0));
             F.Call("tabControl1_KeyPress", null, new KeyPressEventArgs('a'));
             Assert.True(UnitJobsFixture.WaitFor(() => F.Count("unit 1: KEY 0041 REPEAT") > 0));
+            // A letter typed on the screen is the unit's, not the mnemonic of a menu (About here).
+            Assert.True(F.Ui(() => F.Field<TabControl>("tabControl1").Focused));
+            object handled = null;
+            F.Post(() => handled = typeof(Form1).GetMethod("ProcessMnemonic", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(F.Form, new object[] { 'a' }));
+            Assert.True(UnitJobsFixture.WaitFor(() => handled != null, 5000), "a menu took the letter");
+            Assert.False((bool)handled);
             F.ShowTab("tabPage5");
         }
 
