@@ -175,6 +175,9 @@ namespace SharkNet2cs
                 SharkNetIIDataSet.ParameterDataTable parameterTable = (SharkNetIIDataSet.ParameterDataTable) reportViewerParameter.GetDataTable();
                 this._coordinator.GetOldParameterSheetData(unitNr).FillDataTable(ref parameterTable);
               }
+              // ParameterDataSet holds the shown sheet, which buttonParaSave_Click writes.
+              this.ParameterDataSet.Clear();
+              this.ParameterDataSet.Merge(reportViewerParameter.GetDataTable());
               reportViewerParameter.VersionSW = this._coordinator.GetVersionSoftware(unitNr);
               reportViewerParameter.UnitNr = selectedUnitNr;
               reportViewerParameter.UnitName = this.SNETDevices.GetUnitName(selectedUnitNr);

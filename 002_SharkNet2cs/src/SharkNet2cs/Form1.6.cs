@@ -474,12 +474,35 @@ namespace SharkNet2cs
 					this.ParameterDataSet.ReadXml(text);
 				}
 				// The report is refreshed even when the dialog is cancelled.
-				this.paraReportViewer.RefreshReport();
+				this.ShowParameterDataSet();
 			}
 			catch (Exception ex)
 			{
 				LogMessageToFile("buttonParaLoad_Click() : " + ex.Message);
 			}
+		}
+
+		/// <summary>Shows the sheet held in ParameterDataSet (a loaded file) in paraReportViewer, as updateReports does.</summary>
+		private void ShowParameterDataSet()
+		{
+			int selectedUnitNr = this.getSelectedUnitNr();
+			int unitNr = this.getUnitTableRow(selectedUnitNr);
+			ReportViewerParameter reportViewerParameter;
+			if (this.ParameterDataSet.ParamSheet.Count > 0 || this.ParameterDataSet.Parameter.Count == 0)
+			{
+				reportViewerParameter = new ReportViewerParameterNew(this);
+				(reportViewerParameter as ReportViewerParameterNew).IDString = this.order_id_string;
+			}
+			else
+				reportViewerParameter = new ReportViewerParameterOld(this);
+			reportViewerParameter.GetDataTable().Merge(this.ParameterDataSet.Tables[reportViewerParameter.GetDataTable().TableName]);
+			reportViewerParameter.VersionSW = unitNr >= 0 ? this._coordinator.GetVersionSoftware(unitNr) : string.Empty;
+			reportViewerParameter.UnitNr = selectedUnitNr;
+			reportViewerParameter.UnitName = this.SNETDevices.GetUnitName(selectedUnitNr);
+			reportViewerParameter.StartTime = DateTime.Now;
+			reportViewerParameter.StopTime = DateTime.Now;
+			reportViewerParameter.ReportViewer = this.paraReportViewer;
+			reportViewerParameter.CreateReport(true);
 		}
 
 		private void buttonParaTransfer_Click(object sender, EventArgs e)
