@@ -5,6 +5,7 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Threading;
 using System.Windows.Forms;
 using Microsoft.Reporting.WinForms;
@@ -40,6 +41,8 @@ namespace SharkNet2cs.Tests
                 _form.Close();
                 _form.Dispose();
             }
+            Properties.Settings.Default.AnalysisDataSendAllUnits = false;
+            Properties.Settings.Default.Save();
             try { Directory.Delete(_dir, true); } catch { }
         }
 
@@ -196,9 +199,18 @@ namespace SharkNet2cs.Tests
         public void FinishedSheetIsSavedAsPdfAndWordAndTheUnitIsTold()
         {
             StartForm();
+            _sim.Command("2 oldsheet");
+            Assert.True(Pump(() => _form._coordinator.GetOldParameterSheetData(1).Count > 0));
+            ShowUnit(2);
+            Assert.True(Pump(() => !_form._coordinator.GetOldParameterSheetData(1).NewData));   // timer1 has taken it
+            int saved = Regex.Matches(_sim.Output, "unit 1: SHEET SAVED").Count;
             _sim.Command("1 sheet");
             string folder = _dir + "parameter sheets";
-            Assert.True(Pump(() => Directory.Exists(folder) && Directory.GetFiles(folder).Length == 2 && _sim.Output.Contains("unit 1: SHEET SAVED")));
+            Assert.True(Pump(() => Directory.Exists(folder) && Directory.GetFiles(folder).Length == 2 && Regex.Matches(_sim.Output, "unit 1: SHEET SAVED").Count > saved));
+            // The view still shows the selected unit 2's sheet.
+            ReportViewer viewer = Field<ReportViewer>("paraReportViewer");
+            Assert.Equal("SharkNet2cs.ParameterReport-en.rdlc", viewer.LocalReport.ReportEmbeddedResource);
+            Assert.Contains("\nUnitName: Line B\r", Rendered(viewer));
             string[] names = Directory.GetFiles(folder).Select(Path.GetFileName).OrderBy(n => n).ToArray();
             Assert.Matches(@"^1001_4711_\d{8}_\d{4}_EN\.docx$", names[0]);
             Assert.Equal(Path.ChangeExtension(names[0], ".pdf"), names[1]);
@@ -266,6 +278,12 @@ namespace SharkNet2cs.Tests
             string zip = Directory.GetFiles(folder, "DIAG_DATA_*.zip").Single();
             using (Ionic.Zip.ZipFile archive = Ionic.Zip.ZipFile.Read(zip))
                 Assert.Contains(archive.Entries, e => Path.GetFileName(e.FileName).StartsWith("Unit001_") && e.FileName.EndsWith(".csv"));
+
+            // "Analysis data from all units" in the configuration turns it on for unit 2 as well.
+            AnswerNextDialog("OK", d => Controls(d).OfType<CheckBox>().Single(c => c.Name == "AnalysisDataSendAllUnits").Checked = true);
+            Call("configurationToolStripMenuItem_Click", null, EventArgs.Empty);
+            Assert.Contains("2;2;91625968898;Line B;second;2;230400;1;SHARKNET2;1;", File.ReadAllLines(_dir + "devices.csv"));
+            Assert.True(Pump(() => Directory.GetFiles(folder, "Unit002_*.csv").Length == 1));
         }
     }
 }

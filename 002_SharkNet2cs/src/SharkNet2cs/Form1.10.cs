@@ -901,6 +901,9 @@ namespace SharkNet2cs
                     SaveParameterSheet(devNumber, projNumber, -1, unitNr, sdt, edt);
 
                     _coordinator.SetParameterSheetSaved(index);
+                    // The sheet was rendered through paraReportViewer: show the selected unit's sheet there again.
+                    if (tabControl1.SelectedTab == tabPage4)
+                        updateReports(false);
                 }
             }
         }
