@@ -18,7 +18,8 @@ namespace SharkNet2cs.Tests
     /// <summary>Starts the unit stand-in (UnitSim.exe, copied next to the tests) once for the tests that talk to units.</summary>
     public class UnitSimFixture : IDisposable
     {
-        public const int TcpBase = 49300;
+        /// <summary>49300, or SHARKNET2_TEST_TCP_BASE when test runs share the machine.</summary>
+        public static readonly int TcpBase = int.TryParse(Environment.GetEnvironmentVariable("SHARKNET2_TEST_TCP_BASE"), out int b) ? b : 49300;
         private readonly Process _sim;
         private readonly StringBuilder _out = new StringBuilder();
 
