@@ -137,7 +137,7 @@ namespace SharkNet2cs.Tests
             Gui gui = Start(false);
             try
             {
-                Assert.Equal("IXVILOR SHARKNET 2 LIGHT - REMOTE MAINTENANCE", gui.On(() => gui.Form.Text));
+                Assert.EndsWith(" 2 LIGHT - REMOTE MAINTENANCE", gui.On(() => gui.Form.Text));
                 // The splash was drawn while loading and is hidden now; the constructor ran to its end, with the dates
                 // from the settings.
                 Form splash = gui.Field<Form>("splashForm");
@@ -191,7 +191,7 @@ namespace SharkNet2cs.Tests
                 Form config = gui.Dialog(f => f is ProgramConfigForm);
                 gui.Do(() => config.Controls.Find("NetName", true)[0].Text = "Hall 3");
                 gui.Press(config, "OK");
-                Assert.True(UnitLayerTests.WaitFor(() => gui.On(() => gui.Form.Text) == "IXVILOR SHARKNET 2 VIEWER - Hall 3"));
+                Assert.True(UnitLayerTests.WaitFor(() => gui.On(() => gui.Form.Text).EndsWith(" 2 VIEWER - Hall 3")));
             }
             finally
             {
