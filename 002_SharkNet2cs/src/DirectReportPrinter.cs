@@ -33,9 +33,9 @@ using SharkNet2cs;
     {
         try
         {
-            // Page files go to the Logs folder under SHARKNET2_DIRECTORY. FileMode.Create
+            // Page files go to the Logs folder under SHARKNET2_LIGHT_DIRECTORY. FileMode.Create
             // overwrites a file of the same name left by an earlier render.
-            string strTempDir = System.Environment.GetEnvironmentVariable("SHARKNET2_DIRECTORY") + "\\Logs";
+            string strTempDir = System.Environment.GetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY") + "Logs";
             Stream stream = new FileStream(strTempDir + "\\" + name + "." + fileNameExtension, FileMode.Create);
 
             // Kept so PrintPage can replay the page and Dispose can close it.
@@ -97,8 +97,8 @@ using SharkNet2cs;
     {
       try
       {
-        Metafile pageImage = new
-           Metafile(m_streams[m_currentPageIndex]);
+        // The report renderer here writes PNG pages (libgdiplus cannot write EMF); FromStream reads both.
+        Image pageImage = Image.FromStream(m_streams[m_currentPageIndex]);
 
         // Draw the report content
         ev.Graphics.DrawImage(pageImage, ev.PageBounds);

@@ -22,7 +22,10 @@ namespace SharkNet2cs.Tests
         private readonly Process _sim;
         private readonly StringBuilder _out = new StringBuilder();
 
-        public UnitSimFixture()
+        public UnitSimFixture() : this(TcpBase, "COM1=shark2:1 COM2=shark2:2 COM3=shark2:3 COM4=shark1:4", "COM4") { }
+
+        /// <summary>The stand-in with other units on another TCP base; lastPort is the port it opens last.</summary>
+        public UnitSimFixture(int tcpBase, string units, string lastPort)
         {
             string DataDir = Environment.GetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY");
             if (string.IsNullOrEmpty(DataDir))
@@ -31,14 +34,13 @@ namespace SharkNet2cs.Tests
                 Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", DataDir);
             }
             Directory.CreateDirectory(DataDir);
-            Environment.SetEnvironmentVariable("SHARKNET2_SERIAL_TCP_BASE", TcpBase.ToString());
+            Environment.SetEnvironmentVariable("SHARKNET2_SERIAL_TCP_BASE", tcpBase.ToString());
             string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UnitSim.exe");
-            _sim = Process.Start(new ProcessStartInfo("mono", "\"" + exe + "\" --seconds 900 --base " + TcpBase +
-                " COM1=shark2:1 COM2=shark2:2 COM3=shark2:3 COM4=shark1:4")
+            _sim = Process.Start(new ProcessStartInfo("mono", "\"" + exe + "\" --seconds 900 --base " + tcpBase + " " + units)
             { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true });
             _sim.OutputDataReceived += (s, e) => { lock (_out) _out.AppendLine(e.Data); };
             _sim.BeginOutputReadLine();
-            Assert.True(UnitLayerTests.WaitFor(() => Output.Contains("COM4 on"), 20000), "UnitSim did not start");
+            Assert.True(UnitLayerTests.WaitFor(() => Output.Contains(lastPort + " on"), 20000), "UnitSim did not start");
         }
 
         public string Output { get { lock (_out) return _out.ToString(); } }

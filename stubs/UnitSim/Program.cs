@@ -7,7 +7,7 @@
 //
 // Commands on stdin, one a line: "<unitNr> <command> [args]":
 //   Shark-2: metal [amplitude] | teach | stopteach | freeze <mode> | name <text> | password <idx> <hash>
-//            | param <idx> <value> | login <level> | sheet | oldsheet | status <s>
+//            | param <idx> <value> | login <level> | sheet | oldsheet | status <s> | board <id>
 //   Shark-1: status <s>        checkweighers: weight <grams>        all: silent <seconds>
 // It stops when stdin closes, on "quit", or after --seconds.
 using System;

@@ -223,6 +223,7 @@ namespace UnitSim
                     _params[idx] = val;
                     Send("#0001" + Nr.ToString("X2") + idx.ToString("X4") + idx.ToString("X4") + val.ToString("X8") + "!");
                     return true;
+                case "board": Send(Shark2Protocol.BoardFrame(Nr, int.Parse(a[0]), Clock)); Event("BOARD " + a[0]); return true;
                 case "login": Send("#0200" + int.Parse(a[0]).ToString("X8") + "!"); return true;
                 case "sheet": SendSheet(); return true;
                 case "oldsheet": SendOldSheet(); return true;

@@ -131,6 +131,15 @@ namespace Shark2Interface
                 case 0x0800:
                     WriteAnalysisData(_cmd.ad);
                     break;
+                case 0x0900:    // board change: the finished board ran from the previous change to this one
+                    if (_cmd.value1 != _uc.board_id)
+                    {
+                        _uc.board_id_datetime_last_roll = _uc.board_id_datetime_next_roll;
+                        _uc.board_id_datetime_next_roll = Shark2Protocol.FromUnitTime(_cmd.value2);
+                        _uc.board_id = _cmd.value1;
+                        _uc.board_end_detected = 1;
+                    }
+                    break;
             }
         }
 

@@ -53,6 +53,15 @@ namespace Shark2Interface
         }
 
         /// <summary>
+        /// 0x0900 board change on the unit (combi system): unit nr, the new board ID, the time of the
+        /// change (unit clock): "#0900nnBBBBBBBBTTTTTTTT!". The board before it ended at that time.
+        /// </summary>
+        public static string BoardFrame(int unitNr, int boardId, DateTime time)
+        {
+            return "#0900" + unitNr.ToString("X2") + boardId.ToString("X8") + ToUnitTime(time).ToString("X8") + "!";
+        }
+
+        /// <summary>
         /// 0x0200 login on the unit: value1 is the user level asked for (0..4). The program keeps no
         /// user list, so a level in range is granted under the name LoginName gives.
         /// </summary>

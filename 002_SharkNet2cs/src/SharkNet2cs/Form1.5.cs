@@ -107,6 +107,8 @@ namespace SharkNet2cs
                         this._coordinator.CheckUserLevelChangeAllUnits(ConfigIndex);
                         this._coordinator.CheckTeachAllUnits(ConfigIndex);
                         this._coordinator.CheckFreezeAllUnits(ConfigIndex);
+                        int parNr, parValue;
+                        this._coordinator.CheckActiveParameterChange(ConfigIndex, out parNr, out parValue);
                     }
                     if (this.restartShark2)
                     {

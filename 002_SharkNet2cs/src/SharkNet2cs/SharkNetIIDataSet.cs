@@ -208,6 +208,12 @@ namespace SharkNet2cs.SharkNetIIDataSetTableAdapters
             return Fill(dataTable, " AND UnitNr = @UnitNr AND DateTime >= @StartTime AND DateTime <= @EndTime", "@UnitNr", unitNr, "@StartTime", startTime, "@EndTime", endTime, "@MinAmplitude", minAmplitude);
         }
 
+        /// <summary>The metal events of one board (combi labels); unitNr 0 takes every unit.</summary>
+        public int FillByBoardID(SharkNetIIDataSet.MetalDataTable dataTable, int unitNr, int boardID, int minAmplitude)
+        {
+            return Fill(dataTable, " AND BoardID = @BoardID AND (@UnitNr = 0 OR UnitNr = @UnitNr)", "@BoardID", boardID, "@UnitNr", unitNr, "@MinAmplitude", minAmplitude);
+        }
+
         private int Fill(SharkNetIIDataSet.MetalDataTable dataTable, string where, params object[] nameValuePairs)
         {
             SqlConnection connection = new SqlConnection(ConnectionString);

@@ -171,9 +171,9 @@ namespace SharkNet2cs
                             int ColumnsOfTable = _weightTable.Columns.Count;
                             char csvseperator = ';';
 
-                            // The header is written only for a new file, in the table's column
-                            // order, which is also the field order of every data row.
-                            if (!FileExist)
+                            // The header is written for a new file and for one that is truncated, in the
+                            // table's column order, which is also the field order of every data row.
+                            if (!FileExist || !appendToExistingFile)
                             {
                                 for (int i = 0; i < ColumnsOfTable; i++)
                                 {

@@ -1,0 +1,360 @@
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
+using System.Text;
+using System.Threading;
+using System.Timers;
+using System.Windows.Forms;
+using Mono.Data.Sqlite;
+using SharkNet2cs;
+using SharkNet2cs.EmailPushService;
+using SharkNet2cs.Properties;
+using SharkUnits;
+using Xunit;
+
+namespace SharkNet2cs.Tests
+{
+    /// <summary>A local SMTP server that keeps the messages it is given (the mail tests' sink).</summary>
+    public sealed class SmtpSink : IDisposable
+    {
+        private readonly TcpListener _listener = new TcpListener(IPAddress.Loopback, 0);
+        private readonly List<string> _messages = new List<string>();
+
+        public SmtpSink()
+        {
+            _listener.Start();
+            new Thread(Accept) { IsBackground = true }.Start();
+        }
+
+        public int Port { get { return ((IPEndPoint)_listener.LocalEndpoint).Port; } }
+
+        public List<string> Messages { get { lock (_messages) return _messages.ToList(); } }
+
+        private void Accept()
+        {
+            try
+            {
+                while (true)
+                {
+                    TcpClient client = _listener.AcceptTcpClient();
+                    new Thread(() => Serve(client)) { IsBackground = true }.Start();
+                }
+            }
+            catch (Exception) { }
+        }
+
+        private void Serve(TcpClient client)
+        {
+            using (client)
+            using (NetworkStream ns = client.GetStream())
+            using (StreamReader r = new StreamReader(ns, Encoding.ASCII))
+            using (StreamWriter w = new StreamWriter(ns, Encoding.ASCII) { NewLine = "\r\n", AutoFlush = true })
+            {
+                w.WriteLine("220 sink");
+                string line;
+                while ((line = r.ReadLine()) != null)
+                {
+                    string cmd = line.Length >= 4 ? line.Substring(0, 4).ToUpperInvariant() : line;
+                    if (cmd == "DATA")
+                    {
+                        w.WriteLine("354 go on");
+                        StringBuilder sb = new StringBuilder();
+                        while ((line = r.ReadLine()) != null && line != ".") sb.AppendLine(line);
+                        lock (_messages) _messages.Add(sb.ToString());
+                        w.WriteLine("250 kept");
+                    }
+                    else if (cmd == "QUIT")
+                    {
+                        w.WriteLine("221 bye");
+                        return;
+                    }
+                    else
+                        w.WriteLine("250 ok");
+                }
+            }
+        }
+
+        public void Dispose() { _listener.Stop(); }
+    }
+
+    /// <summary>
+    /// The metal alert mails, the combi system (spreading to the other units, board labels) and the checkweigher
+    /// batch files, through Form1 as it runs (its timers pumped here) against the unit stand-in.
+    /// </summary>
+    public class MailCombiWeightTests : IDisposable
+    {
+        public const int TcpBase = 48500;
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "i7b-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        private Form1 form;
+
+        public MailCombiWeightTests()
+        {
+            Directory.CreateDirectory(dir);
+            Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", dir);
+            Environment.SetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY", dir);
+            Sql(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")));
+            // Mono may save a date setting empty, which reads back as DateTime.MinValue (out of the pickers' range).
+            Settings s = Settings.Default;
+            foreach (System.Configuration.SettingsProperty p in s.Properties)
+                if (p.PropertyType == typeof(DateTime) && ((DateTime)s[p.Name]).Year < 2000)
+                    s[p.Name] = new DateTime(2020, 1, 1);
+            s.MailParamMailServiceActiv = false;
+            s.CombiSystem = false;
+            s.AllUnitsControl = false;
+            s.AutoPrintMetalLabel = false;
+            s.AutoBatchByCountCW = false;
+            s.AutoBatchByTimeCW = false;
+            s.ProductAutoSavePath = "";
+            s.PrinterName = "";
+            s.Language = "en-US";
+            s.SyncTimeCyclically = false;
+            s.Save();
+        }
+
+        public void Dispose()
+        {
+            Settings.Default.MailParamMailServiceActiv = false;
+            if (form != null)
+            {
+                form.forcedAppClose = true;
+                form.Close();
+                form.Dispose();
+            }
+            SqliteConnection.ClearAllPools();
+        }
+
+        private void Sql(string text, params object[] args)
+        {
+            using (var con = new SqliteConnection("Data Source=" + Path.Combine(dir, "SHARKNET2.sqlite")))
+            {
+                con.Open();
+                using (var cmd = new SqliteCommand(string.Format(CultureInfo.InvariantCulture, text, args), con))
+                    cmd.ExecuteNonQuery();
+            }
+        }
+
+        private void AddMetalRow(int unitNr, int amplitude, int boardID)
+        {
+            Sql("INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, ProductCounter, BoardID, BatchNr) VALUES ('{0:yyyy-MM-dd HH:mm:ss.fff}', {1}, {2}, 45.0, 1234, 1, 10, {3}, -1)",
+                DateTime.Now, unitNr, amplitude, boardID);
+        }
+
+        /// <summary>devices.csv rows "nr;type;com", the unit stand-in on those ports, then Form1 shown (Form1_Load starts the units).</summary>
+        private UnitSimFixture StartSharkNet(params string[] units)
+        {
+            StringBuilder csv = new StringBuilder("Sep=;\nUnitNr;UnitType;UID;UnitName;Description;ComPort;BaudRate;UnitActive;DatabaseName;AnalysisDataSend;ImageDirectory\n");
+            List<string> sim = new List<string>();
+            foreach (string u in units)
+            {
+                string[] f = u.Split(';');
+                csv.AppendFormat("{0};{1};0;Unit {0};Line {0};{2};38400;1;SHARKNET2;0;\n", f[0], f[1], f[2]);
+                int type = int.Parse(f[1]);
+                sim.Add("COM" + f[2] + "=" + (type == 2 ? "shark2" : type == 11 ? "teltek" : "fine") + ":" + f[0]);
+            }
+            File.WriteAllText(dir + "devices.csv", csv.ToString());
+            UnitSimFixture unitSim = new UnitSimFixture(TcpBase, string.Join(" ", sim), sim.Last().Split('=')[0]);
+            form = new Form1 { cmd_args = new string[0] };
+            form.Show();
+            return unitSim;
+        }
+
+        /// <summary>Runs the window's timers until the condition holds.</summary>
+        private static bool Pump(Func<bool> condition, int ms = 15000)
+        {
+            DateTime end = DateTime.Now.AddMilliseconds(ms);
+            while (DateTime.Now < end)
+            {
+                Application.DoEvents();
+                if (condition()) return true;
+                Thread.Sleep(20);
+            }
+            return condition();
+        }
+
+        private T Member<T>(string name)
+        {
+            return (T)typeof(Form1).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Public).GetValue(form);
+        }
+
+        private void Connected(int threads)
+        {
+            Coordinator co = form._coordinator;
+            Assert.True(Pump(() => Enumerable.Range(0, threads).All(i => co.SharkUnitConnection(i) && co.GetUnitStatus(i) == 1)), "units did not connect");
+        }
+
+        private static void MailSettings(int port, bool perMinutes, bool perCount, int count, bool details)
+        {
+            Settings s = Settings.Default;
+            s.MailParamSmtpServer = "127.0.0.1";
+            s.MailParamPort = port;
+            s.MailParamSSL = false;
+            s.MailParamSenderMailAddress = "line@localhost";
+            s.MailParamSenderName = "Line";
+            s.MailParamRecipientMailAddress = "quality@localhost";
+            s.MailParamSenderUsername = BasisEmailPushService.Encrypt("");
+            s.MailParamSenderPassword = BasisEmailPushService.Encrypt("");
+            s.MailParamSendPerMinutesActiv = perMinutes;
+            s.MailParamSendPerMinutes = 1;
+            s.MailParamSendPerMetalCountActiv = perCount;
+            s.MailParamSendPerMetalCount = count;
+            s.MailParamShowDetails = details;
+            s.MailParamMailServiceActiv = true;
+        }
+
+        /// <summary>The decoded text of a mail (the body is sent base64-coded).</summary>
+        private static string Body(string mail)
+        {
+            mail = mail.Replace("\r", "");
+            string b64 = mail.Substring(mail.IndexOf("\n\n") + 2).Replace("\n", "");
+            return Encoding.UTF8.GetString(Convert.FromBase64String(b64));
+        }
+
+        /// <summary>The mail service with its timer stopped, ticked by the test with the metal signals it is given.</summary>
+        private class SteppedMailControl : EmailPushServiceControl
+        {
+            private int id;
+
+            public SteppedMailControl(Form1 form) : base(form) { _Timer.Stop(); }
+
+            public int Pending { get { return MetalSignalList.Count; } }
+
+            public void Tick(int signals)
+            {
+                for (int i = 0; i < signals; i++)
+                    MetalSignalList.Add(new MetalSignal(1, ++id, DateTime.Now));
+                _Timer_Elapsed(null, null);
+            }
+        }
+
+        private static void LastMail(double minutesAgo)
+        {
+            Settings.Default.MailParamLastMailMetalDateTime = DateTime.Now.AddMinutes(-minutesAgo);
+        }
+
+        private static void Mails(SmtpSink sink, int count)
+        {
+            Assert.True(UnitLayerTests.WaitFor(() => sink.Messages.Count >= count, 10000), "mails: " + sink.Messages.Count + " of " + count);
+            Thread.Sleep(300);
+            Assert.Equal(count, sink.Messages.Count);
+        }
+
+        [Fact]
+        public void MailPerCountSendsEachFullBatchAndBacksOffAfterFiveQuickMails()
+        {
+            using (SmtpSink sink = new SmtpSink())
+            {
+                MailSettings(sink.Port, false, true, 2, false);
+                form = new Form1 { cmd_args = new string[0] };
+                SteppedMailControl mail = new SteppedMailControl(form);
+                mail.Tick(1);
+                Assert.Equal(1, mail.Pending);
+                mail.Tick(1);
+                Mails(sink, 1);
+                Assert.Equal(0, mail.Pending);
+                Assert.Contains("1 - Count: 2", Body(sink.Messages[0]));
+                for (int i = 0; i < 4; i++) mail.Tick(2);
+                Mails(sink, 5);
+                // The sixth batch within a minute is dropped; a minute after the last mail, mails go out again.
+                mail.Tick(2);
+                Assert.Equal(0, mail.Pending);
+                Mails(sink, 5);
+                LastMail(1.5);
+                mail.Tick(2);
+                Mails(sink, 6);
+            }
+        }
+
+        [Fact]
+        public void MailPerMinutesWaitsForTheIntervalThatGrowsAfterEveryFiveMails()
+        {
+            using (SmtpSink sink = new SmtpSink())
+            {
+                MailSettings(sink.Port, true, false, 1, false);
+                form = new Form1 { cmd_args = new string[0] };
+                SteppedMailControl mail = new SteppedMailControl(form);
+                mail.Tick(3);
+                Assert.Equal(3, mail.Pending);
+                Mails(sink, 0);
+                for (int n = 1; n <= 10; n++)
+                {
+                    LastMail(1.5);
+                    mail.Tick(1);
+                    Mails(sink, n);
+                    Assert.Equal(0, mail.Pending);
+                }
+                Assert.Contains("1 - Count: 4", Body(sink.Messages[0]));
+                // After ten mails the interval is 1 + 1 minutes.
+                LastMail(1.5);
+                mail.Tick(1);
+                Assert.Equal(1, mail.Pending);
+                LastMail(2.5);
+                mail.Tick(0);
+                Mails(sink, 11);
+            }
+        }
+
+        [Fact]
+        public void MailPerMinutesAndCountNeedsBothAndDropsAShortWindow()
+        {
+            using (SmtpSink sink = new SmtpSink())
+            {
+                MailSettings(sink.Port, true, true, 3, false);
+                form = new Form1 { cmd_args = new string[0] };
+                SteppedMailControl mail = new SteppedMailControl(form);
+                mail.Tick(3);
+                Assert.Equal(3, mail.Pending);
+                LastMail(1.5);
+                mail.Tick(0);
+                Mails(sink, 1);
+                LastMail(1.5);
+                mail.Tick(2);
+                Assert.Equal(0, mail.Pending);
+                Assert.True(Settings.Default.MailParamLastMailMetalDateTime > DateTime.Now.AddSeconds(-10));
+                Mails(sink, 1);
+            }
+        }
+
+        [Fact]
+        public void MetalEventFromAUnitIsMailedAndTheConfigDialogRestartsTheService()
+        {
+            using (SmtpSink sink = new SmtpSink())
+            {
+                MailSettings(sink.Port, false, true, 1, true);
+                UnitSimFixture sim = StartSharkNet("1;2;1");
+                Connected(1);
+                AddMetalRow(1, 250, 1);
+                sim.Command("1 metal");
+                Assert.True(Pump(() => sink.Messages.Count == 1), "no alert mail");
+                string mail = sink.Messages[0];
+                Assert.Contains("To: quality@localhost", mail);
+                Assert.Contains("Priority: urgent", mail, StringComparison.OrdinalIgnoreCase);
+                string body = Body(mail);
+                Assert.Contains("<caption>Unit 1 - Count: 1</caption>", body);
+                Assert.Contains("<td>250</td>", body);
+
+                // Switched off, the service stops its timer; the dialog's OK with the box checked starts it again.
+                Settings.Default.MailParamMailServiceActiv = false;
+                System.Timers.Timer timer = (System.Timers.Timer)typeof(BasisEmailPushServiceControl).GetField("_Timer", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form.emailPushServiceControl);
+                Assert.True(Pump(() => !timer.Enabled, 3000));
+                using (ProgramConfigForm config = new ProgramConfigForm(false) { myParentForm = form })
+                {
+                    config.Show();
+                    ((CheckBox)config.Controls.Find("MailParamMailServiceActiv", true)[0]).Checked = true;
+                    config.Controls.Find("MailParamPort", true)[0].Text = sink.Port.ToString();
+                    config.AcceptButton.PerformClick();
+                }
+                Assert.True(Settings.Default.MailParamMailServiceActiv);
+                Assert.True(timer.Enabled);
+                AddMetalRow(1, 300, 1);
+                sim.Command("1 metal");
+                Assert.True(Pump(() => sink.Messages.Count == 2), "no mail after the configuration");
+                sim.Dispose();
+            }
+        }
+    }
+}
