@@ -102,7 +102,7 @@ namespace SharkNet2cs.Tests
             Settings s = Settings.Default;
             foreach (System.Configuration.SettingsProperty p in s.Properties)
                 if (p.PropertyType == typeof(DateTime) && ((DateTime)s[p.Name]).Year < 2000)
-                    s[p.Name] = new DateTime(2020, 1, 1);
+                    s[p.Name] = new DateTime(2001, 1, 1);
             s.MailParamMailServiceActiv = false;
             s.CombiSystem = false;
             s.AllUnitsControl = false;
@@ -354,6 +354,71 @@ namespace SharkNet2cs.Tests
                 sim.Command("1 metal");
                 Assert.True(Pump(() => sink.Messages.Count == 2), "no mail after the configuration");
                 sim.Dispose();
+            }
+        }
+
+        [Fact]
+        public void BoardChangeReplyStartsANewRollOnlyForANewBoardID()
+        {
+            UnitConfiguration uc = new UnitConfiguration();
+            uc.board_id = 1;
+            Shark2Interface.Shark2 unit = new Shark2Interface.Shark2(uc);
+            DateTime t1 = new DateTime(2026, 3, 1, 8, 0, 0), t2 = t1.AddMinutes(90);
+            unit.ProcessMessage(Shark2Interface.Shark2Protocol.BoardFrame(1, 1, t1));
+            Assert.Equal(0, uc.board_end_detected);
+            unit.ProcessMessage(Shark2Interface.Shark2Protocol.BoardFrame(1, 2, t1));
+            Assert.Equal(2, uc.board_id);
+            Assert.Equal(t1, uc.board_id_datetime_next_roll);
+            unit.ProcessMessage(Shark2Interface.Shark2Protocol.BoardFrame(1, 3, t2));
+            Assert.Equal(t1, uc.board_id_datetime_last_roll);
+            Assert.Equal(t2, uc.board_id_datetime_next_roll);
+            Assert.Equal("2;2026-03-01 08:00:00;2026-03-01 09:30:00;90.0", LabelPrint.RollLengthLine(2, t1, t2));
+            Assert.Equal("1;2001-01-01 00:00:00;2026-03-01 08:00:00;", LabelPrint.RollLengthLine(1, new DateTime(2001, 1, 1), t1));
+        }
+
+        [Fact]
+        public void CombiSystemSpreadsTheSelectedUnitsChangesAndLabelsAFinishedBoard()
+        {
+            Settings.Default.CombiSystem = true;
+            Settings.Default.AllUnitsControl = true;
+            Settings.Default.AutoPrintMetalLabel = true;
+            Settings.Default.BoardID = 1;
+            Settings.Default.BoardIDLastDateTime = Settings.Default.BoardIDNextDateTime = new DateTime(2001, 1, 1);
+            using (UnitSimFixture sim = StartSharkNet("1;2;1", "2;2;2"))
+            {
+                Connected(2);
+                Assert.Equal(1, (int)typeof(Form1).GetMethod("getSelectedUnitNr", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null));
+                sim.Command("1 teach");
+                sim.Command("1 freeze 2");
+                sim.Command("1 login 3");
+                sim.Command("1 param 5 77");
+                sim.Command("1 name SALAMI");
+                foreach (string seen in new[] { "unit 2: TEACH START", "unit 2: FREEZE 2", "unit 2: USER LEVEL 3", "unit 2: PARAM 0005 = 77", "unit 2: PRODUCT NAME SALAMI" })
+                    Assert.True(Pump(() => sim.Output.Contains(seen)), seen + " missing");
+
+                // Board 1 ends: its label report file holds its metal events, and its roll is recorded.
+                AddMetalRow(1, 250, 1);
+                AddMetalRow(2, 260, 1);
+                AddMetalRow(2, 270, 2);
+                sim.Command("2 board 2");
+                string labels = dir + "Labels" + Path.DirectorySeparatorChar;
+                Assert.True(Pump(() => File.Exists(labels + "RollLength.csv")), "no roll length");
+                Assert.Equal(2, Settings.Default.BoardID);
+                string[] roll = File.ReadAllLines(labels + "RollLength.csv");
+                Assert.Equal(LabelPrint.ROLL_LENGTH_HEADER, roll[0]);
+                Assert.StartsWith("1;2001-01-01 00:00:00;", roll[1]);
+                Assert.EndsWith(";", roll[1]);
+                string report = File.ReadAllText(labels + "Board_000001.pdf", Encoding.GetEncoding("ISO-8859-1"));
+                Assert.Contains("250", report);
+                Assert.Contains("260", report);
+                Assert.DoesNotContain("270", report);
+                // No printer here: both labels were tried and reported as not printed.
+                Assert.True(Pump(() => File.ReadAllText(dir + "Logs/log_form.txt").Contains("of board 1 not printed")));
+                // The next change ends board 2, which ran from the first change.
+                sim.Command("1 board 3");
+                Assert.True(Pump(() => File.Exists(labels + "Board_000002.pdf") && File.ReadAllLines(labels + "RollLength.csv").Length == 3), "board 2 not finished");
+                Assert.Contains("270", File.ReadAllText(labels + "Board_000002.pdf", Encoding.GetEncoding("ISO-8859-1")));
+                Assert.Matches(@"^2;[-0-9]+ [:0-9]+;[-0-9]+ [:0-9]+;0\.\d$", File.ReadAllLines(labels + "RollLength.csv")[2]);
             }
         }
     }

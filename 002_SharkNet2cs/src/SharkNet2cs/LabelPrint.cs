@@ -40,7 +40,7 @@ namespace SharkNet2cs
                     SharkNetIIDataSet.MetalDataTable metal = GetMetal(0, boardID);
                     Directory.CreateDirectory(LabelDirectory);
                     LocalReport report = new LocalReport();
-                    FillLabelReport(report, metal, boardID, coordinator.GetMaxBoardIDLastRollDateTime(), coordinator.GetMaxBoardIDNextRollDateTime());
+                    FillLabelReport(report, metal, boardID, Properties.Settings.Default.BoardIDNextDateTime, coordinator.GetMaxBoardIDNextRollDateTime());
                     File.WriteAllBytes(LabelReportFileName(boardID), report.Render("PDF"));
                     PrintLabels(metal, boardID);
                 }
@@ -51,12 +51,15 @@ namespace SharkNet2cs
             }
         }
 
-        /// <summary>Records the finished board's roll: its start and end (the board changes) and its length in minutes.</summary>
+        /// <summary>
+        /// Records the finished board's roll: it ran from the previous board change (kept in the settings, also for
+        /// the next start) to the latest one any unit reported, and its length in minutes.
+        /// </summary>
         public static void InsertRollLength(int boardID, Coordinator coordinator)
         {
             try
             {
-                DateTime start = coordinator.GetMaxBoardIDLastRollDateTime();
+                DateTime start = Properties.Settings.Default.BoardIDNextDateTime;
                 DateTime end = coordinator.GetMaxBoardIDNextRollDateTime();
                 Properties.Settings.Default.BoardIDLastDateTime = start;
                 Properties.Settings.Default.BoardIDNextDateTime = end;
@@ -76,10 +79,10 @@ namespace SharkNet2cs
             }
         }
 
-        /// <summary>A start before the year 2001 is unknown (no earlier board change): the length stays empty.</summary>
+        /// <summary>A start on or before 2001-01-01 (the setting's default) is unknown, as before the first board change: the length stays empty.</summary>
         public static string RollLengthLine(int boardID, DateTime start, DateTime end)
         {
-            string minutes = start.Year > 2000 && end >= start ? ((end - start).TotalMinutes).ToString("F1", CultureInfo.InvariantCulture) : "";
+            string minutes = start > new DateTime(2001, 1, 1) && end >= start ? ((end - start).TotalMinutes).ToString("F1", CultureInfo.InvariantCulture) : "";
             return boardID + ";" + start.ToString("yyyy-MM-dd HH:mm:ss") + ";" + end.ToString("yyyy-MM-dd HH:mm:ss") + ";" + minutes;
         }
 
