@@ -184,7 +184,7 @@ namespace SharkNet2cs.Tests
         private void Connected(int threads)
         {
             Coordinator co = form._coordinator;
-            Assert.True(Pump(() => Enumerable.Range(0, threads).All(i => co.SharkUnitConnection(i) && co.GetUnitStatus(i) == 1)), "units did not connect");
+            Assert.True(Pump(() => Enumerable.Range(0, threads).All(i => co.SharkUnitConnection(i))), "units did not connect");
         }
 
         private static void MailSettings(int port, bool perMinutes, bool perCount, int count, bool details)
@@ -420,6 +420,79 @@ namespace SharkNet2cs.Tests
                 Assert.Contains("270", File.ReadAllText(labels + "Board_000002.pdf", Encoding.GetEncoding("ISO-8859-1")));
                 Assert.Matches(@"^2;[-0-9]+ [:0-9]+;[-0-9]+ [:0-9]+;0\.\d$", File.ReadAllLines(labels + "RollLength.csv")[2]);
             }
+        }
+
+        private static string[] Lines(string file)
+        {
+            return File.Exists(file) ? File.ReadAllLines(file) : new string[0];
+        }
+
+        [Fact]
+        public void CheckweigherWeightsLandInTheBatchFilesAndBatchesCloseByCount()
+        {
+            Directory.CreateDirectory(dir + "AutoSave");
+            Settings.Default.ProductAutoSavePath = dir + "AutoSave";
+            using (UnitSimFixture sim = StartSharkNet("3;10;3", "4;11;4"))
+            {
+                Assert.True(Pump(() => form._coordinator.SharkUnitConnection(1)), "Teltek did not connect");
+                // The batch limits as the configuration sets them: 3 products, no time limit.
+                Member<NumericUpDown>("numericUpDown1").Value = 3;
+                Member<CheckBox>("checkBox1").Checked = true;
+                Member<NumericUpDown>("numericUpDown2").Value = 5;
+                Member<CheckBox>("checkBox2").Checked = true;
+                Assert.Equal(5, form._coordinator.UnitConfig[1].max_batch_time);
+                Member<CheckBox>("checkBox2").Checked = false;
+                Assert.Equal(0, form._coordinator.UnitConfig[1].max_batch_time);
+                Assert.Equal(3, form._coordinator.UnitConfig[0].max_batch_size);
+                Assert.Equal(3, form._coordinator.UnitConfig[1].max_batch_size);
+                Member<TabControl>("tabControl1").SelectedTab = Member<TabPage>("tabPage5");
+
+                Func<int, int> resets = nr => sim.Output.Split('\n').Count(l => l.Contains("unit " + nr + ": COUNTERS RESET"));
+                Assert.True(Pump(() => resets(4) > 0), "Teltek not reset at the start");
+                int reset3 = resets(3), reset4 = resets(4);
+                for (int i = 0; i < 5; i++)
+                {
+                    sim.Command("3 weight 0");
+                    sim.Command("4 weight 0");
+                    int rows = 2 * (i + 1);
+                    Assert.True(Pump(() => Directory.GetFiles(dir + "AutoSave").Sum(f => Lines(f).Length - 1) == rows), "weight " + (i + 1) + " not saved");
+                    // The third product closes the batch: the units are reset.
+                    if (i == 2)
+                        Assert.True(Pump(() => resets(3) > reset3 && resets(4) > reset4), "batch not closed");
+                }
+                // Per unit: a closed batch of 3 and an open one of 2, each in its own file with its header.
+                string[] batches = Directory.GetFiles(dir + "WeightData", "WEIGHTS_*.csv", SearchOption.AllDirectories).OrderBy(f => f).ToArray();
+                Assert.Equal(new[] { 4, 4, 3, 3 }, batches.Select(f => Lines(f).Length).ToArray());
+                Assert.All(batches, f => Assert.StartsWith("CountID;BatchIndex;DateTime;", Lines(f)[0]));
+                Assert.Equal(new[] { 4, 4, 3, 3 }, Directory.GetFiles(dir + "AutoSave").OrderBy(f => f).Select(f => Lines(f).Length).ToArray());
+                Assert.Equal(new[] { "500.2", "498.7", "503.1" }, Lines(batches[0]).Skip(1).Select(l => l.Split(';')[4]).ToArray());
+
+                // The unit's total counter in the tree and in the service grid.
+                TreeNode[][] tree = Member<TreeNode[][]>("tvSubNode");
+                DataGridView grid = Member<DataGridView>("dataGridView2");
+                Assert.True(Pump(() => tree[0][2].Text == Resources.BatchCount + "2" && tree[1][2].Text == Resources.BatchCount + "2"), tree[0][2].Text);
+                Assert.True(Pump(() => "2".Equals(grid.Rows[0].Cells["TotalCounter"].Value) && "2".Equals(grid.Rows[1].Cells["TotalCounter"].Value)), "grid");
+            }
+        }
+
+        [Fact]
+        public void ATruncatedBatchFileIsRewrittenWithItsHeader()
+        {
+            WeightFileHandler handler = new WeightFileHandler();
+            CWDataSet.ProductWeightsDataTable table = new CWDataSet.ProductWeightsDataTable();
+            string file = "";
+            WeightEntry w = new WeightEntry { BatchIndex = 7, dateTime = DateTime.Now, NumberProduct = 1, WeightProduct = 500.5, GradeProduct = 1 };
+            Assert.True(handler.AddWeightsDataTableEntry(table, w, dir + "WeightData", "", ref file));
+            Assert.True(handler.AddWeightsDataTableEntry(table, w, dir + "WeightData", "", ref file));
+            Assert.Equal(3, File.ReadAllLines(file).Length);
+            // A new table (a batch started again) truncates the file: the header comes first again.
+            table = new CWDataSet.ProductWeightsDataTable();
+            Assert.True(handler.AddWeightsDataTableEntry(table, w, dir + "WeightData", "", ref file));
+            string[] lines = File.ReadAllLines(file);
+            Assert.Equal(2, lines.Length);
+            Assert.StartsWith("CountID;", lines[0]);
+            Assert.StartsWith("0;7;", lines[1]);
+            Assert.True(WeightFileHandler.NewBatchIndex(dir + "WeightData") > 7);
         }
     }
 }

@@ -879,24 +879,31 @@ namespace SharkNet2cs
         {
             return 0;
         }
+        /// <summary>
+        /// There is no batch database here: a unit's latest batch is the one it writes, and before its first one a
+        /// new index is taken; the batch number is the index.
+        /// </summary>
         int GetMaxBatchIndex(int sharkNetNr)
         {
-            return 0;
+            return m_BatchIndexNew >= 0 ? m_BatchIndexNew : WeightFileHandler.NewBatchIndex(_uc.weightFilePath);
         }
         int GetBatchNumberByIndex(int iBatchIndex)
         {
-            return -1;
+            return iBatchIndex;
         }
+        /// <summary>Each batch gets the next free index, so its weights go to a file of its own.</summary>
         bool CreateNewBatch(int iBatchNumber = -1)
         {
-            m_BatchIndexNew = -1;
+            m_BatchIndexNew = WeightFileHandler.NewBatchIndex(_uc.weightFilePath);
+            m_BatchNumberNew = GetBatchNumberByIndex(m_BatchIndexNew);
             m_batchStartTime = DateTime.Now;
             m_weightTable.Clear();
             return true;
         }
+        /// <summary>-1: no batch database here, so the batch file is never taken as rebuildable from it.</summary>
         public static int GetDBWeightDataCount(int BatchIndex)
         {
-            return 0;
+            return -1;
         }
         public static int GetCurrentDatabaseCacheSize()
         {

@@ -58,6 +58,31 @@ namespace SharkNet2cs
             return _weightFilePath + batchsubdir + "\\WEIGHTS_" + _batchID.ToString("D6") + ".csv";
         }
 
+        static readonly object batchIndexLock = new object();
+        static int lastBatchIndex;
+
+        /// <summary>
+        /// The next batch index of all units: above every batch file under _weightFilePath and every index given
+        /// out before, so two units never share a batch file.
+        /// </summary>
+        public static int NewBatchIndex(string _weightFilePath)
+        {
+            lock (batchIndexLock)
+            {
+                if (Directory.Exists(_weightFilePath))
+                {
+                    foreach (string file in Directory.GetFiles(_weightFilePath, "WEIGHTS_*.csv", SearchOption.AllDirectories))
+                    {
+                        int index;
+                        string name = Path.GetFileNameWithoutExtension(file);
+                        if (name.Length >= 14 && int.TryParse(name.Substring(8, 6), out index) && index > lastBatchIndex)
+                            lastBatchIndex = index;
+                    }
+                }
+                return ++lastBatchIndex;
+            }
+        }
+
         /// <summary>
         /// File.Open with only a mode asks for read/write access and no sharing, so this returns
         /// false both when the file is missing and when another process holds it open.
