@@ -414,6 +414,13 @@ namespace SharkNet2cs.Tests
                 Assert.DoesNotContain("270", report);
                 // No printer here: both labels were tried and reported as not printed.
                 Assert.True(Pump(() => File.ReadAllText(dir + "Logs/log_form.txt").Contains("of board 1 not printed")));
+                // "Reprint metal labels" of board 1 prints those of the selected unit 1 only.
+                Member<NumericUpDown>("numericUpDownBoardIDMetal").Value = 1;
+                typeof(Form1).GetMethod("buttonReprintMetalLabels_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+                string[] tries = File.ReadAllLines(dir + "Logs/log_form.txt").Where(l => l.Contains("of board 1 not printed")).ToArray();
+                Assert.Equal(3, tries.Length);
+                Assert.Contains("metal label 1 of board 1", tries[2]);
+
                 // The next change ends board 2, which ran from the first change.
                 sim.Command("1 board 3");
                 Assert.True(Pump(() => File.Exists(labels + "Board_000002.pdf") && File.ReadAllLines(labels + "RollLength.csv").Length == 3), "board 2 not finished");

@@ -25,7 +25,7 @@ namespace SharkNet2cs.Tests
         public UnitSimFixture() : this(TcpBase, "COM1=shark2:1 COM2=shark2:2 COM3=shark2:3 COM4=shark1:4", "COM4") { }
 
         /// <summary>The stand-in with other units on another TCP base; lastPort is the port it opens last.</summary>
-        public UnitSimFixture(int tcpBase, string units, string lastPort)
+        internal UnitSimFixture(int tcpBase, string units, string lastPort)
         {
             string DataDir = Environment.GetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY");
             if (string.IsNullOrEmpty(DataDir))
