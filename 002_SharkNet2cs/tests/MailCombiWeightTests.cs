@@ -8,7 +8,6 @@ using System.Net.Sockets;
 using System.Reflection;
 using System.Text;
 using System.Threading;
-using System.Timers;
 using System.Windows.Forms;
 using Mono.Data.Sqlite;
 using SharkNet2cs;
@@ -479,6 +478,24 @@ namespace SharkNet2cs.Tests
                 DataGridView grid = Member<DataGridView>("dataGridView2");
                 Assert.True(Pump(() => tree[0][2].Text == Resources.BatchCount + "2" && tree[1][2].Text == Resources.BatchCount + "2"), tree[0][2].Text);
                 Assert.True(Pump(() => "2".Equals(grid.Rows[0].Cells["TotalCounter"].Value) && "2".Equals(grid.Rows[1].Cells["TotalCounter"].Value)), "grid");
+
+                // By time instead: once a batch has run longer than the limit (1 minute, its start set back here), it closes.
+                Member<CheckBox>("checkBox1").Checked = false;
+                Member<NumericUpDown>("numericUpDown2").Value = 1;
+                Member<CheckBox>("checkBox2").Checked = true;
+                Assert.Equal(0, form._coordinator.UnitConfig[0].max_batch_size);
+                reset3 = resets(3);
+                reset4 = resets(4);
+                object[] units = (object[])typeof(Coordinator).GetField("_sharkUnits", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form._coordinator);
+                foreach (object unit in units.Take(2))
+                {
+                    object cw = unit.GetType().GetField("_cw_dev", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(unit);
+                    cw.GetType().GetField("m_batchStartTime", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(cw, DateTime.Now.AddMinutes(-2));
+                }
+                // The Teltek is checked on every message, the FINE when its next product is counted.
+                sim.Command("3 weight 0");
+                Assert.True(Pump(() => resets(3) > reset3 && resets(4) > reset4), "batch not closed by time: " + resets(3) + "/" + reset3 + " " + resets(4) + "/" + reset4);
+                Member<CheckBox>("checkBox2").Checked = false;
             }
         }
 
