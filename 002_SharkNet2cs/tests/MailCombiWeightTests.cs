@@ -125,6 +125,7 @@ namespace SharkNet2cs.Tests
                 form.Dispose();
             }
             SqliteConnection.ClearAllPools();
+            try { Directory.Delete(dir, true); } catch (IOException) { }
         }
 
         private void Sql(string text, params object[] args)
