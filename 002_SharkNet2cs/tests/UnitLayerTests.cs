@@ -28,7 +28,7 @@ namespace SharkNet2cs.Tests
         }
 
         /// <summary>Starts UnitSim on tcpBase with the given units; it is ready when its output shows readyText.</summary>
-        protected UnitSimFixture(int tcpBase, string units, string readyText)
+        protected internal UnitSimFixture(int tcpBase, string units, string readyText)
         {
             string DataDir = Environment.GetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY");
             if (string.IsNullOrEmpty(DataDir))
