@@ -18,7 +18,7 @@ namespace SharkNet2cs.Tests
     /// <summary>Starts the unit stand-in (UnitSim.exe, copied next to the tests) once for the tests that talk to units.</summary>
     public class UnitSimFixture : IDisposable
     {
-        public const int TcpBase = 49300;
+        public static readonly int TcpBase = int.TryParse(Environment.GetEnvironmentVariable("UNITSIM_TCP_BASE"), out int b) ? b : 49300;
         private readonly Process _sim;
         private readonly StringBuilder _out = new StringBuilder();
 

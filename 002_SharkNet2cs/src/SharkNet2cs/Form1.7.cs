@@ -463,6 +463,7 @@ namespace SharkNet2cs
                                 myUpdateForm = new UpdateForm();
                                 myUpdateForm.Text = unitId > 0 ? string.Format(Resources.FirmwareUpdateSingle, unitId) : Resources.FirmwareUpdateAll;
                                 myUpdateForm.sharkNetNr = unitId;
+                                updateDelayTicks = 120;     // the flash bar runs even when the transfer ends within a tick
                                 myUpdateForm.Show();
                             }
                             else
