@@ -110,9 +110,18 @@ namespace SharkNet2cs.Tests
             List<string> seen = new List<string>();
             Queue<Tuple<string, Action<Form>>> queue = new Queue<Tuple<string, Action<Form>>>(steps);
             System.Windows.Forms.Timer t = new System.Windows.Forms.Timer { Interval = 100 };
+            DateTime giveUp = DateTime.Now.AddSeconds(60);
             t.Tick += (s, e) =>
             {
                 if (queue.Count == 0) { t.Stop(); return; }
+                if (DateTime.Now > giveUp)
+                {
+                    // A dialog nobody expected: close what is open so the test fails instead of hanging.
+                    t.Stop();
+                    foreach (Form f in Application.OpenForms.Cast<Form>().Where(x => !(x is Form1)).ToList())
+                        f.BeginInvoke((Action)f.Close);
+                    return;
+                }
                 foreach (Form f in Application.OpenForms.Cast<Form>().Reverse().ToList())
                 {
                     if (f is Form1 || !f.Visible || f.DialogResult != DialogResult.None) continue;
@@ -170,10 +179,15 @@ namespace SharkNet2cs.Tests
             Assert.True(Pump(() => Events("unit 1: RESTART") == one + 1));
             Assert.Equal(two, Events("unit 2: RESTART"));
 
+            // All units: none selected in the tree, or the unit's box cleared in the dialog.
             SelectUnit(0);
             Answer(PasswordStep(Password));
             Click("resetSHARK2ToolStripMenuItem_Click");
             Assert.True(Pump(() => Events("unit 1: RESTART") == one + 2 && Events("unit 2: RESTART") == two + 1));
+            SelectUnit(2);
+            Answer(Step("OK", f => { All(f).OfType<TextBox>().First().Text = Password; All(f).OfType<CheckBox>().Single().Checked = false; }));
+            Click("resetSHARK2ToolStripMenuItem_Click");
+            Assert.True(Pump(() => Events("unit 1: RESTART") == one + 3 && Events("unit 2: RESTART") == two + 2));
         }
 
         [Fact]
