@@ -22,6 +22,7 @@ namespace SharkNet2cs.Tests
         private const string Password = "s3cret";
         private readonly UnitSimFixture _sim;
         private readonly string _dir;
+        private readonly Dictionary<string, object> _settings = new Dictionary<string, object>();
         private Form1 _form;
 
         public ServiceJobsTests(UnitSimFixture sim)
@@ -31,6 +32,8 @@ namespace SharkNet2cs.Tests
             Directory.CreateDirectory(_dir);
             Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", _dir);
             Settings s = Settings.Default;
+            foreach (System.Configuration.SettingsProperty p in s.Properties)
+                _settings[p.Name] = s[p.Name];                              // put back after the test
             s.LockHash = PassHash.GetHash(Password);
             s.ProgramLocked = false;
             s.CombiSystem = false;
@@ -48,7 +51,8 @@ namespace SharkNet2cs.Tests
                 _form.Close();
                 _form.Dispose();
             }
-            Settings.Default.ProgramLocked = false;
+            foreach (KeyValuePair<string, object> p in _settings)
+                Settings.Default[p.Key] = p.Value;
             Settings.Default.Save();
         }
 
