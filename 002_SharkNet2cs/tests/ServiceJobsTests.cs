@@ -363,7 +363,9 @@ namespace SharkNet2cs.Tests
         public void LockDisablesTheServiceFunctionsAndOnlyThePasswordUnlocks()
         {
             StartForm();
-            string[] locked = { "configurationToolStripMenuItem", "optionsNewUnitToolStripMenuItem", "updateShark2ToolStripMenuItem", "resetSHARK2ToolStripMenuItem" };
+            string[] locked = { "configurationToolStripMenuItem", "configurationToolStripMenuItem1", "optionsNewUnitToolStripMenuItem", "updateShark2ToolStripMenuItem",
+                "resetSHARK2ToolStripMenuItem", "presetProductNamesToolStripMenuItem", "databaseToolStripMenuItem", "backupToolStripMenuItem",
+                "restoreToolStripMenuItem", "newToolStripMenuItem" };
             string[] buttons = { "toolStripButton1", "toolStripButton2", "toolStripButton3", "toolStripButton4", "toolStripButton6", "toolStripButton7", "toolStripButton8" };
             Func<bool> allEnabled = () => locked.All(n => Field<ToolStripItem>(n).Enabled) && buttons.All(n => Field<ToolStripItem>(n).Enabled)
                 && Field<Button>("buttonParaTransfer").Enabled && Field<Button>("button13").Enabled;
