@@ -163,18 +163,6 @@ namespace SharkNet2cs.Tests
             return unitSim;
         }
 
-        /// <summary>Runs the window's timers until the condition holds.</summary>
-        private static bool Pump(Func<bool> condition, int ms = 15000)
-        {
-            DateTime end = DateTime.Now.AddMilliseconds(ms);
-            while (DateTime.Now < end)
-            {
-                Application.DoEvents();
-                if (condition()) return true;
-                Thread.Sleep(20);
-            }
-            return condition();
-        }
 
         private T Member<T>(string name)
         {
@@ -184,7 +172,7 @@ namespace SharkNet2cs.Tests
         private void Connected(int threads)
         {
             Coordinator co = form._coordinator;
-            Assert.True(Pump(() => Enumerable.Range(0, threads).All(i => co.SharkUnitConnection(i))), "units did not connect");
+            Assert.True(UnitLayerTests.Pump(() => Enumerable.Range(0, threads).All(i => co.SharkUnitConnection(i))), "units did not connect");
         }
 
         private static void MailSettings(int port, bool perMinutes, bool perCount, int count, bool details)
@@ -329,7 +317,7 @@ namespace SharkNet2cs.Tests
                 Connected(1);
                 AddMetalRow(1, 250, 1);
                 sim.Command("1 metal");
-                Assert.True(Pump(() => sink.Messages.Count == 1), "no alert mail");
+                Assert.True(UnitLayerTests.Pump(() => sink.Messages.Count == 1), "no alert mail");
                 string mail = sink.Messages[0];
                 Assert.Contains("To: quality@localhost", mail);
                 Assert.Contains("Priority: urgent", mail, StringComparison.OrdinalIgnoreCase);
@@ -340,7 +328,7 @@ namespace SharkNet2cs.Tests
                 // Switched off, the service stops its timer; the dialog's OK with the box checked starts it again.
                 Settings.Default.MailParamMailServiceActiv = false;
                 System.Timers.Timer timer = (System.Timers.Timer)typeof(BasisEmailPushServiceControl).GetField("_Timer", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form.emailPushServiceControl);
-                Assert.True(Pump(() => !timer.Enabled, 3000));
+                Assert.True(UnitLayerTests.Pump(() => !timer.Enabled, 3000));
                 using (ProgramConfigForm config = new ProgramConfigForm(false) { myParentForm = form })
                 {
                     config.Show();
@@ -352,7 +340,7 @@ namespace SharkNet2cs.Tests
                 Assert.True(timer.Enabled);
                 AddMetalRow(1, 300, 1);
                 sim.Command("1 metal");
-                Assert.True(Pump(() => sink.Messages.Count == 2), "no mail after the configuration");
+                Assert.True(UnitLayerTests.Pump(() => sink.Messages.Count == 2), "no mail after the configuration");
                 sim.Dispose();
             }
         }
@@ -394,7 +382,7 @@ namespace SharkNet2cs.Tests
                 sim.Command("1 param 5 77");
                 sim.Command("1 name SALAMI");
                 foreach (string seen in new[] { "unit 2: TEACH START", "unit 2: FREEZE 2", "unit 2: USER LEVEL 3", "unit 2: PARAM 0005 = 77", "unit 2: PRODUCT NAME SALAMI" })
-                    Assert.True(Pump(() => sim.Output.Contains(seen)), seen + " missing");
+                    Assert.True(UnitLayerTests.Pump(() => sim.Output.Contains(seen)), seen + " missing");
 
                 // Board 1 ends: its label report file holds its metal events, and its roll is recorded.
                 AddMetalRow(1, 250, 1);
@@ -402,7 +390,7 @@ namespace SharkNet2cs.Tests
                 AddMetalRow(2, 270, 2);
                 sim.Command("2 board 2");
                 string labels = dir + "Labels" + Path.DirectorySeparatorChar;
-                Assert.True(Pump(() => File.Exists(labels + "RollLength.csv")), "no roll length");
+                Assert.True(UnitLayerTests.Pump(() => File.Exists(labels + "RollLength.csv")), "no roll length");
                 Assert.Equal(2, Settings.Default.BoardID);
                 string[] roll = File.ReadAllLines(labels + "RollLength.csv");
                 Assert.Equal(LabelPrint.ROLL_LENGTH_HEADER, roll[0]);
@@ -413,7 +401,7 @@ namespace SharkNet2cs.Tests
                 Assert.Contains("260", report);
                 Assert.DoesNotContain("270", report);
                 // No printer here: both labels were tried and reported as not printed.
-                Assert.True(Pump(() => File.ReadAllText(dir + "Logs/log_form.txt").Contains("of board 1 not printed")));
+                Assert.True(UnitLayerTests.Pump(() => File.ReadAllText(dir + "Logs/log_form.txt").Contains("of board 1 not printed")));
                 // "Reprint metal labels" of board 1 prints those of the selected unit 1 only.
                 Member<NumericUpDown>("numericUpDownBoardIDMetal").Value = 1;
                 typeof(Form1).GetMethod("buttonReprintMetalLabels_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
@@ -423,7 +411,7 @@ namespace SharkNet2cs.Tests
 
                 // The next change ends board 2, which ran from the first change.
                 sim.Command("1 board 3");
-                Assert.True(Pump(() => File.Exists(labels + "Board_000002.pdf") && File.ReadAllLines(labels + "RollLength.csv").Length == 3), "board 2 not finished");
+                Assert.True(UnitLayerTests.Pump(() => File.Exists(labels + "Board_000002.pdf") && File.ReadAllLines(labels + "RollLength.csv").Length == 3), "board 2 not finished");
                 Assert.Contains("270", File.ReadAllText(labels + "Board_000002.pdf", Encoding.GetEncoding("ISO-8859-1")));
                 Assert.Matches(@"^2;[-0-9]+ [:0-9]+;[-0-9]+ [:0-9]+;0\.\d$", File.ReadAllLines(labels + "RollLength.csv")[2]);
             }
@@ -441,7 +429,7 @@ namespace SharkNet2cs.Tests
             Settings.Default.ProductAutoSavePath = dir + "AutoSave";
             using (UnitSimFixture sim = StartSharkNet("3;10;3", "4;11;4"))
             {
-                Assert.True(Pump(() => form._coordinator.SharkUnitConnection(1)), "Teltek did not connect");
+                Assert.True(UnitLayerTests.Pump(() => form._coordinator.SharkUnitConnection(1)), "Teltek did not connect");
                 // The batch limits as the configuration sets them: 3 products, no time limit.
                 Member<NumericUpDown>("numericUpDown1").Value = 3;
                 Member<CheckBox>("checkBox1").Checked = true;
@@ -455,17 +443,17 @@ namespace SharkNet2cs.Tests
                 Member<TabControl>("tabControl1").SelectedTab = Member<TabPage>("tabPage5");
 
                 Func<int, int> resets = nr => sim.Output.Split('\n').Count(l => l.Contains("unit " + nr + ": COUNTERS RESET"));
-                Assert.True(Pump(() => resets(4) > 0), "Teltek not reset at the start");
+                Assert.True(UnitLayerTests.Pump(() => resets(4) > 0), "Teltek not reset at the start");
                 int reset3 = resets(3), reset4 = resets(4);
                 for (int i = 0; i < 5; i++)
                 {
                     sim.Command("3 weight 0");
                     sim.Command("4 weight 0");
                     int rows = 2 * (i + 1);
-                    Assert.True(Pump(() => Directory.GetFiles(dir + "AutoSave").Sum(f => Lines(f).Length - 1) == rows), "weight " + (i + 1) + " not saved");
+                    Assert.True(UnitLayerTests.Pump(() => Directory.GetFiles(dir + "AutoSave").Sum(f => Lines(f).Length - 1) == rows), "weight " + (i + 1) + " not saved");
                     // The third product closes the batch: the units are reset.
                     if (i == 2)
-                        Assert.True(Pump(() => resets(3) > reset3 && resets(4) > reset4), "batch not closed");
+                        Assert.True(UnitLayerTests.Pump(() => resets(3) > reset3 && resets(4) > reset4), "batch not closed");
                 }
                 // Per unit: a closed batch of 3 and an open one of 2, each in its own file with its header.
                 string[] batches = Directory.GetFiles(dir + "WeightData", "WEIGHTS_*.csv", SearchOption.AllDirectories).OrderBy(f => f).ToArray();
@@ -477,8 +465,8 @@ namespace SharkNet2cs.Tests
                 // The unit's total counter in the tree and in the service grid.
                 TreeNode[][] tree = Member<TreeNode[][]>("tvSubNode");
                 DataGridView grid = Member<DataGridView>("dataGridView2");
-                Assert.True(Pump(() => tree[0][2].Text == Resources.BatchCount + "2" && tree[1][2].Text == Resources.BatchCount + "2"), tree[0][2].Text);
-                Assert.True(Pump(() => "2".Equals(grid.Rows[0].Cells["TotalCounter"].Value) && "2".Equals(grid.Rows[1].Cells["TotalCounter"].Value)), "grid");
+                Assert.True(UnitLayerTests.Pump(() => tree[0][2].Text == Resources.BatchCount + "2" && tree[1][2].Text == Resources.BatchCount + "2"), tree[0][2].Text);
+                Assert.True(UnitLayerTests.Pump(() => "2".Equals(grid.Rows[0].Cells["TotalCounter"].Value) && "2".Equals(grid.Rows[1].Cells["TotalCounter"].Value)), "grid");
 
                 // By time instead: once a batch has run longer than the limit (1 minute, its start set back here), it closes.
                 Member<CheckBox>("checkBox1").Checked = false;
@@ -495,7 +483,7 @@ namespace SharkNet2cs.Tests
                 }
                 // The Teltek is checked on every message, the FINE when its next product is counted.
                 sim.Command("3 weight 0");
-                Assert.True(Pump(() => resets(3) > reset3 && resets(4) > reset4), "batch not closed by time: " + resets(3) + "/" + reset3 + " " + resets(4) + "/" + reset4);
+                Assert.True(UnitLayerTests.Pump(() => resets(3) > reset3 && resets(4) > reset4), "batch not closed by time: " + resets(3) + "/" + reset3 + " " + resets(4) + "/" + reset4);
                 Member<CheckBox>("checkBox2").Checked = false;
             }
         }

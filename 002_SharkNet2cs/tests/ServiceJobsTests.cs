@@ -66,20 +66,9 @@ namespace SharkNet2cs.Tests
             _form = new Form1();
             _form.cmd_args = new string[0];
             _form.Show();
-            Assert.True(Pump(() => _form._coordinator.SharkUnitConnection(0) && _form._coordinator.SharkUnitConnection(1)), "units did not connect");
+            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.SharkUnitConnection(0) && _form._coordinator.SharkUnitConnection(1)), "units did not connect");
         }
 
-        private static bool Pump(Func<bool> condition, int ms = 20000)
-        {
-            DateTime end = DateTime.Now.AddMilliseconds(ms);
-            while (DateTime.Now < end)
-            {
-                Application.DoEvents();
-                if (condition()) return true;
-                Thread.Sleep(20);
-            }
-            return condition();
-        }
 
         private T Field<T>(string name)
         {
@@ -180,18 +169,18 @@ namespace SharkNet2cs.Tests
             SelectUnit(1);
             Answer(PasswordStep(Password));
             Click("resetSHARK2ToolStripMenuItem_Click");
-            Assert.True(Pump(() => Events("unit 1: RESTART") == one + 1));
+            Assert.True(UnitLayerTests.Pump(() => Events("unit 1: RESTART") == one + 1));
             Assert.Equal(two, Events("unit 2: RESTART"));
 
             // All units: none selected in the tree, or the unit's box cleared in the dialog.
             SelectUnit(0);
             Answer(PasswordStep(Password));
             Click("resetSHARK2ToolStripMenuItem_Click");
-            Assert.True(Pump(() => Events("unit 1: RESTART") == one + 2 && Events("unit 2: RESTART") == two + 1));
+            Assert.True(UnitLayerTests.Pump(() => Events("unit 1: RESTART") == one + 2 && Events("unit 2: RESTART") == two + 1));
             SelectUnit(2);
             Answer(Step("OK", f => { All(f).OfType<TextBox>().First().Text = Password; All(f).OfType<CheckBox>().Single().Checked = false; }));
             Click("resetSHARK2ToolStripMenuItem_Click");
-            Assert.True(Pump(() => Events("unit 1: RESTART") == one + 3 && Events("unit 2: RESTART") == two + 2));
+            Assert.True(UnitLayerTests.Pump(() => Events("unit 1: RESTART") == one + 3 && Events("unit 2: RESTART") == two + 2));
         }
 
         [Fact]
@@ -204,7 +193,7 @@ namespace SharkNet2cs.Tests
             Click("resetSHARK2ToolStripMenuItem_Click");
             Assert.Equal(2, seen.Count);
             Assert.Equal(Resources.ApplicationCaption + ": OK", seen[1]);     // the "invalid password" box
-            Pump(() => false, 1500);
+            UnitLayerTests.Pump(() => false, 1500);
             Assert.Equal(before, Events(": RESTART"));
         }
 
@@ -271,7 +260,7 @@ namespace SharkNet2cs.Tests
             UpdateForm progress = Field<UpdateForm>("myUpdateForm");
             Assert.True(progress.Visible);
             Assert.Equal(1, progress.sharkNetNr);
-            Assert.True(Pump(() => Events("unit 1: FIRMWARE OK 4000 BYTES") == before + 1));
+            Assert.True(UnitLayerTests.Pump(() => Events("unit 1: FIRMWARE OK 4000 BYTES") == before + 1));
             ProgressBar[] bars = All(progress).OfType<ProgressBar>().ToArray();
             // The flash bar runs over 120 ticks of the 1 s timer after the transfer; the ticks are given here.
             for (int i = 0; i < 130 && progress.Visible; i++)
@@ -317,7 +306,7 @@ namespace SharkNet2cs.Tests
             Assert.Equal(4, seen.Count);
             Assert.StartsWith("before the new line|", shown);
             Assert.EndsWith("|" + uid.ToString("X16"), shown);
-            Assert.True(Pump(() => Events("unit 2: CONFIG WRITTEN") == written + 1));
+            Assert.True(UnitLayerTests.Pump(() => Events("unit 2: CONFIG WRITTEN") == written + 1));
         }
 
         /// <summary>Writes a backup file as the restore reads it: the words, their CRC, the date and the comment.</summary>

@@ -57,21 +57,9 @@ namespace SharkNet2cs.Tests
             _form = new Form1();
             _form.cmd_args = new string[0];
             _form.Show();
-            Assert.True(Pump(() => _form._coordinator.SharkUnitConnection(0) && _form._coordinator.SharkUnitConnection(1)), "units did not connect");
+            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.SharkUnitConnection(0) && _form._coordinator.SharkUnitConnection(1)), "units did not connect");
         }
 
-        /// <summary>Runs the form's message loop until the condition holds.</summary>
-        private static bool Pump(Func<bool> condition, int ms = 15000)
-        {
-            DateTime end = DateTime.Now.AddMilliseconds(ms);
-            while (DateTime.Now < end)
-            {
-                Application.DoEvents();
-                if (condition()) return true;
-                Thread.Sleep(20);
-            }
-            return condition();
-        }
 
         private T Field<T>(string name)
         {
@@ -142,11 +130,11 @@ namespace SharkNet2cs.Tests
             StartForm();
             _sim.Command("1 sheet");
             _sim.Command("2 oldsheet");
-            Assert.True(Pump(() => _form._coordinator.GetParameterSheetData(0).Count > 0 && _form._coordinator.GetOldParameterSheetData(1).Count > 0));
+            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.GetParameterSheetData(0).Count > 0 && _form._coordinator.GetOldParameterSheetData(1).Count > 0));
             ReportViewer viewer = Field<ReportViewer>("paraReportViewer");
 
             ShowUnit(1);
-            Assert.True(Pump(() => viewer.LocalReport.DataSources.Count == 1 && viewer.LocalReport.DataSources[0].Name == "ParamSheetDataSet1"));
+            Assert.True(UnitLayerTests.Pump(() => viewer.LocalReport.DataSources.Count == 1 && viewer.LocalReport.DataSources[0].Name == "ParamSheetDataSet1"));
             Assert.Equal("SharkNet2cs.ParSheetReport-en.rdlc", viewer.LocalReport.ReportEmbeddedResource);
             Assert.Contains(Shown(viewer).Rows.Cast<DataRow>(), r => (string)r["ParaName"] == "LANGUAGE" && (string)r["ParaValue"] == "ENGLISH");
             Assert.Contains("\nUnitName: Line A\r", Rendered(viewer));
@@ -155,10 +143,10 @@ namespace SharkNet2cs.Tests
 
             _sim.Command("1 name CHEESE");
             _sim.Command("1 sheet");
-            Assert.True(Pump(() => Shown(viewer).Rows.Cast<DataRow>().Any(r => (string)r["ParaValue"] == "CHEESE")), "a new sheet did not refresh the view");
+            Assert.True(UnitLayerTests.Pump(() => Shown(viewer).Rows.Cast<DataRow>().Any(r => (string)r["ParaValue"] == "CHEESE")), "a new sheet did not refresh the view");
 
             ShowUnit(2);
-            Assert.True(Pump(() => viewer.LocalReport.DataSources[0].Name == "SharkNetIIDataSet_Parameter"));
+            Assert.True(UnitLayerTests.Pump(() => viewer.LocalReport.DataSources[0].Name == "SharkNetIIDataSet_Parameter"));
             Assert.Equal("SharkNet2cs.ParameterReport-en.rdlc", viewer.LocalReport.ReportEmbeddedResource);
             Assert.Contains(Shown(viewer).Rows.Cast<DataRow>(), r => (string)r["NameString"] == "MAGNETISATION" && (int)r["ParaValue"] == 300);
             Assert.Contains("\nUnitName: Line B\r", Rendered(viewer));
@@ -169,10 +157,10 @@ namespace SharkNet2cs.Tests
         {
             StartForm();
             _sim.Command("2 oldsheet");
-            Assert.True(Pump(() => _form._coordinator.GetOldParameterSheetData(1).Count > 0));
+            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.GetOldParameterSheetData(1).Count > 0));
             ShowUnit(2);
             ReportViewer viewer = Field<ReportViewer>("paraReportViewer");
-            Assert.True(Pump(() => Shown(viewer).Rows.Count == 66));
+            Assert.True(UnitLayerTests.Pump(() => Shown(viewer).Rows.Count == 66));
 
             string file = _dir + "unit2.xml";
             AnswerNextDialog("Save", d => TypeFileName(d, file));
@@ -184,9 +172,9 @@ namespace SharkNet2cs.Tests
 
             // Unit 1 shows its own (new) sheet; loading the file shows unit 2's saved rows instead.
             _sim.Command("1 sheet");
-            Assert.True(Pump(() => _form._coordinator.GetParameterSheetData(0).Count > 0));
+            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.GetParameterSheetData(0).Count > 0));
             ShowUnit(1);
-            Assert.True(Pump(() => viewer.LocalReport.DataSources[0].Name == "ParamSheetDataSet1"));
+            Assert.True(UnitLayerTests.Pump(() => viewer.LocalReport.DataSources[0].Name == "ParamSheetDataSet1"));
             AnswerNextDialog("Open", d => TypeFileName(d, file));
             Field<Button>("buttonParaLoad").PerformClick();
             Assert.Equal("SharkNetIIDataSet_Parameter", viewer.LocalReport.DataSources[0].Name);
@@ -200,13 +188,13 @@ namespace SharkNet2cs.Tests
         {
             StartForm();
             _sim.Command("2 oldsheet");
-            Assert.True(Pump(() => _form._coordinator.GetOldParameterSheetData(1).Count > 0));
+            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.GetOldParameterSheetData(1).Count > 0));
             ShowUnit(2);
-            Assert.True(Pump(() => !_form._coordinator.GetOldParameterSheetData(1).NewData));   // timer1 has taken it
+            Assert.True(UnitLayerTests.Pump(() => !_form._coordinator.GetOldParameterSheetData(1).NewData));   // timer1 has taken it
             int saved = Regex.Matches(_sim.Output, "unit 1: SHEET SAVED").Count;
             _sim.Command("1 sheet");
             string folder = _dir + "parameter sheets";
-            Assert.True(Pump(() => Directory.Exists(folder) && Directory.GetFiles(folder).Length == 2 && Regex.Matches(_sim.Output, "unit 1: SHEET SAVED").Count > saved));
+            Assert.True(UnitLayerTests.Pump(() => Directory.Exists(folder) && Directory.GetFiles(folder).Length == 2 && Regex.Matches(_sim.Output, "unit 1: SHEET SAVED").Count > saved));
             // The view still shows the selected unit 2's sheet.
             ReportViewer viewer = Field<ReportViewer>("paraReportViewer");
             Assert.Equal("SharkNet2cs.ParameterReport-en.rdlc", viewer.LocalReport.ReportEmbeddedResource);
@@ -250,10 +238,10 @@ namespace SharkNet2cs.Tests
         {
             StartForm();
             _sim.Command("2 oldsheet");
-            Assert.True(Pump(() => _form._coordinator.GetOldParameterSheetData(1).Count > 0));
+            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.GetOldParameterSheetData(1).Count > 0));
             ShowUnit(2);
             ZedGraph.GraphPane pane = Field<ZedGraph.ZedGraphControl>("zedGraphControlTA").GraphPane;
-            Assert.True(Pump(() => pane.CurveList.Count == 1));
+            Assert.True(UnitLayerTests.Pump(() => pane.CurveList.Count == 1));
             Assert.Equal("Teach Area", pane.Title.Text);
             ZedGraph.IPointList points = pane.CurveList[0].Points;
             Assert.Equal(128 + 1, points.Count);     // the 128 slots and the point that closes the loop
@@ -268,7 +256,7 @@ namespace SharkNet2cs.Tests
         {
             StartForm();
             string folder = _dir + "DiagnosticsData";
-            Assert.True(Pump(() => Directory.Exists(folder) && Directory.GetFiles(folder, "Unit001_*.csv").Length == 1));
+            Assert.True(UnitLayerTests.Pump(() => Directory.Exists(folder) && Directory.GetFiles(folder, "Unit001_*.csv").Length == 1));
             Assert.Empty(Directory.GetFiles(folder, "Unit002_*.csv"));
             string[] lines = File.ReadAllLines(Directory.GetFiles(folder, "Unit001_*.csv")[0]);
             Assert.Equal(Shark2Interface.Shark2.ANALYSIS_CSV_HEADER, lines[0]);
@@ -283,7 +271,7 @@ namespace SharkNet2cs.Tests
             AnswerNextDialog("OK", d => Controls(d).OfType<CheckBox>().Single(c => c.Name == "AnalysisDataSendAllUnits").Checked = true);
             Call("configurationToolStripMenuItem_Click", null, EventArgs.Empty);
             Assert.Contains("2;2;91625968898;Line B;second;2;230400;1;SHARKNET2;1;", File.ReadAllLines(_dir + "devices.csv"));
-            Assert.True(Pump(() => Directory.GetFiles(folder, "Unit002_*.csv").Length == 1));
+            Assert.True(UnitLayerTests.Pump(() => Directory.GetFiles(folder, "Unit002_*.csv").Length == 1));
         }
     }
 }

@@ -86,6 +86,19 @@ namespace SharkNet2cs.Tests
             return condition();
         }
 
+        /// <summary>Runs the window's message loop (its timers and events) until the condition holds.</summary>
+        public static bool Pump(Func<bool> condition, int ms = 20000)
+        {
+            DateTime end = DateTime.Now.AddMilliseconds(ms);
+            while (DateTime.Now < end)
+            {
+                System.Windows.Forms.Application.DoEvents();
+                if (condition()) return true;
+                Thread.Sleep(20);
+            }
+            return condition();
+        }
+
         /// <summary>Configures and starts a unit as Form1's startSingleUnit does.</summary>
         private UnitConfiguration StartUnit(int thread, int nr, int type, int com, int analysis = 0)
         {
