@@ -328,7 +328,7 @@ namespace SharkNet2cs.Tests
                 // Switched off, the service stops its timer; the dialog's OK with the box checked starts it again.
                 Settings.Default.MailParamMailServiceActiv = false;
                 System.Timers.Timer timer = (System.Timers.Timer)typeof(BasisEmailPushServiceControl).GetField("_Timer", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form.emailPushServiceControl);
-                Assert.True(UnitLayerTests.Pump(() => !timer.Enabled, 3000));
+                Assert.True(UnitLayerTests.Pump(() => !timer.Enabled));
                 using (ProgramConfigForm config = new ProgramConfigForm(false) { myParentForm = form })
                 {
                     config.Show();

@@ -367,6 +367,8 @@ namespace SharkNet2cs.Tests
             Assert.Single(seen);
             Assert.True(Settings.Default.ProgramLocked);
             Assert.True(noneEnabled());
+            Click("timer1_Tick");                                           // the 1 s tick keeps them locked
+            Assert.True(noneEnabled());
 
             Answer(PasswordStep("guess"), Step("OK"));
             Click("toolStripButton5_Click");

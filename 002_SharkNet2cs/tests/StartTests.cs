@@ -229,31 +229,22 @@ namespace SharkNet2cs.Tests
             {
                 NotifyIcon tray = gui.Field<NotifyIcon>("notifyIcon1");
                 IntPtr window = gui.On(() => gui.Form.Handle);
-                Func<string> state = () => tray.Visible + " " + gui.Form.Visible + " " + gui.Form.WindowState;
+                Func<string> state = () => tray.Visible + " " + gui.Form.Visible + " " + gui.Form.WindowState + " " + gui.Field<MenuStrip>("toolStrip1Menu").Visible;
 
-                Minimise(window, true);
-                Assert.True(UnitLayerTests.WaitFor(() => gui.On(() => tray.Visible && !gui.Form.Visible), 5000), "not in the tray");
-                Minimise(window, false);
-                Thread.Sleep(500);
-                // A double click on the tray icon. What it sets is read at once: with no window manager to map the
-                // window Mono may report it minimised once more afterwards.
-                Assert.Equal("False True Normal", gui.On(() =>
+                // A double click on the tray icon, then Restore in its menu. As a window manager does, the window is
+                // marked shown only after the click; the window and its strips then stay visible.
+                foreach (Action restore in new Action[] {
+                    () => typeof(Form1).GetMethod("notifyIcon1_MouseDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic)
+                        .Invoke(gui.Form, new object[] { tray, new MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0) }),
+                    () => tray.ContextMenuStrip.Items.Cast<ToolStripItem>().First(i => i.Text == "Restore").PerformClick() })
                 {
-                    typeof(Form1).GetMethod("notifyIcon1_MouseDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic)
-                        .Invoke(gui.Form, new object[] { tray, new MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0) });
-                    return state();
-                }));
-
-                // Restore in the tray icon's menu.
-                Minimise(window, true);
-                Assert.True(UnitLayerTests.WaitFor(() => gui.On(() => tray.Visible && !gui.Form.Visible), 5000), "not in the tray");
-                Minimise(window, false);
-                Thread.Sleep(500);
-                Assert.Equal("False True Normal", gui.On(() =>
-                {
-                    tray.ContextMenuStrip.Items.Cast<ToolStripItem>().First(i => i.Text == "Restore").PerformClick();
-                    return state();
-                }));
+                    Minimise(window, true);
+                    Assert.True(UnitLayerTests.WaitFor(() => gui.On(() => tray.Visible && !gui.Form.Visible)), "not in the tray");
+                    // Until the window manager has mapped the window, Mono reads it minimised.
+                    gui.Do(() => { restore(); Assert.Equal(FormWindowState.Minimized, gui.Form.WindowState); });
+                    Minimise(window, false);
+                    Assert.True(UnitLayerTests.WaitFor(() => gui.On(state) == "False True Normal True"), "not restored: " + gui.On(state));
+                }
             }
             finally
             {
@@ -333,6 +324,7 @@ namespace SharkNet2cs.Tests
         [DllImport("libX11")] private static extern int XCloseDisplay(IntPtr display);
         [DllImport("libX11")] private static extern int XQueryTree(IntPtr display, IntPtr window, out IntPtr root, out IntPtr parent, out IntPtr children, out int count);
         [DllImport("libX11")] private static extern int XFree(IntPtr data);
+        [DllImport("libX11")] private static extern int XMoveWindow(IntPtr display, IntPtr window, int x, int y);
 
         /// <summary>Marks the form's window hidden, or not, as a window manager does when the user minimises it or it is
         /// shown again (Xvfb runs none); Mono's Windows Forms reads the window state from this property of the
@@ -349,7 +341,10 @@ namespace SharkNet2cs.Tests
             if (hidden)
                 XChangeProperty(display, window, state, (IntPtr)4 /* XA_ATOM */, 32, 0 /* PropModeReplace */, ref value, 1);
             else
+            {
                 XDeleteProperty(display, window, state);
+                XMoveWindow(display, window, 10, 10);
+            }
             XCloseDisplay(display);
         }
 

@@ -24,7 +24,7 @@ namespace SharkNet2cs.Tests
         public static readonly string[] BaseDevices = {
             "Sep=;", Header,
             "1;2;0;Line A;first;1;115200;1;;0;",
-            "2;2;91625968898;Line B;second;2;115200;1;;0;" };
+            "2;2;91625968898;Line B;second;2;230400;1;;0;" };
 
         public readonly string Dir;
         public readonly UnitSimFixture Sim;
@@ -281,7 +281,7 @@ namespace SharkNet2cs.Tests
                 Ctl<TextBox>(dialog, "textBoxName").Text, Ctl<TextBox>(dialog, "textBoxDescription").Text,
                 Ctl<ComboBox>(dialog, "comboBoxType").SelectedValue, Ctl<NumericUpDown>(dialog, "numericComPort").Value,
                 Ctl<ComboBox>(dialog, "comboBoxBaudRate").SelectedItem, Ctl<CheckBox>(dialog, "checkBoxActive").Checked });
-            Assert.Equal(new object[] { 2m, false, "Line B", "second", 2, 2m, 115200, true }, shown);
+            Assert.Equal(new object[] { 2m, false, "Line B", "second", 2, 2m, 230400, true }, shown);
             F.Ui(() =>
             {
                 Ctl<TextBox>(dialog, "textBoxName").Text = "Line B2";
@@ -290,7 +290,7 @@ namespace SharkNet2cs.Tests
             PressOk(dialog);
             Assert.True(UnitJobsFixture.WaitFor(() => !F.Ui(() => dialog.Visible)), "dialog stayed open");
 
-            Assert.Contains("2;2;91625968898;Line B2;changed;2;115200;1;;0;", F.DevicesCsv());
+            Assert.Contains("2;2;91625968898;Line B2;changed;2;230400;1;;0;", F.DevicesCsv());
             Assert.True(UnitJobsFixture.WaitFor(() => F.UnitNodes().Any(n => n.Text == "Line B2" && n.Nodes[0].Text == "changed")));
             Assert.True(UnitJobsFixture.WaitFor(() => F.Connected(0) && F.Connected(1), 30000), "units not restarted");
         }
@@ -349,9 +349,17 @@ namespace SharkNet2cs.Tests
         [Fact]
         public void UnitThatStopsAnsweringShowsDisconnectedAndReconnects()
         {
-            F.Sim.Command("2 silent 7");
-            Assert.True(UnitJobsFixture.WaitFor(() => F.TreeIcon(1) == 5 && !F.Form._coordinator.SharkUnitConnection(1)), "not shown disconnected");
-            Assert.Equal(1, F.TreeIcon(0));
+            // Silent until it is seen disconnected, then it answers again.
+            F.Sim.Command("2 silent 600");
+            try
+            {
+                Assert.True(UnitJobsFixture.WaitFor(() => F.TreeIcon(1) == 5 && !F.Form._coordinator.SharkUnitConnection(1), 30000), "not shown disconnected");
+                Assert.Equal(1, F.TreeIcon(0));
+            }
+            finally
+            {
+                F.Sim.Command("2 silent 0");
+            }
             Assert.True(UnitJobsFixture.WaitFor(() => F.Connected(1) && F.TreeIcon(1) == 1, 30000), "did not reconnect");
             Assert.Contains(F.Form._coordinator.GetErrorLog(1, true).Cast<string>(), l => l.Contains("Unit not connected."));
         }
@@ -401,11 +409,12 @@ namespace SharkNet2cs.Tests
             Assert.True(F.Form._coordinator.GetUnitMetalCounter(1) > 0);
             Assert.Equal(products2, F.Count("unit 2: PRODUCT COUNTER RESET"));
 
+            DateTime reset = DateTime.Now;
             F.Click("resetAllMetalCountersToolStripMenuItem_Click");
             F.Click("resetAllProductCountersToolStripMenuItem_Click");
             Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitMetalCounter(1) == 0 && F.Count("unit 2: PRODUCT COUNTER RESET") == products2 + 1));
-            // The stand-in counts a product a second, so the counter reads back from where the reset left it.
-            Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitTotalCounter(1) >= 0 && F.Form._coordinator.GetUnitTotalCounter(1) <= 5));
+            // The stand-in counts a product a second from its start, and from zero again after the reset.
+            Assert.True(UnitJobsFixture.WaitFor(() => F.Form._coordinator.GetUnitTotalCounter(1) <= (DateTime.Now - reset).TotalSeconds + 1));
         }
 
         /// <summary>The unit's screen as Form1 draws it into the remote view (at 82,32), as bytes a pixel.</summary>

@@ -200,17 +200,6 @@ namespace SharkNet2cs.Tests
         }
 
         [Fact]
-        public void SilentUnitTimesOutAndComesBack()
-        {
-            UnitConfiguration uc = StartUnit(0, 2, 2, 2);
-            uc.time_out_secs = 2;
-            Connected(0);
-            _sim.Command("2 silent 7");
-            Assert.True(WaitFor(() => _co.GetUnitStatus(0) == 5 && !_co.SharkUnitConnection(0)));
-            Connected(0);
-        }
-
-        [Fact]
         public void Shark1PollSetsStatus()
         {
             StartUnit(0, 4, 1, 4);

@@ -201,15 +201,15 @@ namespace SharkNet2cs
                 }
                 else
                 {
-                    this.updateShark2ToolStripMenuItem.Enabled = true;
+                    this.updateShark2ToolStripMenuItem.Enabled = !SharkNet2cs.Properties.Settings.Default.ProgramLocked;
                 }
                 this.timerLoops++;
                 // The last cursor position and time are kept so that idle time can be measured
                 // from the last mouse move.
-                if ((System.Windows.Forms.Cursor.Position.X != this.lastCursorPos.X) || (System.Windows.Forms.Cursor.Position.Y != this.lastCursorPos.Y))
+                if ((Cursor.Position.X != this.lastCursorPos.X) || (Cursor.Position.Y != this.lastCursorPos.Y))
                 {
-                    this.lastCursorPos.X = System.Windows.Forms.Cursor.Position.X;
-                    this.lastCursorPos.Y = System.Windows.Forms.Cursor.Position.Y;
+                    this.lastCursorPos.X = Cursor.Position.X;
+                    this.lastCursorPos.Y = Cursor.Position.Y;
                     this.lastMouseMoveTime = DateTime.Now;
                 }
 

@@ -590,7 +590,10 @@ namespace SharkNet2cs
 		private void Form1_Resize(object sender, EventArgs e)
 		{
 			// Minimising hides the window to the tray icon; restoring by double-click or the menu
-			// reverses this.
+			// reverses this. Under Mono the restore's Show() still sees the window minimised and hides
+			// it again, and the later Normal state maps it without making it visible (its strips stay
+			// blank and take no clicks), so the Normal state shows it once more; the resize while the
+			// designer lays the form out, before it has a window, is left alone.
 			if (FormWindowState.Minimized == base.WindowState)
 			{
 				this.notifyIcon1.Visible = true;
@@ -600,6 +603,7 @@ namespace SharkNet2cs
 			if (FormWindowState.Normal == base.WindowState)
 			{
 				this.notifyIcon1.Visible = false;
+				if (base.IsHandleCreated) { base.Show(); }
 			}
 		}
 
