@@ -13,8 +13,6 @@ namespace System.IO.Ports
 
     public class SerialDataReceivedEventArgs : EventArgs
     {
-        public SerialDataReceivedEventArgs(SerialData eventType) { EventType = eventType; }
-        public SerialData EventType { get; private set; }
     }
 
     public class SerialPort : IDisposable
@@ -40,8 +38,6 @@ namespace System.IO.Ports
         public event SerialDataReceivedEventHandler DataReceived;
 
         public bool IsOpen { get { return _stream != null; } }
-
-        public int BytesToRead { get { lock (_lock) return _in.Length; } }
 
         /// <summary>The TCP port that PortName stands for.</summary>
         public static int TcpPortOf(string portName)
@@ -91,7 +87,7 @@ namespace System.IO.Ports
                     int c = _decoder.GetChars(buf, 0, n, chars, 0);
                     lock (_lock) _in.Append(chars, 0, c);
                     SerialDataReceivedEventHandler handler = DataReceived;
-                    if (handler != null && c > 0) handler(this, new SerialDataReceivedEventArgs(SerialData.Chars));
+                    if (handler != null && c > 0) handler(this, new SerialDataReceivedEventArgs());
                 }
             }
             catch (Exception)

@@ -26,15 +26,14 @@ namespace System.Data.SqlClient
         {
             var builder = new DbConnectionStringBuilder { ConnectionString = ConnectionString };
             object catalog;
-            if (!builder.TryGetValue("Initial Catalog", out catalog)) builder.TryGetValue("Database", out catalog);
+            builder.TryGetValue("Initial Catalog", out catalog);
             string dir = Environment.GetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY");
             if (string.IsNullOrEmpty(dir) || !Directory.Exists(dir))
                 throw new SqlException("SQL Server stand-in: server not found (SHARKNET2_SQL_DIRECTORY names no folder).", null);
             string file = Path.Combine(dir, catalog + ".sqlite");
-            bool master = string.Equals(Convert.ToString(catalog), "master", StringComparison.OrdinalIgnoreCase);
-            if (!master && !File.Exists(file))
+            if (!File.Exists(file))
                 throw new SqlException("SQL Server stand-in: cannot open database \"" + catalog + "\" (no file " + file + ").", null);
-            Inner = new SqliteConnection("Data Source=" + (master ? ":memory:" : file) + ";Version=3");
+            Inner = new SqliteConnection("Data Source=" + file + ";Version=3");
             SqlCommand.Wrap(() => { Inner.Open(); return 0; });
         }
 
@@ -66,7 +65,6 @@ namespace System.Data.SqlClient
 
     public sealed class SqlCommand
     {
-        public SqlCommand() { }
         public SqlCommand(string cmdText, SqlConnection connection) { CommandText = cmdText; Connection = connection; }
 
         public string CommandText { get; set; }
@@ -88,8 +86,6 @@ namespace System.Data.SqlClient
         {
             if (Connection == null || Connection.Inner == null)
                 throw new InvalidOperationException("The command needs an open connection.");
-            if (Regex.IsMatch(CommandText, @"\bsysdatabases\b|\bsys\.databases\b", RegexOptions.IgnoreCase))
-                FillSysDatabases(Connection.Inner);
             var c = new SqliteCommand(ToSqlite(CommandText), Connection.Inner);
             foreach (SqlParameter p in Parameters)
             {
@@ -99,27 +95,12 @@ namespace System.Data.SqlClient
             return c;
         }
 
-        // master.dbo.sysdatabases / sys.databases: a temporary table with the name of each catalog file.
-        static void FillSysDatabases(SqliteConnection con)
-        {
-            string dir = Environment.GetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY");
-            using (var c = new SqliteCommand("CREATE TEMP TABLE IF NOT EXISTS sysdatabases (name NVARCHAR(128)); DELETE FROM temp.sysdatabases;", con))
-                c.ExecuteNonQuery();
-            foreach (string file in Directory.GetFiles(dir, "*.sqlite"))
-                using (var c = new SqliteCommand("INSERT INTO temp.sysdatabases (name) VALUES (@name)", con))
-                {
-                    c.Parameters.Add(new SqliteParameter("@name", Path.GetFileNameWithoutExtension(file)));
-                    c.ExecuteNonQuery();
-                }
-        }
-
-        // SQL Server text to SQLite: TOP (n) -> LIMIT n, catalog.dbo. / dbo. dropped, sys.databases -> sysdatabases, [x] -> "x".
+        // SQL Server text to SQLite: TOP (n) -> LIMIT n, catalog.dbo. / dbo. dropped, [x] -> "x".
         internal static string ToSqlite(string sql)
         {
             Match top = Regex.Match(sql, @"\bTOP\s*(?:\(\s*(\d+)\s*\)|(\d+))\s*", RegexOptions.IgnoreCase);
             if (top.Success)
                 sql = sql.Remove(top.Index, top.Length).TrimEnd(' ', ';', '\t', '\r', '\n') + " LIMIT " + top.Groups[1].Value + top.Groups[2].Value;
-            sql = Regex.Replace(sql, @"\bsys\.databases\b", "sysdatabases", RegexOptions.IgnoreCase);
             sql = Regex.Replace(sql, @"(?:(?:\[[^\]]*\]|\w+)\.)?(?:\[dbo\]|\bdbo)\.", "", RegexOptions.IgnoreCase);
             return Regex.Replace(sql, @"\[([^\]]*)\]", "\"$1\"");
         }

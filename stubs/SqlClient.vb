@@ -31,17 +31,16 @@ Namespace Global.System.Data.SqlClient
         Public Sub Open()
             Dim builder As New DbConnectionStringBuilder With {.ConnectionString = ConnectionString}
             Dim catalog As Object = Nothing
-            If Not builder.TryGetValue("Initial Catalog", catalog) Then builder.TryGetValue("Database", catalog)
+            builder.TryGetValue("Initial Catalog", catalog)
             Dim dir As String = Environment.GetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY")
             If String.IsNullOrEmpty(dir) OrElse Not Directory.Exists(dir) Then
                 Throw New SqlException("SQL Server stand-in: server not found (SHARKNET2_SQL_DIRECTORY names no folder).", Nothing)
             End If
             Dim file As String = Path.Combine(dir, catalog & ".sqlite")
-            Dim master As Boolean = String.Equals(Convert.ToString(catalog), "master", StringComparison.OrdinalIgnoreCase)
-            If Not master AndAlso Not IO.File.Exists(file) Then
+            If Not IO.File.Exists(file) Then
                 Throw New SqlException("SQL Server stand-in: cannot open database """ & catalog & """ (no file " & file & ").", Nothing)
             End If
-            Inner = New SqliteConnection("Data Source=" & If(master, ":memory:", file) & ";Version=3")
+            Inner = New SqliteConnection("Data Source=" & file & ";Version=3")
             SqlCommand.Wrap(Function()
                                 Inner.Open()
                                 Return 0
@@ -104,7 +103,7 @@ Namespace Global.System.Data.SqlClient
             If Connection Is Nothing OrElse Connection.Inner Is Nothing Then
                 Throw New InvalidOperationException("The command needs an open connection.")
             End If
-            If Regex.IsMatch(CommandText, "\bsysdatabases\b|\bsys\.databases\b", RegexOptions.IgnoreCase) Then
+            If Regex.IsMatch(CommandText, "\bsysdatabases\b", RegexOptions.IgnoreCase) Then
                 FillSysDatabases(Connection.Inner)
             End If
             Dim c As New SqliteCommand(ToSqlite(CommandText), Connection.Inner)
@@ -115,7 +114,7 @@ Namespace Global.System.Data.SqlClient
             Return c
         End Function
 
-        ' master.dbo.sysdatabases / sys.databases: a temporary table with the name of each catalog file.
+        ' master.dbo.sysdatabases: a temporary table with the name of each catalog file.
         Private Shared Sub FillSysDatabases(ByVal con As SqliteConnection)
             Dim dir As String = Environment.GetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY")
             Using c As New SqliteCommand("CREATE TEMP TABLE IF NOT EXISTS sysdatabases (name NVARCHAR(128)); DELETE FROM temp.sysdatabases;", con)
@@ -129,13 +128,12 @@ Namespace Global.System.Data.SqlClient
             Next
         End Sub
 
-        ' SQL Server text to SQLite: TOP (n) -> LIMIT n, catalog.dbo. / dbo. dropped, sys.databases -> sysdatabases, [x] -> "x".
+        ' SQL Server text to SQLite: TOP (n) -> LIMIT n, catalog.dbo. / dbo. dropped, [x] -> "x".
         Friend Shared Function ToSqlite(ByVal sql As String) As String
             Dim top As Match = Regex.Match(sql, "\bTOP\s*(?:\(\s*(\d+)\s*\)|(\d+))\s*", RegexOptions.IgnoreCase)
             If top.Success Then
                 sql = sql.Remove(top.Index, top.Length).TrimEnd(" "c, ";"c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf) & " LIMIT " & top.Groups(1).Value & top.Groups(2).Value
             End If
-            sql = Regex.Replace(sql, "\bsys\.databases\b", "sysdatabases", RegexOptions.IgnoreCase)
             sql = Regex.Replace(sql, "(?:(?:\[[^\]]*\]|\w+)\.)?(?:\[dbo\]|\bdbo)\.", "", RegexOptions.IgnoreCase)
             Return Regex.Replace(sql, "\[([^\]]*)\]", """$1""")
         End Function

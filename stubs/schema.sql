@@ -2,17 +2,11 @@
 -- (stubs/SqlClient.vb and stubs/SqlClient.cs hand the programs' SQL on to the file made from this script).
 -- Dates are ISO text 'yyyy-MM-dd HH:mm:ss.fff'; columns declared DATETIME come back as DateTime.
 CREATE TABLE IF NOT EXISTS Units (
-    UnitNr           INT PRIMARY KEY,
-    UnitType         INT NOT NULL,
-    UID              BIGINT,
-    UnitName         NVARCHAR(50),
-    Description      NVARCHAR(100),
-    ComPort          INT,
-    BaudRate         INT,
-    UnitActive       INT,
-    DatabaseName     NVARCHAR(50),
-    ImageDirectory   NVARCHAR(260),
-    AnalysisDataSend INT
+    UnitNr      INT PRIMARY KEY,
+    UnitType    INT NOT NULL,
+    UnitName    NVARCHAR(50),
+    Description NVARCHAR(100),
+    ComPort     INT
 );
 
 CREATE TABLE IF NOT EXISTS Metal (
@@ -50,7 +44,6 @@ CREATE TABLE IF NOT EXISTS Parameter (
     SetID       INT NOT NULL,
     ParaIndex   INT NOT NULL,
     ParaValue   INT,
-    NameString  NVARCHAR(100),
     ValueString NVARCHAR(100),
     PRIMARY KEY (SetID, ParaIndex)
 );

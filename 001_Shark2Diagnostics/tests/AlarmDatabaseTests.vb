@@ -1,5 +1,5 @@
+Imports System.Globalization
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms.DataVisualization.Charting
 Imports Mono.Data.Sqlite
 Imports Shark2Diagnostics
@@ -9,57 +9,31 @@ Imports Shark2Diagnostics
 ''' schema script (stubs/schema.sql) in the folder the SQL Server stand-in reads.
 ''' </summary>
 Public Class AlarmDatabaseTests
-    Implements IDisposable
+    Inherits Form1TestBase
 
-    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "s2db-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly forms As New List(Of Form1)
     Private ReadOnly t0 As New DateTime(2026, 3, 1, 8, 0, 0)
-    Private Shared ReadOnly AppSettings As Shark2Diagnostics.My.MySettings = Shark2Diagnostics.My.MySettings.Default
 
     Public Sub New()
-        Directory.CreateDirectory(dir)
-        Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", dir)
-        Environment.SetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY", dir)
-        AppSettings.Reset()
+        MyBase.New("s2db-")
         Sql(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")))
         Sql("INSERT INTO Units (UnitNr, UnitType, UnitName, Description, ComPort) VALUES (4, 2, 'Line D', 'Cheese', 5), (5, 1, 'Old', 'Shark 1', 6), (6, 2, 'Line F', 'Fish', 7)")
-        ' 600 alarms of unit 4, one a minute; alarm n has amplitude 100 + n and set 1
-        Dim rows As New List(Of String)
-        For n As Integer = 1 To 600
-            rows.Add(String.Format("('{0:yyyy-MM-dd HH:mm:ss.fff}', 4, {1}, 270, 1)", t0.AddMinutes(n), 100 + n))
-        Next
-        Sql("INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, SetID) VALUES " & String.Join(",", rows))
+        ' 600 alarms of unit 4, one a minute from t0; alarm n has amplitude 100 + n and set 1
+        Sql("WITH RECURSIVE n(x) AS (SELECT 1 UNION ALL SELECT x + 1 FROM n WHERE x < 600) " &
+            "INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, SetID) SELECT strftime('%Y-%m-%d %H:%M:%f', @p0, '+' || x || ' minutes'), 4, 100 + x, 270, 1 FROM n", t0)
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In forms
-            f.Close()
-            f.Dispose()
-        Next
-        SqliteConnection.ClearAllPools()
-        Directory.Delete(dir, True)
-    End Sub
-
-    Private Sub Sql(text As String)
+    ' Runs the SQL on the SHARKNET2 catalog, the values as @p0, @p1, ... (dates as the stand-in keeps them).
+    Private Sub Sql(text As String, ParamArray values() As Object)
         Using con As New SqliteConnection("Data Source=" & Path.Combine(dir, "SHARKNET2.sqlite"))
             con.Open()
             Using cmd As New SqliteCommand(text, con)
+                For i As Integer = 0 To values.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, If(TypeOf values(i) Is DateTime, CDate(values(i)).ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture), values(i)))
+                Next
                 cmd.ExecuteNonQuery()
             End Using
         End Using
     End Sub
-
-    Private Function StartForm() As Form1
-        Dim f As New Form1()
-        forms.Add(f)
-        f.Show()
-        Application.DoEvents()
-        Return f
-    End Function
-
-    Private Shared Function Invoke(f As Form1, name As String, ParamArray args() As Object) As Object
-        Return GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, args)
-    End Function
 
     Private Function WriteRecording(name As String) As String
         Dim file As String = Path.Combine(dir, name)
@@ -97,7 +71,7 @@ Public Class AlarmDatabaseTests
     <Fact>
     Public Sub Polling_NewAlarmOfTheSelectedUnitAppearsAtTheNextTick()
         Dim f = StartForm()
-        Sql(String.Format("INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, SetID) VALUES ('{0:yyyy-MM-dd HH:mm:ss.fff}', 4, 4321, 10, 1)", t0.AddHours(20)))
+        Sql("INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, SetID) VALUES (@p0, 4, 4321, 10, 1)", t0.AddHours(20))
         Invoke(f, "Timer1_Tick", f, EventArgs.Empty)
         Assert.Equal(4321.0, f.ChartMetalAlarms.Series(0).Points(0).YValues(0))
     End Sub
@@ -106,8 +80,8 @@ Public Class AlarmDatabaseTests
     Public Sub SelectAlarm_DrawsItsRecording_OrClearsWhenItHasNone()
         Dim rec = WriteRecording("alarm599.csv")
         ' alarm 599 (the second newest, index 1) lies inside this recording's time span
-        Sql(String.Format("INSERT INTO AnalysisDataFiles (UnitNr, DateTimeStart, DateTimeEnd, FileName) VALUES (4, '{0:yyyy-MM-dd HH:mm:ss.fff}', '{1:yyyy-MM-dd HH:mm:ss.fff}', '{2}')",
-                          t0.AddMinutes(599).AddSeconds(-1), t0.AddMinutes(599).AddSeconds(30), rec))
+        Sql("INSERT INTO AnalysisDataFiles (UnitNr, DateTimeStart, DateTimeEnd, FileName) VALUES (4, @p0, @p1, @p2)",
+            t0.AddMinutes(599).AddSeconds(-1), t0.AddMinutes(599).AddSeconds(30), rec)
         Dim f = StartForm()
         PressKey(f, Keys.Right)
         Assert.Equal(1, f.ChartMetalAlarms.ChartAreas(0).AxisX.StripLines(0).IntervalOffset)
@@ -125,10 +99,10 @@ Public Class AlarmDatabaseTests
     Public Sub DigitalChannelNames_ComeFromTheAlarmsParameterSet()
         Sql("INSERT INTO ParaUpdate (SetID, MapID) VALUES (1, 9)")
         For i As Integer = 51 To 66
-            Sql(String.Format("INSERT INTO Parameter (SetID, ParaIndex, ValueString) VALUES (9, {0}, 'IO{0}')", i))
+            Sql("INSERT INTO Parameter (SetID, ParaIndex, ValueString) VALUES (9, @p0, @p1)", i, "IO" & i)
         Next
-        Sql(String.Format("INSERT INTO AnalysisDataFiles (UnitNr, DateTimeStart, DateTimeEnd, FileName) VALUES (4, '{0:yyyy-MM-dd HH:mm:ss.fff}', '{1:yyyy-MM-dd HH:mm:ss.fff}', '{2}')",
-                          t0.AddMinutes(600).AddSeconds(-1), t0.AddMinutes(600).AddSeconds(30), WriteRecording("alarm600.csv")))
+        Sql("INSERT INTO AnalysisDataFiles (UnitNr, DateTimeStart, DateTimeEnd, FileName) VALUES (4, @p0, @p1, @p2)",
+            t0.AddMinutes(600).AddSeconds(-1), t0.AddMinutes(600).AddSeconds(30), WriteRecording("alarm600.csv"))
         AppSettings.DisplaySelection = &H8000 Or &H4000 ' Digital In and Digital Out
         Dim f = StartForm()
         Dim chart = f.PanelGraphs.Controls.OfType(Of Chart)().Single()

@@ -1,23 +1,24 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms.DataVisualization.Charting
+Imports Mono.Data.Sqlite
 Imports Shark2Diagnostics
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The file jobs of Form1, driven as the program drives them: the form is shown (Form1_Load runs),
-''' controls are clicked, and what the user sees is read back. No database: the SQL directory
-''' points at an empty folder, so the program goes on offline.
+''' Form1 shown as the program shows it (Form1_Load runs), on a data and SQL folder of the test's own, with the
+''' settings reset; the shown forms are closed and the folder removed at the end.
 ''' </summary>
-Public Class Form1Tests
+Public MustInherit Class Form1TestBase
     Implements IDisposable
 
-    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "s2diag-" & Guid.NewGuid().ToString("N"))
+    Protected ReadOnly dir As String
     Private ReadOnly forms As New List(Of Form1)
-    Private Shared ReadOnly AppSettings As Shark2Diagnostics.My.MySettings = Shark2Diagnostics.My.MySettings.Default
+    Friend Shared ReadOnly AppSettings As Shark2Diagnostics.My.MySettings = Shark2Diagnostics.My.MySettings.Default
 
-    Public Sub New()
+    Protected Sub New(prefix As String)
+        dir = Path.Combine(Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", dir)
         Environment.SetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY", dir)
@@ -29,10 +30,11 @@ Public Class Form1Tests
             f.Close()
             f.Dispose()
         Next
+        SqliteConnection.ClearAllPools()
         Directory.Delete(dir, True)
     End Sub
 
-    Private Function StartForm() As Form1
+    Protected Function StartForm() As Form1
         Dim f As New Form1()
         forms.Add(f)
         f.Show()
@@ -40,9 +42,22 @@ Public Class Form1Tests
         Return f
     End Function
 
-    Private Shared Function Invoke(f As Form1, name As String, ParamArray args() As Object) As Object
+    Protected Shared Function Invoke(f As Form1, name As String, ParamArray args() As Object) As Object
         Return GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, args)
     End Function
+End Class
+
+''' <summary>
+''' The file jobs of Form1, driven as the program drives them: the form is shown (Form1_Load runs),
+''' controls are clicked, and what the user sees is read back. No database: the SQL directory
+''' points at an empty folder, so the program goes on offline.
+''' </summary>
+Public Class Form1Tests
+    Inherits Form1TestBase
+
+    Public Sub New()
+        MyBase.New("s2diag-")
+    End Sub
 
     Private Shared Sub SetField(f As Form1, name As String, value As Object)
         GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, value)

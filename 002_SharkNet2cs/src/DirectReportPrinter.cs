@@ -80,7 +80,7 @@ using SharkNet2cs;
 			report.Render("Image", PageDefinition, CreateStream, out warnings);
 			foreach (Stream stream in m_streams)
 			{
-				// Rendering leaves each stream at its end, but Metafile must read from the start.
+				// Rendering leaves each stream at its end, but the page image must be read from the start.
 				stream.Position = 0;
 			}
 		}
@@ -97,7 +97,7 @@ using SharkNet2cs;
     {
       try
       {
-        // The report renderer here writes PNG pages (libgdiplus cannot write EMF); FromStream reads both.
+        // The page is read as whatever image the renderer wrote to its stream (PNG here, libgdiplus cannot write EMF).
         Image pageImage = Image.FromStream(m_streams[m_currentPageIndex]);
 
         // Draw the report content

@@ -1,3 +1,4 @@
+extern alias unitsim;
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -96,7 +97,7 @@ namespace SharkNet2cs.Tests
             Directory.CreateDirectory(dir);
             Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", dir);
             Environment.SetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY", dir);
-            Sql(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")));
+            MetalTableAdapterTests.Sql(dir, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")));
             // Mono may save a date setting empty, which reads back as DateTime.MinValue (out of the pickers' range).
             Settings s = Settings.Default;
             foreach (System.Configuration.SettingsProperty p in s.Properties)
@@ -128,19 +129,9 @@ namespace SharkNet2cs.Tests
             try { Directory.Delete(dir, true); } catch (IOException) { }
         }
 
-        private void Sql(string text, params object[] args)
-        {
-            using (var con = new SqliteConnection("Data Source=" + Path.Combine(dir, "SHARKNET2.sqlite")))
-            {
-                con.Open();
-                using (var cmd = new SqliteCommand(string.Format(CultureInfo.InvariantCulture, text, args), con))
-                    cmd.ExecuteNonQuery();
-            }
-        }
-
         private void AddMetalRow(int unitNr, int amplitude, int boardID)
         {
-            Sql("INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, ProductCounter, BoardID, BatchNr) VALUES ('{0:yyyy-MM-dd HH:mm:ss.fff}', {1}, {2}, 45.0, 1234, 1, 10, {3}, -1)",
+            MetalTableAdapterTests.Sql(dir, "INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, ProductCounter, BoardID, BatchNr) VALUES (@p0, @p1, @p2, 45.0, 1234, 1, 10, @p3, -1)",
                 DateTime.Now, unitNr, amplitude, boardID);
         }
 
@@ -352,12 +343,12 @@ namespace SharkNet2cs.Tests
             uc.board_id = 1;
             Shark2Interface.Shark2 unit = new Shark2Interface.Shark2(uc);
             DateTime t1 = new DateTime(2026, 3, 1, 8, 0, 0), t2 = t1.AddMinutes(90);
-            unit.ProcessMessage(Shark2Interface.Shark2Protocol.BoardFrame(1, 1, t1));
+            unit.ProcessMessage(unitsim::UnitSim.UnitFrames.BoardFrame(1, 1, t1));
             Assert.Equal(0, uc.board_end_detected);
-            unit.ProcessMessage(Shark2Interface.Shark2Protocol.BoardFrame(1, 2, t1));
+            unit.ProcessMessage(unitsim::UnitSim.UnitFrames.BoardFrame(1, 2, t1));
             Assert.Equal(2, uc.board_id);
             Assert.Equal(t1, uc.board_id_datetime_next_roll);
-            unit.ProcessMessage(Shark2Interface.Shark2Protocol.BoardFrame(1, 3, t2));
+            unit.ProcessMessage(unitsim::UnitSim.UnitFrames.BoardFrame(1, 3, t2));
             Assert.Equal(t1, uc.board_id_datetime_last_roll);
             Assert.Equal(t2, uc.board_id_datetime_next_roll);
             Assert.Equal("2;2026-03-01 08:00:00;2026-03-01 09:30:00;90.0", LabelPrint.RollLengthLine(2, t1, t2));

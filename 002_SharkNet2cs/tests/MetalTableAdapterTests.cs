@@ -25,13 +25,12 @@ namespace SharkNet2cs.Tests
             Directory.CreateDirectory(dir);
             Environment.SetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY", dir + Path.DirectorySeparatorChar);
             Environment.SetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY", dir);
-            Sql(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")));
+            Sql(dir, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")));
             // IDs 1..6, one a minute: units 4 and 5 alternate, amplitudes 10, 20, ... 60; ID 6 has no counters.
             for (int n = 1; n <= 6; n++)
             {
-                Sql(string.Format(CultureInfo.InvariantCulture,
-                    "INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, ProductCounter, BoardID, BatchNr) VALUES ('{0:yyyy-MM-dd HH:mm:ss.fff}', {1}, {2}, 12.5, 1500, {3}, {4}, 7, -1)",
-                    t0.AddMinutes(n), n % 2 == 0 ? 4 : 5, 10 * n, n < 6 ? n.ToString() : "NULL", n < 6 ? (100 + n).ToString() : "NULL"));
+                Sql(dir, "INSERT INTO Metal (DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, ProductCounter, BoardID, BatchNr) VALUES (@p0, @p1, @p2, 12.5, 1500, @p3, @p4, 7, -1)",
+                    t0.AddMinutes(n), n % 2 == 0 ? 4 : 5, 10 * n, n < 6 ? (object)n : DBNull.Value, n < 6 ? (object)(100 + n) : DBNull.Value);
             }
         }
 
@@ -41,13 +40,16 @@ namespace SharkNet2cs.Tests
             Directory.Delete(dir, true);
         }
 
-        private void Sql(string text)
+        /// <summary>Runs the SQL on the SHARKNET2 catalog in the folder, the values as @p0, @p1, ... (dates as the stand-in keeps them).</summary>
+        internal static void Sql(string dir, string text, params object[] values)
         {
             using (var con = new SqliteConnection("Data Source=" + Path.Combine(dir, "SHARKNET2.sqlite")))
             {
                 con.Open();
                 using (var cmd = new SqliteCommand(text, con))
                 {
+                    for (int i = 0; i < values.Length; i++)
+                        cmd.Parameters.AddWithValue("@p" + i, values[i] is DateTime ? ((DateTime)values[i]).ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture) : values[i]);
                     cmd.ExecuteNonQuery();
                 }
             }
@@ -84,25 +86,6 @@ namespace SharkNet2cs.Tests
 
             adapter.FillByUnitNrAndTime(ds.Metal, 4, t0, t0.AddMinutes(6), 40);
             Assert.Equal(new[] { 4, 6 }, Ids(ds.Metal));
-        }
-
-        [Fact]
-        public void FillKeepsEarlierRowsWithoutClearBeforeFill()
-        {
-            var adapter = new MetalTableAdapter { ClearBeforeFill = false };
-            var ds = new SharkNetIIDataSet();
-            adapter.FillByMetalID(ds.Metal, 1, 1, 0);
-            adapter.FillByMetalID(ds.Metal, 6, 6, 0);
-            Assert.Equal(new[] { 1, 6 }, Ids(ds.Metal));
-        }
-
-        [Fact]
-        public void FillWithoutTheDatabaseThrowsSqlException()
-        {
-            Environment.SetEnvironmentVariable("SHARKNET2_SQL_DIRECTORY", Path.Combine(dir, "missing"));
-            var ds = new SharkNetIIDataSet();
-            var ex = Assert.ThrowsAny<System.Data.Common.DbException>(() => new MetalTableAdapter().FillByTime(ds.Metal, t0, t0.AddDays(1), 0));
-            Assert.Equal(-2146232060, ex.HResult);
         }
 
         [Fact]

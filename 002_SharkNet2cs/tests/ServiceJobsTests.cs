@@ -45,12 +45,7 @@ namespace SharkNet2cs.Tests
 
         public void Dispose()
         {
-            if (_form != null)
-            {
-                _form.forcedAppClose = true;
-                _form.Close();
-                _form.Dispose();
-            }
+            Close(_form);
             foreach (KeyValuePair<string, object> p in _settings)
                 Settings.Default[p.Key] = p.Value;
             Settings.Default.Save();
@@ -58,15 +53,33 @@ namespace SharkNet2cs.Tests
 
         private void StartForm()
         {
-            File.WriteAllLines(_dir + "devices.csv", new[] {
+            _form = StartForm(_dir, false);
+        }
+
+        /// <summary>Starts Form1 as Main does on units 1 and 2 (UnitSimFixture's Shark-2 units on COM1 and COM2), unit 1
+        /// with analysis data or not, and waits for both.</summary>
+        internal static Form1 StartForm(string dir, bool analysisData)
+        {
+            File.WriteAllLines(dir + "devices.csv", new[] {
                 "Sep=;",
                 "UnitNr;UnitType;UID;UnitName;Description;ComPort;BaudRate;UnitActive;DatabaseName;AnalysisDataSend;ImageDirectory",
-                "1;2;91625968897;Line A;first;1;230400;1;SHARKNET2;0;",
+                "1;2;91625968897;Line A;first;1;230400;1;SHARKNET2;" + (analysisData ? "1" : "0") + ";",
                 "2;2;91625968898;Line B;second;2;230400;1;SHARKNET2;0;" });
-            _form = new Form1();
-            _form.cmd_args = new string[0];
-            _form.Show();
-            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.SharkUnitConnection(0) && _form._coordinator.SharkUnitConnection(1)), "units did not connect");
+            Form1 form = new Form1();
+            form.cmd_args = new string[0];
+            form.Show();
+            Assert.True(UnitLayerTests.Pump(() => form._coordinator.SharkUnitConnection(0) && form._coordinator.SharkUnitConnection(1)), "units did not connect");
+            return form;
+        }
+
+        internal static void Close(Form1 form)
+        {
+            if (form != null)
+            {
+                form.forcedAppClose = true;
+                form.Close();
+                form.Dispose();
+            }
         }
 
 
@@ -172,15 +185,11 @@ namespace SharkNet2cs.Tests
             Assert.True(UnitLayerTests.Pump(() => Events("unit 1: RESTART") == one + 1));
             Assert.Equal(two, Events("unit 2: RESTART"));
 
-            // All units: none selected in the tree, or the unit's box cleared in the dialog.
+            // All units: none selected in the tree.
             SelectUnit(0);
             Answer(PasswordStep(Password));
             Click("resetSHARK2ToolStripMenuItem_Click");
             Assert.True(UnitLayerTests.Pump(() => Events("unit 1: RESTART") == one + 2 && Events("unit 2: RESTART") == two + 1));
-            SelectUnit(2);
-            Answer(Step("OK", f => { All(f).OfType<TextBox>().First().Text = Password; All(f).OfType<CheckBox>().Single().Checked = false; }));
-            Click("resetSHARK2ToolStripMenuItem_Click");
-            Assert.True(UnitLayerTests.Pump(() => Events("unit 1: RESTART") == one + 3 && Events("unit 2: RESTART") == two + 2));
         }
 
         [Fact]

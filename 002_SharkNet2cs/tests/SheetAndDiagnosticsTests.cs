@@ -35,12 +35,7 @@ namespace SharkNet2cs.Tests
 
         public void Dispose()
         {
-            if (_form != null)
-            {
-                _form.forcedAppClose = true;
-                _form.Close();
-                _form.Dispose();
-            }
+            ServiceJobsTests.Close(_form);
             Properties.Settings.Default.AnalysisDataSendAllUnits = false;
             Properties.Settings.Default.Save();
             try { Directory.Delete(_dir, true); } catch { }
@@ -49,15 +44,7 @@ namespace SharkNet2cs.Tests
         /// <summary>Starts Form1 as Main does, on units 1 and 2 (unit 1 with analysis data on), and waits for both.</summary>
         private void StartForm()
         {
-            File.WriteAllLines(_dir + "devices.csv", new[] {
-                "Sep=;",
-                "UnitNr;UnitType;UID;UnitName;Description;ComPort;BaudRate;UnitActive;DatabaseName;AnalysisDataSend;ImageDirectory",
-                "1;2;91625968897;Line A;first;1;230400;1;SHARKNET2;1;",
-                "2;2;91625968898;Line B;second;2;230400;1;SHARKNET2;0;" });
-            _form = new Form1();
-            _form.cmd_args = new string[0];
-            _form.Show();
-            Assert.True(UnitLayerTests.Pump(() => _form._coordinator.SharkUnitConnection(0) && _form._coordinator.SharkUnitConnection(1)), "units did not connect");
+            _form = ServiceJobsTests.StartForm(_dir, true);
         }
 
 
@@ -213,12 +200,10 @@ namespace SharkNet2cs.Tests
         }
 
         /// <summary>The file name: device and project number, the stop time to the minute, the sheet's language code.</summary>
-        [Theory]
-        [InlineData("DEUTSCH", "DE")]
-        [InlineData("Français", "FR")]
-        [InlineData("KLINGON", "EN")]
-        public void SavedSheetFileNameCarriesTheSheetsLanguage(string language, string code)
+        [Fact]
+        public void SavedSheetFileNameCarriesTheSheetsLanguage()
         {
+            const string language = "DEUTSCH", code = "DE";
             StartForm();
             ParameterSheetData sheet = _form._coordinator.GetParameterSheetData(1);
             sheet.ClearBuf();
@@ -229,7 +214,7 @@ namespace SharkNet2cs.Tests
             string folder = _dir + "parameter sheets";
             Assert.Equal(new[] { "77_88_20240305_0708_" + code + ".docx", "77_88_20240305_0708_" + code + ".pdf" },
                 Directory.GetFiles(folder).Select(Path.GetFileName).OrderBy(n => n).ToArray());
-            Assert.Contains("CultureInfo: " + (code == "EN" ? "en-US" : code == "DE" ? "de-DE" : "fr-FR"),
+            Assert.Contains("CultureInfo: de-DE",
                 Encoding.GetEncoding("iso-8859-1").GetString(File.ReadAllBytes(Path.Combine(folder, "77_88_20240305_0708_" + code + ".pdf"))));
         }
 

@@ -231,8 +231,9 @@ namespace SharkNet2cs.Tests
                 IntPtr window = gui.On(() => gui.Form.Handle);
                 Func<string> state = () => tray.Visible + " " + gui.Form.Visible + " " + gui.Form.WindowState + " " + gui.Field<MenuStrip>("toolStrip1Menu").Visible;
 
-                // A double click on the tray icon, then Restore in its menu. As a window manager does, the window is
-                // marked shown only after the click; the window and its strips then stay visible.
+                // A double click on the tray icon, then Restore in its menu. As with a window manager, the window is
+                // marked shown only after the click, and then resized in the normal state; the window and its strips
+                // then stay visible.
                 foreach (Action restore in new Action[] {
                     () => typeof(Form1).GetMethod("notifyIcon1_MouseDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic)
                         .Invoke(gui.Form, new object[] { tray, new MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0) }),
@@ -240,9 +241,10 @@ namespace SharkNet2cs.Tests
                 {
                     Minimise(window, true);
                     Assert.True(UnitLayerTests.WaitFor(() => gui.On(() => tray.Visible && !gui.Form.Visible)), "not in the tray");
-                    // Until the window manager has mapped the window, Mono reads it minimised.
-                    gui.Do(() => { restore(); Assert.Equal(FormWindowState.Minimized, gui.Form.WindowState); });
+                    gui.Do(restore);
                     Minimise(window, false);
+                    Assert.True(UnitLayerTests.WaitFor(() => gui.On(() => gui.Form.WindowState) == FormWindowState.Normal));
+                    gui.Do(() => typeof(Form1).GetMethod("Form1_Resize", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(gui.Form, new object[] { gui.Form, EventArgs.Empty }));
                     Assert.True(UnitLayerTests.WaitFor(() => gui.On(state) == "False True Normal True"), "not restored: " + gui.On(state));
                 }
             }
@@ -324,7 +326,6 @@ namespace SharkNet2cs.Tests
         [DllImport("libX11")] private static extern int XCloseDisplay(IntPtr display);
         [DllImport("libX11")] private static extern int XQueryTree(IntPtr display, IntPtr window, out IntPtr root, out IntPtr parent, out IntPtr children, out int count);
         [DllImport("libX11")] private static extern int XFree(IntPtr data);
-        [DllImport("libX11")] private static extern int XMoveWindow(IntPtr display, IntPtr window, int x, int y);
 
         /// <summary>Marks the form's window hidden, or not, as a window manager does when the user minimises it or it is
         /// shown again (Xvfb runs none); Mono's Windows Forms reads the window state from this property of the
@@ -341,10 +342,7 @@ namespace SharkNet2cs.Tests
             if (hidden)
                 XChangeProperty(display, window, state, (IntPtr)4 /* XA_ATOM */, 32, 0 /* PropModeReplace */, ref value, 1);
             else
-            {
                 XDeleteProperty(display, window, state);
-                XMoveWindow(display, window, 10, 10);
-            }
             XCloseDisplay(display);
         }
 

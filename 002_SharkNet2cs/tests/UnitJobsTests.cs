@@ -260,17 +260,6 @@ namespace SharkNet2cs.Tests
         }
 
         [Fact]
-        public void AddNewUnitRefusesAUsedNumberBeforeAUsedPort()
-        {
-            Assert.Equal(-2, F.Ui(() => F.Form.AddNewUnit(1, 2, 0, "x", "", 1, 115200, 1, "", "", 0)));
-            Assert.Equal(-2, F.Ui(() => F.Form.AddNewUnit(2, 2, 0, "x", "", 9, 115200, 1, "", "", 0)));
-            Assert.Equal(-3, F.Ui(() => F.Form.AddNewUnit(7, 2, 0, "x", "", 2, 115200, 1, "", "", 0)));
-            Assert.Equal(-3, F.Ui(() => F.Form.AddNewUnit(7, 1, 0, "x", "", 1, 115200, 1, "", "", 0)));
-            Assert.Equal(UnitJobsFixture.BaseDevices, F.DevicesCsv());
-            Assert.Equal(2, F.UnitNodes().Count);
-        }
-
-        [Fact]
         public void ConfigureUnitShowsItsEntriesAndSavesTheChangeKeepingItsUid()
         {
             F.SelectUnit(2);

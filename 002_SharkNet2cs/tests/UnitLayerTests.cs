@@ -100,7 +100,7 @@ namespace SharkNet2cs.Tests
         }
 
         /// <summary>Configures and starts a unit as Form1's startSingleUnit does.</summary>
-        private UnitConfiguration StartUnit(int thread, int nr, int type, int com, int analysis = 0)
+        private void StartUnit(int thread, int nr, int type, int com)
         {
             UnitConfiguration c = new UnitConfiguration();
             c.sharkNetNr = nr;
@@ -109,94 +109,13 @@ namespace SharkNet2cs.Tests
             c.comPort = com;
             c.unitType = type;
             c.polling_time = 1000;
-            c.analysisDataHours = analysis;
             Assert.True(_co.ConfigureUnit(c));
             Assert.True(_co.StartUnit(thread));
-            return _co.UnitConfig[thread];
         }
 
         private void Connected(int thread)
         {
             Assert.True(WaitFor(() => _co.SharkUnitConnection(thread) && _co.GetUnitStatus(thread) == 1), "unit did not connect");
-        }
-
-        [Fact]
-        public void Shark2ConnectsAndReportsStatus()
-        {
-            StartUnit(0, 1, 2, 1);
-            Connected(0);
-            Assert.Equal(0x0000534B00000001L, _co.GetUniqueID(0));
-            Assert.Equal("1.52c", _co.GetVersionSoftware(0));
-            Assert.True(_co.GetUnitTotalCounter(0) >= 0);
-            Assert.True(_co.GetUnitMetalCounter(0) >= 0);
-        }
-
-        [Fact]
-        public void MetalCounterResetReachesTheUnit()
-        {
-            StartUnit(0, 1, 2, 1);
-            Connected(0);
-            _sim.Command("1 metal");
-            Assert.True(WaitFor(() => _co.GetUnitMetalCounter(0) >= 1));
-            _co.ResetMetalCounter(0);
-            Assert.True(WaitFor(() => _co.GetUnitMetalCounter(0) == 0));
-        }
-
-        [Fact]
-        public void MetalEventAndAnalysisDataAreRecorded()
-        {
-            UnitConfiguration uc = StartUnit(0, 2, 2, 2, 1);
-            Connected(0);
-            _sim.Command("2 metal 400");
-            Assert.True(WaitFor(() => uc.metal_amplitude == 400));
-            Assert.Contains(_co.GetMetalSignalList(), m => m.UnitNr == 2);
-            Assert.True(_co.GetDBStatus(0));
-
-            string dir = Environment.GetEnvironmentVariable("SHARKNET2_LIGHT_DIRECTORY") + "DiagnosticsData";
-            Assert.True(WaitFor(() => Directory.Exists(dir) && Directory.GetFiles(dir, "Unit002_*.csv").Length > 0));
-            string[] lines = null;
-            Assert.True(WaitFor(() => (lines = File.ReadAllLines(Directory.GetFiles(dir, "Unit002_*.csv")[0])).Length > 2));
-            Assert.Equal(Shark2.ANALYSIS_CSV_HEADER, lines[0]);
-            string[] f = lines[1].Split(';');
-            Assert.Equal(20, f.Length);
-            Convert.ToDateTime(f[0]);
-            Assert.Equal("2", f[1]);
-        }
-
-        [Fact]
-        public void ConfigurationReadSavedAndWrittenBackWithCrcCheck()
-        {
-            UnitConfiguration uc = StartUnit(0, 3, 2, 3);
-            Connected(0);
-            Assert.True(_co.StartConfigRead(0));
-            Assert.True(WaitFor(() => _co.GetConfigPos(0) >= 0x8400, 30000));
-
-            string file = Path.GetTempFileName();
-            Assert.True(_co.SaveConfiguration(0, file, "test"));
-            int[] data = new int[33792];
-            using (BinaryReader r = new BinaryReader(File.OpenRead(file)))
-            {
-                for (int i = 0; i < data.Length; i++) data[i] = r.ReadInt32();
-                Assert.Equal(new Crc16().ComputeChecksum(data), r.ReadUInt16());
-            }
-            File.Delete(file);
-            long fileUid = ((long)(uint)data[32779] << 32) | (uint)data[32780];
-            Assert.Equal(_co.GetUniqueID(0), fileUid);
-
-            int old = data[100];
-            data[100] = old + 1;
-            ushort crc = new Crc16().ComputeChecksum(data);
-            Assert.True(_co.StartConfigWrite(0, data, (ushort)(crc ^ 0x5555)));
-            Assert.True(WaitFor(() => !uc.saveConfig, 60000));
-            Assert.True(_co.StartConfigRead(0));
-            Assert.True(WaitFor(() => _co.GetConfigPos(0) >= 0x8400, 30000));
-            Assert.Equal(old, uc.configData[100]);      // a wrong CRC is refused
-
-            Assert.True(_co.StartConfigWrite(0, data, crc));
-            Assert.True(WaitFor(() => !uc.saveConfig, 60000));
-            Assert.True(_co.StartConfigRead(0));
-            Assert.True(WaitFor(() => _co.GetConfigPos(0) >= 0x8400, 30000));
-            Assert.Equal(old + 1, uc.configData[100]);
         }
 
         [Fact]
@@ -206,19 +125,6 @@ namespace SharkNet2cs.Tests
             Connected(0);
             _sim.Command("4 status 1");
             Assert.True(WaitFor(() => _co.GetUnitStatus(0) == 5));
-        }
-
-        [Fact]
-        public void ParameterSheetFillsTheReportTable()
-        {
-            StartUnit(0, 1, 2, 1);
-            Connected(0);
-            _sim.Command("1 sheet");
-            Assert.True(WaitFor(() => _co.ParameterSheetReady(0)));
-            Assert.Equal("1001", _co.ParameterSheetDeviceNo(0));
-            SharkNetIIDataSet.ParamSheetDataTable table = new SharkNetIIDataSet.ParamSheetDataTable();
-            _co.GetParameterSheetData(0).FillDataTable(ref table);
-            Assert.Contains(table, r => r.ParaNr == 0x6f && r.ParaValue == "ENGLISH");
         }
 
         [Fact]

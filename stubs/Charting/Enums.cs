@@ -1,27 +1,24 @@
-// Stand-in for the framework's Charting controls (Mono's copy does not work): the enumerations the callers set.
+// Stand-in for the framework's Charting controls (Mono's copy does not work): the enumeration members the callers
+// set (TextOrientation.Auto is the default the drawing tells from Horizontal).
 using System;
 
 namespace System.Windows.Forms.DataVisualization.Charting
 {
-    public enum SeriesChartType { Point, FastLine, Line, Column, RangeColumn }
+    public enum SeriesChartType { Point, Line, Column, RangeColumn }
 
-    public enum ChartValueType { Auto, Double, Single, Int32, Int64, String, DateTime }
+    public enum ChartValueType { Int32 }
 
-    public enum DateTimeIntervalType { Auto, Number, Years, Months, Weeks, Days, Hours, Minutes, Seconds, Milliseconds, NotSet }
+    public enum DateTimeIntervalType { Number }
 
-    public enum TextOrientation { Auto, Horizontal, Rotated90, Rotated270, Stacked }
+    public enum TextOrientation { Auto, Horizontal }
 
-    public enum LabelMarkStyle { None, SideMark, LineSideMark, Box }
+    public enum LabelMarkStyle { None }
 
-    public enum ChartDashStyle { NotSet, Dash, DashDot, DashDotDot, Dot, Solid }
-
-    [Flags]
-    public enum AreaAlignmentOrientations { None = 0, Vertical = 1, Horizontal = 2, All = 3 }
+    public enum ChartDashStyle { Dash, DashDot, DashDotDot, Dot, Solid }
 
     [Flags]
-    public enum LabelAutoFitStyles
-    {
-        None = 0, IncreaseFont = 1, DecreaseFont = 2, StaggeredLabels = 4,
-        LabelsAngleStep30 = 8, LabelsAngleStep45 = 16, LabelsAngleStep90 = 32, WordWrap = 64
-    }
+    public enum AreaAlignmentOrientations { Vertical = 1, Horizontal = 2 }
+
+    [Flags]
+    public enum LabelAutoFitStyles { IncreaseFont = 1, DecreaseFont = 2, WordWrap = 64 }
 }

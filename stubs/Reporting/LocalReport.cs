@@ -1,6 +1,6 @@
 // Stand-in for Microsoft.Reporting.WinForms.LocalReport (not served here). It keeps the report name, data sources and
 // parameters, and Render gives a plain rendering of the parameters and the rows of the data sources (no layout from
-// the report definition): PDF, a .docx for WORD/WORDOPENXML, tab-separated text for Excel, PNG pages for Image.
+// the report definition): PDF, a .docx for WORDOPENXML, tab-separated text for Excel, PNG pages for Image.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -27,11 +27,8 @@ namespace Microsoft.Reporting.WinForms
         public LocalReport() { DataSources = new ReportDataSourceCollection(); }
 
         public string ReportEmbeddedResource { get; set; }
-        public string ReportPath { get; set; }
         public string DisplayName { get; set; }
         public ReportDataSourceCollection DataSources { get; private set; }
-
-        public void SetParameters(ReportParameter parameter) { SetParameters(new[] { parameter }); }
 
         public void SetParameters(IEnumerable<ReportParameter> newParameters)
         {
@@ -62,12 +59,10 @@ namespace Microsoft.Reporting.WinForms
                 case "PDF":
                     mimeType = "application/pdf"; fileNameExtension = "pdf";
                     return Pdf(lines);
-                case "WORD":
                 case "WORDOPENXML":
                     mimeType = "application/vnd.openxmlformats-officedocument.wordprocessingml.document"; fileNameExtension = "docx";
                     return Docx(lines);
                 case "EXCEL":
-                case "EXCELOPENXML":
                     mimeType = "text/tab-separated-values"; fileNameExtension = "xls";
                     return Encoding.UTF8.GetBytes(string.Join("\r\n", lines) + "\r\n");
                 case "IMAGE":

@@ -9,10 +9,7 @@ namespace Microsoft.Reporting.WinForms
 {
     public class ReportParameter
     {
-        public ReportParameter() { Values = new StringCollection(); }
-        public ReportParameter(string name) : this() { Name = name; }
-        public ReportParameter(string name, string value) : this(name) { Values.Add(value); }
-        public ReportParameter(string name, string[] values) : this(name) { Values.AddRange(values); }
+        public ReportParameter(string name, string value) { Name = name; Values = new StringCollection { value }; }
 
         public string Name { get; set; }
         public StringCollection Values { get; private set; }
@@ -21,7 +18,6 @@ namespace Microsoft.Reporting.WinForms
     public class ReportDataSource
     {
         public ReportDataSource() { }
-        public ReportDataSource(string name) { Name = name; }
         public ReportDataSource(string name, object dataSourceValue) { Name = name; Value = dataSourceValue; }
 
         public string Name { get; set; }
@@ -30,31 +26,14 @@ namespace Microsoft.Reporting.WinForms
 
     public sealed class ReportDataSourceCollection : Collection<ReportDataSource>
     {
-        public ReportDataSource this[string name]
-        {
-            get { foreach (ReportDataSource ds in this) if (ds.Name == name) return ds; return null; }
-        }
     }
-
-    public enum Severity { Error, Warning }
 
     public sealed class Warning
     {
-        public Warning(string code, string message, Severity severity) { Code = code; Message = message; Severity = severity; }
-        public string Code { get; private set; }
-        public string Message { get; private set; }
-        public Severity Severity { get; private set; }
     }
 
     public sealed class RenderingCompleteEventArgs : EventArgs
     {
-        public RenderingCompleteEventArgs(Warning[] warnings, string[] streamIds, Exception exception)
-        {
-            Warnings = warnings; StreamIds = streamIds; Exception = exception;
-        }
-        public Warning[] Warnings { get; private set; }
-        public string[] StreamIds { get; private set; }
-        public Exception Exception { get; private set; }
     }
 
     public delegate void RenderingCompleteEventHandler(object sender, RenderingCompleteEventArgs e);

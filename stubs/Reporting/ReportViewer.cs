@@ -61,7 +61,7 @@ namespace Microsoft.Reporting.WinForms
                 error = ex;
             }
             SetStatus(error == null);
-            if (RenderingComplete != null) RenderingComplete(this, new RenderingCompleteEventArgs(new Warning[0], new string[0], error));
+            if (RenderingComplete != null) RenderingComplete(this, new RenderingCompleteEventArgs());
         }
 
         public DialogResult PrintDialog()

@@ -33,6 +33,8 @@ namespace UnitSim
             return weight > 0 ? weight : round[_next++ % round.Length];
         }
 
+        protected abstract void ProductPassed(double weight);
+
         public override bool Command(string cmd, string arg)
         {
             if (cmd != "weight") return base.Command(cmd, arg);
@@ -53,7 +55,7 @@ namespace UnitSim
         /// <summary>Weights go out as six digits in 0.1 g; the program scales them (ScaleWeightCW, 0.1).</summary>
         static string T(double w) { return ((int)Math.Round(w * 10)).ToString("D6"); }
 
-        public override void ProductPassed(double weight)
+        protected override void ProductPassed(double weight)
         {
             weight = NextWeight(weight);
             int grade = Weigh(weight);
@@ -83,18 +85,18 @@ namespace UnitSim
     class TeltekUnit : CheckweigherUnit
     {
         int _batch = 1;
-        double _sum;
+        double _sum, _sumSquares;
         int _sumCount;
 
         public TeltekUnit(int nr, Port port) : base(nr, port) { }
 
         void Line(string s) { Send(s + "\r\n"); }
 
-        public override void ProductPassed(double weight)
+        protected override void ProductPassed(double weight)
         {
             weight = NextWeight(weight);
             int grade = Weigh(weight);
-            if (grade == 1) { _sum += weight; _sumCount++; }
+            if (grade == 1) { _sum += weight; _sumSquares += weight * weight; _sumCount++; }
             // Grade codes on the line: '0' under, '2' pass, '1' over.
             Line("B" + W(weight, "0000.0") + "021"[grade]);
         }
@@ -106,7 +108,7 @@ namespace UnitSim
             if (f == "E")
             {
                 CountPass = CountUnder = CountOver = CountMetal = 0;
-                _sum = _sumCount = 0;
+                _sum = _sumSquares = _sumCount = 0;
                 Program.Log("unit " + Nr + ": COUNTERS RESET");
                 Line("E");
                 return;
@@ -134,7 +136,7 @@ namespace UnitSim
                 case 'S': Line("S00000"); break;
                 case 'U': Line("U" + ProductName); break;
                 case 'V': Line("V" + W(_sumCount > 0 ? _sum / _sumCount : 0, "0000.00")); break;
-                case 'W': Line("W" + W(1.5, "0.00")); break;
+                case 'W': Line("W" + W(_sumCount > 1 ? Math.Sqrt(Math.Max(0, (_sumSquares - _sum * _sum / _sumCount) / (_sumCount - 1))) : 0, "0.00")); break;
             }
         }
     }

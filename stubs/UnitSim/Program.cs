@@ -2,7 +2,7 @@
 // one RS-485 port) and FINE and Teltek checkweighers on the TCP ports that stubs/SerialPort.cs maps the
 // program's COM ports to, answering the frames SharkUnits.cs, RS485Handler.cs and Checkweigher.cs send.
 //
-//   mono UnitSim.exe [--seconds N] [--base P] [--products-every S] [--verbose] (devices.csv | COMn=kind:nr[,nr..][:uid] ...)
+//   mono UnitSim.exe [--seconds N] [--base P] [--verbose] (devices.csv | COMn=kind:nr[,nr..][:uid] ...)
 //   kind: shark2, shark1, fine, teltek; devices.csv as the program keeps it (UnitType 2, 1/3, 10/12/13, 11).
 //
 // Commands on stdin, one a line: "<unitNr> <command> [args]":
@@ -27,9 +27,8 @@ namespace UnitSim
     static class Program
     {
         public static bool Verbose;
-        public static int ProductsEvery;
         static readonly Dictionary<int, Unit> units = new Dictionary<int, Unit>();
-        static Timer stopTimer, productTimer;
+        static Timer stopTimer;
 
         public static void Log(string s)
         {
@@ -46,14 +45,13 @@ namespace UnitSim
             {
                 if (args[i] == "--seconds") seconds = int.Parse(args[++i]);
                 else if (args[i] == "--base") tcpBase = int.Parse(args[++i]);
-                else if (args[i] == "--products-every") ProductsEvery = int.Parse(args[++i]);
                 else if (args[i] == "--verbose") Verbose = true;
                 else if (args[i].EndsWith(".csv", StringComparison.OrdinalIgnoreCase)) ports.AddRange(ReadDevices(args[i]));
                 else ports.Add(ParseSpec(args[i]));
             }
             if (ports.Count == 0)
             {
-                Console.Error.WriteLine("usage: UnitSim [--seconds N] [--base P] [--products-every S] [--verbose] (devices.csv | COMn=shark2|shark1|fine|teltek:nr[,nr..][:uid] ...)");
+                Console.Error.WriteLine("usage: UnitSim [--seconds N] [--base P] [--verbose] (devices.csv | COMn=shark2|shark1|fine|teltek:nr[,nr..][:uid] ...)");
                 return 2;
             }
             foreach (Port p in ports)
@@ -62,8 +60,6 @@ namespace UnitSim
                 p.Start(tcpBase);
             }
             if (seconds > 0) stopTimer = new Timer(_ => Environment.Exit(0), null, seconds * 1000, Timeout.Infinite);
-            if (ProductsEvery > 0)
-                productTimer = new Timer(_ => { foreach (Unit u in units.Values) lock (u) u.ProductPassed(0); }, null, ProductsEvery * 1000, ProductsEvery * 1000);
 
             string line;
             while ((line = Console.In.ReadLine()) != null)
@@ -233,7 +229,6 @@ namespace UnitSim
             Status = int.Parse(arg);
             return true;
         }
-        public virtual void ProductPassed(double weight) { }
         protected void Send(string frame) { Port.Send(frame); }
     }
 
@@ -248,7 +243,7 @@ namespace UnitSim
             {
                 // An RS-485 line turns round only after the sender drops DTR (10 ms); answer later.
                 Thread.Sleep(50);
-                Send(Shark2Protocol.Shark1Reply(Nr, Status));
+                Send(UnitFrames.Shark1Reply(Nr, Status));
             }
         }
     }

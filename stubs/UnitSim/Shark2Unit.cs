@@ -1,6 +1,6 @@
 // Stand-in for a Shark-2 unit (part of stubs/UnitSim): status and counters, clock, a screen that shows the
 // keys and commands received, configuration memory, firmware upload, parameter sheets, metal events and
-// analysis data. Frame layouts come from the program's Shark2Interface/Shark2Protocol.cs.
+// analysis data. Its frames are built in UnitFrames.cs.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -76,7 +76,7 @@ namespace UnitSim
             {
                 case 0x0000:
                     Count();
-                    Send(Shark2Protocol.StatusFrame(Nr, _metalCounter, _productCounter, _uid, _swVersion, Status));
+                    Send(UnitFrames.StatusFrame(Nr, _metalCounter, _productCounter, _uid, _swVersion, Status));
                     if (_analysis) SendAnalysis(10);
                     break;
                 case 0x0801: _analysis = d.Length >= 4 && Hex(d, 2, 2) != 0; break;
@@ -88,8 +88,8 @@ namespace UnitSim
                     break;
                 case 0x0003:
                     int pidx = Hex(d, 0, 4);
-                    if (pidx == Shark2Protocol.PARAM_RESET_METAL_COUNTER) { _metalCounter = 0; Event("METAL COUNTER RESET"); }
-                    else if (pidx == Shark2Protocol.PARAM_RESET_PRODUCT_COUNTER) { _productCounter = 0; Event("PRODUCT COUNTER RESET"); }
+                    if (pidx == UnitFrames.PARAM_RESET_METAL_COUNTER) { _metalCounter = 0; Event("METAL COUNTER RESET"); }
+                    else if (pidx == UnitFrames.PARAM_RESET_PRODUCT_COUNTER) { _productCounter = 0; Event("PRODUCT COUNTER RESET"); }
                     else { _params[pidx] = (int)Convert.ToUInt32(d.Substring(4, 8), 16); Event(string.Format("PASSWORD {0:X4}", pidx)); }
                     break;
                 case 0x0008:
@@ -153,8 +153,6 @@ namespace UnitSim
             _lastCount = _lastCount.AddSeconds(n);
         }
 
-        public override void ProductPassed(double weight) { _productCounter++; }
-
         void SendAnalysis(int samples)
         {
             for (int i = 0; i < samples; i++, _dataPos++)
@@ -192,12 +190,12 @@ namespace UnitSim
                     for (int x = 0; x < Shark2Protocol.SCREEN_WIDTH; x++)
                         if (bmp.GetPixel(x, y).GetBrightness() < 0.5f) raw[y * bpr + x / 8] |= (byte)(0x80 >> (x & 7));
             }
-            int step = Shark2Protocol.SCREEN_ROWS_PER_FRAME;
+            int step = UnitFrames.SCREEN_ROWS_PER_FRAME;
             for (int row = 0; row < h; row += step)
             {
-                bool changed = _lastScreen == null || type != Shark2Protocol.SCREEN_REQUEST_CHANGES;
+                bool changed = _lastScreen == null || type != UnitFrames.SCREEN_REQUEST_CHANGES;
                 for (int k = row * bpr; !changed && k < (row + step) * bpr; k++) changed = raw[k] != _lastScreen[k];
-                if (changed) Send(Shark2Protocol.ScreenFrame(row, step, Shark2Protocol.RleEncode(raw, row * bpr, step * bpr)));
+                if (changed) Send(UnitFrames.ScreenFrame(row, step, UnitFrames.RleEncode(raw, row * bpr, step * bpr)));
             }
             _lastScreen = raw;
         }
@@ -210,20 +208,20 @@ namespace UnitSim
                 case "metal":
                     Count();
                     _metalCounter++;
-                    Send(Shark2Protocol.MetalFrame(Clock, a.Length > 0 ? int.Parse(a[0]) : 250, 450, _metalCounter, _productCounter, _productNr, 1234));
+                    Send(UnitFrames.MetalFrame(Clock, a.Length > 0 ? int.Parse(a[0]) : 250, 450, _metalCounter, _productCounter, _productNr, 1234));
                     Event("METAL " + _metalCounter);
                     return true;
                 case "teach": _teach = true; Send("#000D" + Nr.ToString("X2") + "!"); return true;
                 case "stopteach": _teach = false; Send("#0012" + Nr.ToString("X2") + "!"); return true;
                 case "freeze": _freezeMode = int.Parse(a[0]); Send("#0011" + _freezeMode.ToString("X2") + "!"); return true;
-                case "name": _productName = arg; Send("#000E" + Nr.ToString("X2") + Shark2Protocol.HexText(arg) + "!"); return true;
+                case "name": _productName = arg; Send("#000E" + Nr.ToString("X2") + UnitFrames.HexText(arg) + "!"); return true;
                 case "password": Send("#0014" + int.Parse(a[0]).ToString("X4") + int.Parse(a[1]).ToString("X8") + "!"); return true;
                 case "param":
                     int idx = int.Parse(a[0]), val = int.Parse(a[1]);
                     _params[idx] = val;
                     Send("#0001" + Nr.ToString("X2") + idx.ToString("X4") + idx.ToString("X4") + val.ToString("X8") + "!");
                     return true;
-                case "board": Send(Shark2Protocol.BoardFrame(Nr, int.Parse(a[0]), Clock)); Event("BOARD " + a[0]); return true;
+                case "board": Send(UnitFrames.BoardFrame(Nr, int.Parse(a[0]), Clock)); Event("BOARD " + a[0]); return true;
                 case "login": Send("#0200" + int.Parse(a[0]).ToString("X8") + "!"); return true;
                 case "sheet": SendSheet(); return true;
                 case "oldsheet": SendOldSheet(); return true;
@@ -236,13 +234,13 @@ namespace UnitSim
             int device = 1000 + Nr, project = 4711;
             Send("#0703" + device.ToString("X8") + project.ToString("X8") + "!");
             Send("#0700!");
-            Send(Shark2Protocol.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0x6f, "LANGUAGE", "ENGLISH"));
-            Send(Shark2Protocol.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0xf4, "VERSION", "1.52c"));
-            Send(Shark2Protocol.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0x3b4, "DEVICE NR", device.ToString()));
-            Send(Shark2Protocol.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0xdd, "PROJECT NR", project.ToString()));
-            Send(Shark2Protocol.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0xee, "MODULE NR", "M" + Nr));
-            Send(Shark2Protocol.ParamSheetLineFrame(2, "PRODUCT", "MAIN/PRODUCT", 0x120, "PRODUCT NAME", _productName));
-            Send(Shark2Protocol.ParamSheetLineFrame(2, "PRODUCT", "MAIN/PRODUCT", 0x121, "SENSITIVITY", "80"));
+            Send(UnitFrames.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0x6f, "LANGUAGE", "ENGLISH"));
+            Send(UnitFrames.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0xf4, "VERSION", "1.52c"));
+            Send(UnitFrames.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0x3b4, "DEVICE NR", device.ToString()));
+            Send(UnitFrames.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0xdd, "PROJECT NR", project.ToString()));
+            Send(UnitFrames.ParamSheetLineFrame(1, "SYSTEM", "MAIN/SYSTEM", 0xee, "MODULE NR", "M" + Nr));
+            Send(UnitFrames.ParamSheetLineFrame(2, "PRODUCT", "MAIN/PRODUCT", 0x120, "PRODUCT NAME", _productName));
+            Send(UnitFrames.ParamSheetLineFrame(2, "PRODUCT", "MAIN/PRODUCT", 0x121, "SENSITIVITY", "80"));
             Send("#0702!");
             Event("SHEET SENT");
         }
@@ -250,7 +248,7 @@ namespace UnitSim
         void SendOldSheet()
         {
             Action<int, int, string, string> line = (idx, val, name, text) =>
-                Send("#000A" + idx.ToString("X8") + val.ToString("X8") + Shark2Protocol.HexText(name + "\t" + text) + "!");
+                Send("#000A" + idx.ToString("X8") + val.ToString("X8") + UnitFrames.HexText(name + "\t" + text) + "!");
             line(1, 80, "SENSITIVITY", "80");
             line(1036, 300, "MAGNETISATION", "300");
             for (int i = 0; i < 64; i++)
@@ -258,7 +256,7 @@ namespace UnitSim
                 int r = 200 + (int)(100 * Math.Sin(i * Math.PI / 32));
                 line(1088 + i, r | (r / 2 << 16), "TEACH AREA " + i, r.ToString());
             }
-            Send(Shark2Protocol.StatusFrame(Nr, _metalCounter, _productCounter, _uid, _swVersion, Status));
+            Send(UnitFrames.StatusFrame(Nr, _metalCounter, _productCounter, _uid, _swVersion, Status));
             Event("OLD SHEET SENT");
         }
     }

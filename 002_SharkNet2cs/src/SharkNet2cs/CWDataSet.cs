@@ -103,12 +103,12 @@ namespace SharkNet2cs
 namespace SharkNet2cs.CWDataSetTableAdapters
 {
     // Only declared by Form1's designer; the checkweigher data comes from the units and the CSV files.
-    [DesignerCategory("code")] public partial class ProductWeightsTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class BatchesTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductGroupsTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductNamesTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductMapTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductViewTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductListViewTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
+    [DesignerCategory("code")] public partial class ProductWeightsTableAdapter : System.ComponentModel.Component { }
+    [DesignerCategory("code")] public partial class BatchesTableAdapter : System.ComponentModel.Component { }
+    [DesignerCategory("code")] public partial class ProductGroupsTableAdapter : System.ComponentModel.Component { }
+    [DesignerCategory("code")] public partial class ProductNamesTableAdapter : System.ComponentModel.Component { }
+    [DesignerCategory("code")] public partial class ProductMapTableAdapter : System.ComponentModel.Component { }
+    [DesignerCategory("code")] public partial class ProductViewTableAdapter : System.ComponentModel.Component { }
+    [DesignerCategory("code")] public partial class ProductListViewTableAdapter : System.ComponentModel.Component { }
     [DesignerCategory("code")] public partial class TableAdapterManager : System.ComponentModel.Component { }
 }

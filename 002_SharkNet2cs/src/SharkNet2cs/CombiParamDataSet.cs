@@ -40,5 +40,5 @@ namespace SharkNet2cs
 namespace SharkNet2cs.CombiParamDataSetTableAdapters
 {
     // Only declared by Form1's designer.
-    [DesignerCategory("code")] public partial class CombiParamTableAdapter : System.ComponentModel.Component { public bool ClearBeforeFill { get; set; } = true; }
+    [DesignerCategory("code")] public partial class CombiParamTableAdapter : System.ComponentModel.Component { }
 }

@@ -397,9 +397,9 @@ namespace SharkNet2cs
                     // have been validated before a restart is sent.
                     if (dlg.pwdValidated)
                     {
-                        // Unit number 0 means no single unit is selected (in the tree and the
-                        // dialog), and the restart then goes to every unit.
-                        if (dlg.selectedUnit.Equals(0))
+                        // Unit number 0 means no single unit is selected, and the restart then
+                        // goes to every unit.
+                        if (unitNr.Equals(0))
                         {
                             _coordinator.RestartAllUnits();
                         }

@@ -356,11 +356,6 @@ namespace SharkNet2cs
             this.timerDateTimePicker = new System.Windows.Forms.Timer(this.components);
             this.label15 = new System.Windows.Forms.Label();
             this.columnHeader1 = new System.Windows.Forms.ColumnHeader();
-            this.sqlSelectCommand1 = new System.Data.SqlClient.SqlCommand();
-            this.sqlInsertCommand1 = new System.Data.SqlClient.SqlCommand();
-            this.sqlUpdateCommand1 = new System.Data.SqlClient.SqlCommand();
-            this.sqlDeleteCommand1 = new System.Data.SqlClient.SqlCommand();
-            this.sqlDataAdapter1 = new System.Data.SqlClient.SqlDataAdapter();
             this.metalEventBindingSource = new System.Windows.Forms.BindingSource(this.components);
             this.metalEventTableAdapter = new SharkNet2cs.SharkNetIIDataSetTableAdapters.MetalEventTableAdapter();
             this.productListViewTableAdapter1 = new SharkNet2cs.CWDataSetTableAdapters.ProductListViewTableAdapter();
@@ -4520,11 +4515,9 @@ namespace SharkNet2cs
             // 
             // MetalTableAdapter
             // 
-            this.MetalTableAdapter.ClearBeforeFill = true;
             // 
             // unitsTableAdapter
             // 
-            this.unitsTableAdapter.ClearBeforeFill = true;
             // 
             // timer1
             // 
@@ -4542,7 +4535,6 @@ namespace SharkNet2cs
             // 
             // EventsTableAdapter
             // 
-            this.EventsTableAdapter.ClearBeforeFill = true;
             // 
             // ParameterDataSet
             // 
@@ -4556,11 +4548,9 @@ namespace SharkNet2cs
             // 
             // ParameterTableAdapter
             // 
-            this.ParameterTableAdapter.ClearBeforeFill = true;
             // 
             // paraUpdateTableAdapter
             // 
-            this.paraUpdateTableAdapter.ClearBeforeFill = true;
             // 
             // notifyIcon1
             // 
@@ -4573,7 +4563,6 @@ namespace SharkNet2cs
             // 
             // productCountTableAdapter
             // 
-            this.productCountTableAdapter.ClearBeforeFill = true;
             // 
             // combiDataSet
             // 
@@ -4582,7 +4571,6 @@ namespace SharkNet2cs
             // 
             // combiParamTableAdapter
             // 
-            this.combiParamTableAdapter.ClearBeforeFill = true;
             // 
             // SharkNetIIDataSet
             // 
@@ -4606,11 +4594,9 @@ namespace SharkNet2cs
             // 
             // productWeightsTableAdapter
             // 
-            this.productWeightsTableAdapter.ClearBeforeFill = true;
             // 
             // batchesTableAdapter
             // 
-            this.batchesTableAdapter.ClearBeforeFill = true;
             // 
             // printDocument1
             // 
@@ -4619,23 +4605,18 @@ namespace SharkNet2cs
             // 
             // productGroupsTableAdapter
             // 
-            this.productGroupsTableAdapter.ClearBeforeFill = true;
             // 
             // productNamesTableAdapter
             // 
-            this.productNamesTableAdapter.ClearBeforeFill = true;
             // 
             // productMapTableAdapter
             // 
-            this.productMapTableAdapter.ClearBeforeFill = true;
             // 
             // productViewTableAdapter
             // 
-            this.productViewTableAdapter.ClearBeforeFill = true;
             // 
             // productListViewTableAdapter
             // 
-            this.productListViewTableAdapter.ClearBeforeFill = true;
             // 
             // timerDBCheck
             // 
@@ -4644,7 +4625,6 @@ namespace SharkNet2cs
             // 
             // paramSheetTableAdapter1
             // 
-            this.paramSheetTableAdapter1.ClearBeforeFill = true;
             // 
             // paramSheetBindingSource
             // 
@@ -4658,24 +4638,17 @@ namespace SharkNet2cs
             // 
             // paramSheetTableAdapter
             // 
-            this.paramSheetTableAdapter.ClearBeforeFill = true;
             // 
             // timerDateTimePicker
             // 
             this.timerDateTimePicker.Interval = 3000;
             this.timerDateTimePicker.Tick += new System.EventHandler(this.timerDateTimePicker_Tick);
             // 
-            // sqlDataAdapter1
-            // 
-            this.sqlDataAdapter1.SelectCommand = this.sqlSelectCommand1;
-            // 
             // metalEventTableAdapter
             // 
-            this.metalEventTableAdapter.ClearBeforeFill = true;
             // 
             // productListViewTableAdapter1
             // 
-            this.productListViewTableAdapter1.ClearBeforeFill = true;
             // 
             // timerMemoryLog
             // 
@@ -4684,11 +4657,9 @@ namespace SharkNet2cs
             // 
             // productNameTableAdapter
             // 
-            this.productNameTableAdapter.ClearBeforeFill = true;
             // 
             // combiParamTableAdapter1
             // 
-            this.combiParamTableAdapter1.ClearBeforeFill = true;
             // 
             // timerParamSheet
             // 
@@ -4703,11 +4674,9 @@ namespace SharkNet2cs
             // 
             // metalStatisticsTableAdapter
             // 
-            this.metalStatisticsTableAdapter.ClearBeforeFill = true;
             // 
             // metalStatisticsTableAdapter1
             // 
-            this.metalStatisticsTableAdapter1.ClearBeforeFill = true;
             // 
             // MetalStatisticDataSet
             // 
@@ -4741,7 +4710,6 @@ namespace SharkNet2cs
             // 
             // eventsPVSStatisticsTableAdapter
             // 
-            this.eventsPVSStatisticsTableAdapter.ClearBeforeFill = true;
             // 
             // EventsPVSDataSet
             // 
@@ -4755,11 +4723,9 @@ namespace SharkNet2cs
             // 
             // eventStandbyStatisticsTableAdapter
             // 
-            this.eventStandbyStatisticsTableAdapter.ClearBeforeFill = true;
             // 
             // combiParamTableAdapter2
             // 
-            this.combiParamTableAdapter2.ClearBeforeFill = true;
             // 
             // EventStandbyStatisticsDataSet
             // 
@@ -4778,7 +4744,6 @@ namespace SharkNet2cs
             // 
             // metalProductStatisticsTableAdapter
             // 
-            this.metalProductStatisticsTableAdapter.ClearBeforeFill = true;
             // 
             // metalProductStatisticsDataSet
             // 
@@ -4792,7 +4757,6 @@ namespace SharkNet2cs
             // 
             // productInfoTableAdapter
             // 
-            this.productInfoTableAdapter.ClearBeforeFill = true;
             // 
             // timerDBCountOpSys
             // 
@@ -4806,7 +4770,6 @@ namespace SharkNet2cs
             // 
             // unitStateTableAdapter
             // 
-            this.unitStateTableAdapter.ClearBeforeFill = true;
             // 
             // UnitStateDataSet1
             // 
@@ -4830,7 +4793,6 @@ namespace SharkNet2cs
             // 
             // unitOpStateTableAdapter
             // 
-            this.unitOpStateTableAdapter.ClearBeforeFill = true;
             // 
             // timerMonitorScrolling
             // 

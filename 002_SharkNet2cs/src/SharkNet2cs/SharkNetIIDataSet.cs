@@ -44,7 +44,6 @@ namespace SharkNet2cs
             }
 
             public MetalRow NewMetalRow() { return (MetalRow)NewRow(); }
-            public void AddMetalRow(MetalRow row) { Rows.Add(row); }
             protected override DataRow NewRowFromBuilder(DataRowBuilder builder) { return new MetalRow(builder); }
         }
 
@@ -68,7 +67,6 @@ namespace SharkNet2cs
             public bool IsPhaseNull() { return IsNull("Phase"); }
             public bool IsMetalPosNull() { return IsNull("MetalPos"); }
             public bool IsMetalCounterNull() { return IsNull("MetalCounter"); }
-            public bool IsSetIDNull() { return IsNull("SetID"); }
             public bool IsProductCounterNull() { return IsNull("ProductCounter"); }
             public bool IsBoardIDNull() { return IsNull("BoardID"); }
             public bool IsBatchNrNull() { return IsNull("BatchNr"); }
@@ -81,7 +79,6 @@ namespace SharkNet2cs
             { }
 
             public EventsRow NewEventsRow() { return (EventsRow)NewRow(); }
-            public void AddEventsRow(EventsRow row) { Rows.Add(row); }
             protected override DataRow NewRowFromBuilder(DataRowBuilder builder) { return new EventsRow(builder); }
         }
 
@@ -231,20 +228,20 @@ namespace SharkNet2cs.SharkNetIIDataSetTableAdapters
     }
 
     // The adapters below are only declared by Form1's designer; the program fills nothing through them.
-    [DesignerCategory("code")] public partial class UnitsTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class EventsTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ParameterTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ParaUpdateTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductCountTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ParamSheetTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class MetalEventTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductNameTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class MetalStatisticsTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class EventsPVSStatisticsTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class EventStandbyStatisticsTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class MetalProductStatisticsTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class ProductInfoTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class UnitStateTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
-    [DesignerCategory("code")] public partial class UnitOpStateTableAdapter : Component { public bool ClearBeforeFill { get; set; } = true; }
+    [DesignerCategory("code")] public partial class UnitsTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class EventsTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class ParameterTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class ParaUpdateTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class ProductCountTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class ParamSheetTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class MetalEventTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class ProductNameTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class MetalStatisticsTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class EventsPVSStatisticsTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class EventStandbyStatisticsTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class MetalProductStatisticsTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class ProductInfoTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class UnitStateTableAdapter : Component { }
+    [DesignerCategory("code")] public partial class UnitOpStateTableAdapter : Component { }
     [DesignerCategory("code")] public partial class TableAdapterManager : Component { }
 }
