@@ -282,6 +282,15 @@ namespace SharkNet2cs.Tests
             Assert.True(bars.All(b => b.Value == 100));
             Click("timer1_Tick");
             Assert.True(Field<ToolStripMenuItem>("updateShark2ToolStripMenuItem").Enabled);
+
+            // The unit stays selected in the tree, but the dialog asks for all units: the window tracks them all.
+            int two = Events("unit 2: FIRMWARE OK 4000 BYTES");
+            Answer(Step("OK", f => { All(f).OfType<TextBox>().First().Text = Password; All(f).OfType<CheckBox>().First().Checked = false; }), FileStep("Open", ldr));
+            Click("updateShark2ToolStripMenuItem_Click");
+            progress = Field<UpdateForm>("myUpdateForm");
+            Assert.Equal(0, progress.sharkNetNr);
+            Assert.Equal(Resources.FirmwareUpdateAll, progress.Text);
+            Assert.True(UnitLayerTests.Pump(() => Events("unit 1: FIRMWARE OK 4000 BYTES") == before + 2 && Events("unit 2: FIRMWARE OK 4000 BYTES") == two + 1));
         }
 
         [Fact]

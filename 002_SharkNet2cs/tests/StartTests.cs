@@ -200,6 +200,27 @@ namespace SharkNet2cs.Tests
         }
 
         [Fact]
+        public void XrayUnitsOfType20Or23ShowTheBoardPictureAboveTheEvents()
+        {
+            File.WriteAllText(_dir + "devices.csv", Devices.Remove(Devices.IndexOf("1;2;0")) + "1;22;0;Xray A;;1;9600;0;XA;0;\r\n2;20;0;Xray B;;2;9600;0;XB;0;\r\n");
+            Gui gui = Start(false);
+            try
+            {
+                TreeView tree = gui.Field<TreeView>("treeView1");
+                TableLayoutPanel panel = gui.Field<TableLayoutPanel>("tableLayoutPanel11");
+                ListView events = gui.Field<ListView>("listViewXrayEvents");
+                gui.Do(() => tree.SelectedNode = tree.Nodes[0].Nodes[0]);
+                Assert.Equal(1, gui.On(() => panel.GetRow(events)));
+                gui.Do(() => tree.SelectedNode = tree.Nodes[0].Nodes[1]);
+                Assert.Equal(2, gui.On(() => panel.GetRow(events)));
+            }
+            finally
+            {
+                Exit(gui);
+            }
+        }
+
+        [Fact]
         public void ExitAsksThenStopsTheUnitsAndCloses()
         {
             Gui gui = Start(false);

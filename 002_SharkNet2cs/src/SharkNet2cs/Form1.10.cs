@@ -937,7 +937,10 @@ namespace SharkNet2cs
                     }
                 }
             }
-            catch {}
+            catch (Exception err)
+            {
+                MessageBox.Show(err.Message, Resources.ApplicationCaption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
+            }
         }
 
         static bool PowerAvailabilityRequestsSupported()

@@ -55,6 +55,7 @@ namespace SharkNet2cs
                 if (currentPowerRequest != IntPtr.Zero)
                 {
                     PowerClearRequest(currentPowerRequest, PowerRequestType.PowerRequestSystemRequired);
+                    CloseHandle(currentPowerRequest);
                     currentPowerRequest = IntPtr.Zero;
                 }
 
@@ -75,10 +76,11 @@ namespace SharkNet2cs
                     }
                 }
 
-                // If setting the request fails, the handle is dropped, so EnableStandby will not
-                // try to clear it later.
+                // If setting the request fails, the handle is closed and dropped, so EnableStandby
+                // will not try to clear it later.
                 if (!PowerSetRequest(currentPowerRequest, PowerRequestType.PowerRequestSystemRequired))
                 {
+                    CloseHandle(currentPowerRequest);
                     currentPowerRequest = IntPtr.Zero;
                     int lastError = Marshal.GetLastWin32Error();
                     if (lastError != 0)
@@ -111,10 +113,11 @@ namespace SharkNet2cs
             {
                 if (currentPowerRequest != IntPtr.Zero)
                 {
-                    // The handle is set to zero whether or not the clear succeeds, so a second
-                    // call does nothing.
+                    // The handle is closed and set to zero whether or not the clear succeeds, so a
+                    // second call does nothing.
                     if (!PowerClearRequest(currentPowerRequest, PowerRequestType.PowerRequestSystemRequired))
                     {
+                        CloseHandle(currentPowerRequest);
                         currentPowerRequest = IntPtr.Zero;
                         int lastError = Marshal.GetLastWin32Error();
                         if (lastError != 0)
@@ -124,6 +127,7 @@ namespace SharkNet2cs
                     }
                     else
                     {
+                        CloseHandle(currentPowerRequest);
                         currentPowerRequest = IntPtr.Zero;
                     }
                 }
@@ -534,10 +538,10 @@ namespace SharkNet2cs
                 // read IPAddress from its Parameters.
                 string basePath = @"SYSTEM\CurrentControlSet\";
                 RegistryKey lm = Registry.LocalMachine;
-                RegistryKey baseKey = lm.OpenSubKey(basePath);
+                using RegistryKey baseKey = lm.OpenSubKey(basePath);
 
                 //Settings for DigiPort Devices
-                RegistryKey enumKey = baseKey.OpenSubKey(@"Enum\DGRPPORT\");
+                using RegistryKey enumKey = baseKey.OpenSubKey(@"Enum\DGRPPORT\");
 
                 if (enumKey != null)
                 {
@@ -547,7 +551,7 @@ namespace SharkNet2cs
                     object owningMPSInstance = string.Empty;
                     for (int deviceNameIndex = 0; deviceNameIndex < enumEntries.GetLength(0); deviceNameIndex++)
                     {
-                        RegistryKey deviceKey = enumKey.OpenSubKey(enumEntries[deviceNameIndex] + @"\");
+                        using RegistryKey deviceKey = enumKey.OpenSubKey(enumEntries[deviceNameIndex] + @"\");
                         if (deviceKey == null)
                             break;
                         //get SubEntry Names
@@ -555,7 +559,7 @@ namespace SharkNet2cs
                         string[] deviceEntry = deviceKey.GetSubKeyNames();
                         for (int deviceNumberIndex = 0; deviceNumberIndex < deviceEntry.GetLength(0); deviceNumberIndex++)
                         {
-                            RegistryKey deviceConfigPath = deviceKey.OpenSubKey(deviceEntry[deviceNumberIndex] +
+                            using RegistryKey deviceConfigPath = deviceKey.OpenSubKey(deviceEntry[deviceNumberIndex] +
                                                                               @"\Device Parameters\");
 
                             if (deviceConfigPath != null)
@@ -578,7 +582,7 @@ namespace SharkNet2cs
 
                     if (!owningMPSInstance.Equals(string.Empty))
                     {
-                        RegistryKey devicePath = baseKey.OpenSubKey(@"Enum\" + owningMPSInstance);
+                        using RegistryKey devicePath = baseKey.OpenSubKey(@"Enum\" + owningMPSInstance);
                         if (devicePath != null)
                         {
                             object ClassGUIDKey = devicePath.GetValue("ClassGUID", string.Empty);
@@ -588,7 +592,7 @@ namespace SharkNet2cs
                                 string[] deviceName = owningMPSInstance.ToString().Split('\\');
                                 string regkeyName = deviceName[deviceName.GetLength(0) - 1];
 
-                                RegistryKey deviceRegClass = baseKey.OpenSubKey(@"Control\Class\" + ClassGUIDKey.ToString() + @"\" + regkeyName + @"\Parameters");
+                                using RegistryKey deviceRegClass = baseKey.OpenSubKey(@"Control\Class\" + ClassGUIDKey.ToString() + @"\" + regkeyName + @"\Parameters");
 
                                 if (deviceRegClass != null)
                                 {

@@ -115,7 +115,8 @@ namespace SharkNet2cs
 
 							// Grid fill runs on a separate thread, and each grid access inside it
 							// goes back to the UI thread through Invoke.
-							Thread thread = new Thread(() => FillWeightsdataGridView(ThreadID, showGridViewBatchIndex, wfPath));
+							// Fills one at a time, so a new request waits for the running fill.
+							Thread thread = new Thread(() => { lock (GridViewProductWeights) FillWeightsdataGridView(ThreadID, showGridViewBatchIndex, wfPath); });
 							thread.Start();
 						}
 					}
@@ -402,9 +403,9 @@ namespace SharkNet2cs
 				int numUnits = SNETDevices.Count;
 
 
-				// Index of the selected node among its siblings; it is used again after rebuild
+				// Index of the selected unit node among the units; it is used again after rebuild
 				// only if it still fits under the root.
-				int selLogUnitnr = (treeView1.SelectedNode != null) ? treeView1.SelectedNode.Index : -1;
+				int selLogUnitnr = (treeView1.SelectedNode != null && treeView1.SelectedNode.Level == 1) ? treeView1.SelectedNode.Index : -1;
 
 				treeView1.BeginUpdate();
 				treeView1.Nodes.Clear();

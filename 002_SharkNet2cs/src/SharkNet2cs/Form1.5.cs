@@ -485,13 +485,19 @@ namespace SharkNet2cs
                             }
                         }
                         // For types other than 20 and 0x17 the picture box is hidden and the event
-                        // list takes over its row.
+                        // list takes over its row; for those two it is shown above the list again.
                         if ((this.selectedUnitType != 20) && (this.selectedUnitType != 0x17))
                         {
                             this.pictureBox5.Visible = false;
                             this.tableLayoutPanel11.SetRow(this.listViewXrayEvents, 1);
                             this.tableLayoutPanel11.SetRowSpan(this.listViewXrayEvents, 2);
 
+                        }
+                        else
+                        {
+                            this.pictureBox5.Visible = true;
+                            this.tableLayoutPanel11.SetRow(this.listViewXrayEvents, 2);
+                            this.tableLayoutPanel11.SetRowSpan(this.listViewXrayEvents, 1);
                         }
                         this.bXRAYselected = true;
                         this.bCWselected = false;
@@ -849,9 +855,7 @@ namespace SharkNet2cs
                         if ((Convert.ToInt32(this.SNETDevices[i].UnitActive) & 1) != 0)
                         {
                             int unitNr = this.SNETDevices[i].UnitNr;
-                            // Because of the && short-circuit, no more units are started after the
-                            // first one fails.
-                            flag = flag && this.startSingleUnit(unitNr);
+                            flag = this.startSingleUnit(unitNr) && flag;
                         }
                     }
                     if (!flag)

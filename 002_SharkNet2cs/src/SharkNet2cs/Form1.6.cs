@@ -64,9 +64,8 @@ namespace SharkNet2cs
 					this.timerViewer.Enabled = this.IsSharkNetViewer;
 					this.timerDBCheck.Enabled = !this.IsSharkNetViewer;
 				}
-				// The secondary form is closed even when the close was cancelled, because this
-				// step runs on both branches.
-				if (this.mfsForm != null)
+				// The secondary form is closed only when the close goes ahead.
+				if (!e.Cancel && this.mfsForm != null)
 				{
 					this.mfsForm.Close();
 				}
@@ -623,7 +622,7 @@ namespace SharkNet2cs
 				// This draws into the picture box's Image, so that Image must already exist; a
 				// null Image ends in the catch and nothing is drawn.
 				Graphics graphics = Graphics.FromImage(pb.Image);
-				Pen pen = new Pen(Color.Black);
+				using Pen pen = new Pen(Color.Black);
 				graphics.Clear(Color.White);
 				graphics.DrawLine(pen, new Point(0, height / 2), new Point(width - 1, height / 2));
 				graphics.DrawLine(pen, new Point(width / 2, 0), new Point(width / 2, height - 1));

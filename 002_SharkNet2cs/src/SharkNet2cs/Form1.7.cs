@@ -175,7 +175,7 @@ namespace SharkNet2cs
 
                     // FileMode.Create truncates an existing file; overwriting has already been
                     // confirmed by OverwritePrompt.
-                    FileStream fs = new FileStream(sfd.FileName, FileMode.Create);
+                    using FileStream fs = new FileStream(sfd.FileName, FileMode.Create);
                     fs.Write(bytes, 0, bytes.Length);
                     fs.Close();
                 }
@@ -199,10 +199,9 @@ namespace SharkNet2cs
             myPane.XAxis.Scale.Format = Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern + " " + Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern;
             myPane.XAxis.Scale.MinorUnit = ZedGraph.DateUnit.Minute;
             myPane.XAxis.Scale.MajorUnit = ZedGraph.DateUnit.Minute;
-            // XDate(0,0,0,1,...) stands for a one-hour span and XDate(0,0,1,...) for a one-day
-            // span, used as step sizes, while the unit is set to minutes.
-            myPane.XAxis.Scale.MinorStep = new ZedGraph.XDate(0, 0, 0, 1, 0, 0, 0);
-            myPane.XAxis.Scale.MajorStep = new ZedGraph.XDate(0, 0, 1, 0, 0, 0, 0);
+            // The steps count the unit, minutes: one hour and one day.
+            myPane.XAxis.Scale.MinorStep = 60;
+            myPane.XAxis.Scale.MajorStep = 1440;
             myPane.XAxis.Scale.Min = new ZedGraph.XDate(datePickerStart.Value.Year, datePickerStart.Value.Month, datePickerStart.Value.Day, timePickerStart.Value.Hour, timePickerStart.Value.Minute, timePickerStart.Value.Second);
             myPane.XAxis.Scale.Max = new ZedGraph.XDate(datePickerEnd.Value.Year, datePickerEnd.Value.Month, datePickerEnd.Value.Day, timePickerEnd.Value.Hour, timePickerEnd.Value.Minute, timePickerEnd.Value.Second);
             myPane.YAxis.Scale.MinAuto = true;
@@ -266,7 +265,10 @@ namespace SharkNet2cs
             try
             {
                 button10.Enabled = false;
-                saveReport(eventReportViewer);
+                if (!saveReport(eventReportViewer))
+                {
+                    MessageBox.Show(Resources.DocumentNotSaved, Resources.SaveReport, MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                }
             }
             finally
             {
@@ -278,6 +280,7 @@ namespace SharkNet2cs
         {
             if ((sender as ListView).SelectedItems.Count != 0 && e.Button == MouseButtons.Right)
             {
+                ListVItem = (sender as ListView).SelectedItems[0];
                 Point pos = (sender as ListView).PointToScreen(new Point(e.X, e.Y));
                 contextMenuListView.Show(pos);
             }
@@ -428,7 +431,7 @@ namespace SharkNet2cs
                         filePath = openFileDialog1.FileName;
                         try
                         {
-                            FileStream fs = File.OpenRead(filePath);
+                            using FileStream fs = File.OpenRead(filePath);
                             ldrImage = new byte[fs.Length];
                             // A single Read may return fewer bytes than asked for; the CRC is then
                             // computed over the buffer as it stands.
@@ -442,8 +445,8 @@ namespace SharkNet2cs
                             int unitId = getSelectedUnitNr();
 
                             // A unit chosen both in the tree and in the password dialog gets the
-                            // update alone; otherwise every known device is tried, and only units
-                            // that accepted it are counted.
+                            // update alone; otherwise every known device is tried, only units
+                            // that accepted it are counted, and the update window tracks them all.
                             if (unitId > 0 && pwd.selectedUnit > 0)
                             {
                                 int rowIdx = getUnitTableRow(unitId);
@@ -451,6 +454,7 @@ namespace SharkNet2cs
                             }
                             else
                             {
+                                unitId = 0;
                                 for (int i = 0; i < SNETDevices.Count; i++)
                                 {
                                     int snId = SNETDevices[i].UnitNr;
@@ -535,9 +539,8 @@ namespace SharkNet2cs
 
         private void pictureBoxSchedule_MouseEnter(object sender, EventArgs e)
         {
-            // Passes screen coordinates from Cursor.Position, not client coordinates, so the first
-            // hit test after entering runs on a shifted point until the next real move.
-            pictureBoxSchedule_MouseMove(sender, new MouseEventArgs(MouseButtons.None, 0, Cursor.Position.X, Cursor.Position.Y, 0));
+            Point pos = pictureBoxSchedule.PointToClient(Cursor.Position);
+            pictureBoxSchedule_MouseMove(sender, new MouseEventArgs(MouseButtons.None, 0, pos.X, pos.Y, 0));
         }
 
         private void listView2_MouseLeave(object sender, EventArgs e)
@@ -894,9 +897,9 @@ namespace SharkNet2cs
                 zgc.AxisChange();
                 zgc.Refresh();
             }
-            catch
+            catch (Exception err)
             {
-
+                LogMessageToFile("updateTeachAreaGraph() : " + err.Message);
             }
 
         }

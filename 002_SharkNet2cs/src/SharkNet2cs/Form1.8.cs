@@ -106,9 +106,8 @@ public partial class Form1 : Form
             {
                 // This fills the slots for products before the first row with that row's limit
                 // lines and a NaN weight, so the first real point lands at its own product
-                // position. There are countProducts - 1 such slots. The break keeps pointIndex
-                // inside the array.
-                for (int k = 0; k < countProducts - 1; k++)
+                // position. There are countProducts - 1 such slots, as far as the array reaches.
+                for (int k = 0; k < countProducts - 1 && pointIndex < pointCount; k++)
                 {
                     xValues[pointIndex] = Convert.ToDouble(pointIndex + 1);
                     weightsProduct[pointIndex] = double.NaN;
@@ -126,7 +125,7 @@ public partial class Form1 : Form
 
 
             //extrahiere Daten für den Graph
-            for (int l = startRow; l < rowCount; l++)
+            for (int l = startRow; l < rowCount && pointIndex < pointCount; l++)
             {
                 int row = l;
                 //graphe wenn untergewicht oder passgewicht oder übergewicht oder GradeProduct < 0?

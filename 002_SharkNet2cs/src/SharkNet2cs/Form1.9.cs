@@ -82,7 +82,7 @@ namespace SharkNet2cs
                 w = pictureBoxXray.Size.Width - 2 * wborder;
                 h = pictureBoxXray.Size.Height - 2 * hborder;
 
-                System.Data.SqlClient.SqlConnection XrayConnection = new System.Data.SqlClient.SqlConnection(String.Format(Properties.Settings.Default.AnyCatalogConnectString, selectedXrayDB));
+                using System.Data.SqlClient.SqlConnection XrayConnection = new System.Data.SqlClient.SqlConnection(String.Format(Properties.Settings.Default.AnyCatalogConnectString, selectedXrayDB));
                 XrayConnection.Open();
 
                 //////////////////////////////////////////////////////////////////////////////////////
@@ -103,7 +103,10 @@ namespace SharkNet2cs
                 // get the data needed to show the grabbed board with all its contaminations
 
                 string cmdPG = String.Format(@"SELECT [BoardID] ,[Dat_] ,[Tim_] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[board] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
+                if (selectedUnitType != 20) // XIA WIDE Camera
+                    cmdPG = String.Format(@"SELECT [BoardID] ,[DateTime] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[XIA_Boards] WHERE [BoardID] = @BoardID", selectedXrayDB);
                 System.Data.SqlClient.SqlCommand cmdAlarms = new System.Data.SqlClient.SqlCommand(cmdPG, XrayConnection);
+                cmdAlarms.Parameters.AddWithValue("@BoardID", SelectedBoardIndex);
 
                 System.Data.DataTable XrayStatsTable = GetDataTable(cmdAlarms);
                 int XrayLength = 0;
@@ -225,8 +228,6 @@ namespace SharkNet2cs
                         }
                     }
                 }
-                // The connection is closed only on success. An exception jumps to the catch before
-                // this line.
                 XrayConnection.Close();
                 g.Flush();
                 g.Dispose();
@@ -262,12 +263,12 @@ namespace SharkNet2cs
                 const int reportBoardWidth = 1520;       // width  of report board image - overall X-length of board
                 const int reportBoardHeight = 800;       // height of report board image - overall printable Y-width of board
 
-                System.Drawing.Image image_to_save = new System.Drawing.Bitmap(reportBoardWidth + (2 * wborder), reportBoardHeight + (2 * hborder)); // please note that the resulting boards in the report are each 1520 x 800 pixels
+                using System.Drawing.Image image_to_save = new System.Drawing.Bitmap(reportBoardWidth + (2 * wborder), reportBoardHeight + (2 * hborder)); // please note that the resulting boards in the report are each 1520 x 800 pixels
 
                 int wInner = image_to_save.Size.Width - 2 * wborder;
                 int hInner = image_to_save.Size.Height - 2 * hborder;
 
-                System.Data.SqlClient.SqlConnection XrayConnection = new System.Data.SqlClient.SqlConnection(String.Format(Properties.Settings.Default.AnyCatalogConnectString, selectedXrayDB));
+                using System.Data.SqlClient.SqlConnection XrayConnection = new System.Data.SqlClient.SqlConnection(String.Format(Properties.Settings.Default.AnyCatalogConnectString, selectedXrayDB));
                 XrayConnection.Open();
 
                 //////////////////////////////////////////////////////////////////////////////////////
@@ -361,10 +362,10 @@ namespace SharkNet2cs
                     // This value is needed by the image save process to keep the appearance in score report unchanged
                     mmPerPixelX = scalex; // maybe not used ...
                     mmPerPixelY = Properties.Settings.Default.WideXrayScaleEncoder;
-                    // These ratios are stored for other users of the fields but are not used for
-                    // drawing here. The drawing uses tankConv_ul.
-                    xray_ratio_y = System.Convert.ToDouble(hInner) / (pixelsPerDetector * detectorsPerUnit);
-                    xray_ratio_x = System.Convert.ToDouble(wInner) * scaley / XrayLength;
+                    // These ratios belong to the report image and are not used for drawing here; the
+                    // drawing uses tankConv_ul. The live map's fields of the same name stay as they are.
+                    double xray_ratio_y = System.Convert.ToDouble(hInner) / (pixelsPerDetector * detectorsPerUnit);
+                    double xray_ratio_x = System.Convert.ToDouble(wInner) * scaley / XrayLength;
 
                     System.Drawing.Brush blackBrush = new System.Drawing.SolidBrush(System.Drawing.Color.Black);
 
@@ -468,11 +469,12 @@ namespace SharkNet2cs
                                     if (size >= 1000)
                                     {
                                         // A large hit is as tall as the screen span between pixel
-                                        // columns 0 and 1023 at its encoder position.
+                                        // columns 0 and 1023 at its encoder position, on the axis
+                                        // across the detectors.
                                         System.Drawing.Point t1, t2;
                                         t1 = tankConv_ul.PixelToMM(new System.Drawing.Point(0, System.Convert.ToInt32(customerRow["Encoder"])), i);
                                         t2 = tankConv_ul.PixelToMM(new System.Drawing.Point(1023, System.Convert.ToInt32(customerRow["Encoder"])), i);
-                                        max_size_y = Math.Abs(tankConv_ul.MMtoPixelX(t1.X) - tankConv_ul.MMtoPixelX(t2.X));
+                                        max_size_y = Math.Abs(tankConv_ul.MMtoPixelY(t1.X) - tankConv_ul.MMtoPixelY(t2.X));
                                     }
 
                                     // stretch 'invisible' contaminations along y beyond the end of the board
@@ -807,7 +809,7 @@ namespace SharkNet2cs
             // starts. A tag that is not numeric makes Convert.ToInt32 throw.
             if (System.Convert.ToInt32(e.Node.Tag) == -101010101)
             {
-                e.Node.EndEdit(true);
+                e.CancelEdit = true;
                 return;
             }
         }
@@ -857,9 +859,10 @@ namespace SharkNet2cs
                             pictureBox5.Image = null;
                         }
                         posTableWide.Clear();
-                        UpdateContaminationAutoreport(BoardIDValue, posTableWide, true);
-                        // The image is loaded from the file just written, so a failed render shows
-                        // the previously saved board. Any error here is silently ignored.
+                        // A failed render leaves the picture empty. The image is loaded from the file
+                        // just written. Any error here is silently ignored.
+                        if (UpdateContaminationAutoreport(BoardIDValue, posTableWide, true) == new DateTime(0))
+                            return;
                         System.Drawing.Bitmap img = new System.Drawing.Bitmap(System.IO.Path.GetTempPath() + "wide_xray_board.png");
                         if (img != null)
                             pictureBox5.Image = img;

@@ -289,6 +289,9 @@ namespace SharkNet2cs
         [DllImport("kernel32.dll", SetLastError = true)]
         internal static extern bool PowerClearRequest(IntPtr PowerRequestHandle, PowerRequestType RequestType);
 
+        [DllImport("kernel32.dll")]
+        internal static extern bool CloseHandle(IntPtr hObject);
+
         /// <summary>
         /// The exported function name is passed as ANSI, with best-fit mapping off, so an
         /// unmappable character throws instead of silently resolving a wrong name. It returns
