@@ -66,6 +66,7 @@ Partial Public Class Form1
             tabText = New SolidBrush(Color.White)
             Dim backBrush As New SolidBrush(Color.FromArgb(255, 0, 86, 151))
             g.FillRectangle(backBrush, e.Bounds)
+            backBrush.Dispose()
         End If
 
         ' Use our own font.
@@ -75,7 +76,10 @@ Partial Public Class Form1
         Dim stringFlags As New StringFormat()
         stringFlags.Alignment = StringAlignment.Center
         stringFlags.LineAlignment = StringAlignment.Center
-        g.DrawString(tp.Text, tabFont, tabText, tabBounds, New StringFormat(stringFlags))
+        g.DrawString(tp.Text, tabFont, tabText, tabBounds, stringFlags)
+        stringFlags.Dispose()
+        tabFont.Dispose()
+        tabText.Dispose()
     End Sub
 
 
@@ -412,7 +416,7 @@ Partial Public Class Form1
             Dim rand As New Random
             ChartMetalAlarms.Series(0).Points.Clear()
             ChartMetalAlarms.Series(1).Points.Clear()
-            For Idx As Integer = 0 To 512
+            For Idx As Integer = 0 To 512 - 1
 
                 ChartMetalAlarms.Series(0).Points.AddXY(Idx, rand.Next(2222) + 50)
                 ChartMetalAlarms.Series(1).Points.AddXY(Idx, rand.Next(360) - 180)
@@ -619,12 +623,14 @@ Partial Public Class Form1
                     Next
                 Next
 
+                If Not IsNothing(PictureBox1.Image) Then PictureBox1.Image.Dispose()
+                If Not IsNothing(PictureBox2.Image) Then PictureBox2.Image.Dispose()
                 PictureBox1.Image = DirectCast(NewBitmapX, Image)
                 PictureBox2.Image = DirectCast(NewBitmapY, Image)
 
             End If
         Catch ex As Exception
-
+            NewLogMessage("CalculateWaveletTransform(): " & ex.Message)
         End Try
 
 

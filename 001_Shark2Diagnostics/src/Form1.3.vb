@@ -17,8 +17,9 @@ Partial Public Class Form1
                 Dim graphWidth As Integer = PanelGraphs.Size.Width
                 Dim graphHeight As Integer = PanelGraphs.Size.Height
                 PanelGraphs.SuspendLayout()
-                ' The panel is emptied before reading, so a file that yields no samples leaves no
-                ' chart from the previous selection.
+                ' The panel is emptied and the old chart disposed before reading, so a file that
+                ' yields no samples leaves no chart from the previous selection.
+                If Not IsNothing(stackedChart) Then stackedChart.Dispose()
                 PanelGraphs.Controls.Clear()
                 Dim samplesRead As Integer = ReadAnalysisFileToBuffer(currentADFileName)
                 CalculateWaveletTransform(samplesRead)
@@ -101,10 +102,10 @@ Partial Public Class Form1
                         If Not isDigital Then
                             For i As Integer = 0 To samplesRead - 1
                                 Dim yValue As Integer = GetValueByLabel(stackedChartLabels(cnt), i)
-                                stackedChart.Series(cnt).Points.AddXY(CDbl(i), CDbl(yValue))
+                                stackedChart.Series(cnt + digitalSeriesNrOffset).Points.AddXY(CDbl(i), CDbl(yValue))
                             Next
-                            stackedChart.Series(cnt).ChartType = DataVisualization.Charting.SeriesChartType.Line
-                            stackedChart.Series(cnt).Color = Color.Blue
+                            stackedChart.Series(cnt + digitalSeriesNrOffset).ChartType = DataVisualization.Charting.SeriesChartType.Line
+                            stackedChart.Series(cnt + digitalSeriesNrOffset).Color = Color.Blue
                         Else
                             For bitcnt = 0 To 7
                                 stackedChart.Series(cnt + bitcnt + digitalSeriesNrOffset).YValuesPerPoint = 2
@@ -175,11 +176,12 @@ Partial Public Class Form1
 
                     'add the new chart to the panel
                     PanelGraphs.Controls.Add(stackedChart)
-                    PanelGraphs.ResumeLayout()
                 End If
             End If
         Catch ex As Exception
             NewLogMessage("GenerateCharts(): " & ex.Message)
+        Finally
+            If bFormLoaded Then PanelGraphs.ResumeLayout()
         End Try
     End Sub
 
@@ -243,7 +245,9 @@ Partial Public Class Form1
                             'Cleanup charts to avoid confusion
                             currentADFileName = ""
                             PanelGraphs.SuspendLayout()
+                            If Not IsNothing(stackedChart) Then stackedChart.Dispose()
                             PanelGraphs.Controls.Clear()
+                            PanelGraphs.ResumeLayout()
                         End If
                     Else
                         currentADFileName = ""
@@ -292,7 +296,7 @@ Partial Public Class Form1
             ' you should make member variables of these, and those can be set when you change the axis extents
             Dim xPos As Single = CSng(ca.AxisX.ValueToPixelPosition(selectedMetalX))
 
-            e.ChartGraphics.Graphics.DrawLine(New Pen(Color.Red), xPos, yMin, xPos, yMax)
+            e.ChartGraphics.Graphics.DrawLine(Pens.Red, xPos, yMin, xPos, yMax)
         End If
     End Sub
     Private Sub MenuStrip1_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs)
@@ -352,7 +356,7 @@ Partial Public Class Form1
             End If
         Next
         If classText.Length > 0 Then
-            LabelClassification.Visible = classText = "No analysis data found!"
+            LabelClassification.Visible = True
             LabelClassification.Text = classText
         Else
             ' With no class bits set, the label text is "None" and the label stays hidden.
@@ -496,6 +500,7 @@ Partial Public Class Form1
             LabelAmpPhase.Text = "N/A"
             GenerateCharts()
         End If
+        ofdArff.Dispose()
     End Sub
 
     'Form overrides dispose to clean up the component list.

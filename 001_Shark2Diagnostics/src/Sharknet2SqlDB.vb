@@ -50,17 +50,18 @@ Public Class Sharknet2SqlDB
         'wird nur einmal zu Beginn des Programmes abgefragt, um zu sehen, ob die Verbindung funktioniert. 
         Dim isExist As Boolean = False
         Try
-            Dim con As New SqlConnection(conn)
-            con.Open()
+            Using con As New SqlConnection(conn)
+                con.Open()
 
-            Dim str As String = "SELECT Count(*) FROM master.dbo.sysdatabases Where name = @SHARKNET2"
-            Dim sqlComm As SqlCommand = New SqlCommand(str, con)
+                Dim str As String = "SELECT Count(*) FROM master.dbo.sysdatabases Where name = @SHARKNET2"
+                Dim sqlComm As SqlCommand = New SqlCommand(str, con)
 
-            ' The check looks for a database literally named SHARKNET2, whatever serverCatalogName
-            ' is.
-            sqlComm.Parameters.AddWithValue("@SHARKNET2", "SHARKNET2")
+                ' The check looks for a database literally named SHARKNET2, whatever serverCatalogName
+                ' is.
+                sqlComm.Parameters.AddWithValue("@SHARKNET2", "SHARKNET2")
 
-            isExist = Convert.ToInt16(sqlComm.ExecuteScalar()) > 0
+                isExist = Convert.ToInt16(sqlComm.ExecuteScalar()) > 0
+            End Using
         Catch ex As Exception
             Form1.NewLogMessage("IsSharkNET2DBExists: " + ex.Message)
         End Try
@@ -74,36 +75,38 @@ Public Class Sharknet2SqlDB
         Dim classInfo As Integer = 0
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "SELECT Classification from AnalysisDataFiles where (ID = @ID)"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@ID", ID)
-                Dim obj As Object = sqlComm.ExecuteScalar()
-                If Not IsDBNull(obj) Then
-                    classInfo = Convert.ToInt32(obj)
-                End If
-                con1.Close()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "SELECT Classification from AnalysisDataFiles where (ID = @ID)"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@ID", ID)
+                    Dim obj As Object = sqlComm.ExecuteScalar()
+                    If Not IsDBNull(obj) Then
+                        classInfo = Convert.ToInt32(obj)
+                    End If
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("GetClassification: " + ex.Message)
         End Try
         Return classInfo
     End Function
-    Public Function GetComment(ByVal ID As Integer) As Integer
+    Public Function GetComment(ByVal ID As Integer) As String
         Dim comment As String = ""
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "SELECT Comment from AnalysisDataFiles where (ID = @ID)"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@ID", ID)
-                Dim obj As Object = sqlComm.ExecuteScalar()
-                If Not IsDBNull(obj) Then
-                    comment = Convert.ToString(obj)
-                End If
-                con1.Close()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "SELECT Comment from AnalysisDataFiles where (ID = @ID)"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@ID", ID)
+                    Dim obj As Object = sqlComm.ExecuteScalar()
+                    If Not IsDBNull(obj) Then
+                        comment = Convert.ToString(obj)
+                    End If
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("GetComment: " + ex.Message)
@@ -119,15 +122,16 @@ Public Class Sharknet2SqlDB
         Dim OK As Boolean = False
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "UPDATE [AnalysisDataFiles] SET Classification = @Classification, Comment = @Comment WHERE ID = @ID"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@Classification", value)
-                sqlComm.Parameters.AddWithValue("@Comment", comment)
-                sqlComm.Parameters.AddWithValue("@ID", ID)
-                sqlComm.ExecuteNonQuery()
-                OK = True
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "UPDATE [AnalysisDataFiles] SET Classification = @Classification, Comment = @Comment WHERE ID = @ID"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@Classification", value)
+                    sqlComm.Parameters.AddWithValue("@Comment", comment)
+                    sqlComm.Parameters.AddWithValue("@ID", ID)
+                    sqlComm.ExecuteNonQuery()
+                    OK = True
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("SetClassification: " + ex.Message)
@@ -144,42 +148,43 @@ Public Class Sharknet2SqlDB
         Dim dt As DataTable = Nothing
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "SELECT MapID from ParaUpdate where (SetID = @SetID)"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@SetID", setID)
-                ' With no ParaUpdate row, ExecuteScalar returns Nothing, which converts to 0 here.
-                Dim mapID As Integer = sqlComm.ExecuteScalar()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "SELECT MapID from ParaUpdate where (SetID = @SetID)"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@SetID", setID)
+                    ' With no ParaUpdate row, ExecuteScalar returns Nothing, which converts to 0 here.
+                    Dim mapID As Integer = sqlComm.ExecuteScalar()
 
-                'XALPHA:  index 1031, XBETA: index 1032
-                str = "SELECT ParaIndex, ParaValue FROM Parameter WHERE (SetID = @MapID) AND (ParaIndex >= 1031) AND (ParaIndex <= 1032) ORDER BY ParaIndex"
-                sqlComm = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@MapID", mapID)
-                dt = GetDataTable(sqlComm)
-                If Not IsNothing(dt) Then
-                    ' ORDER BY ParaIndex puts XALPHA (1031) in row 0 and XBETA (1032) in row 1.
-                    ' Any other row count keeps the defaults.
-                    If dt.Rows.Count = 2 Then
-                        Dim xalpha As Integer = dt.Rows(0).Item("ParaValue")
-                        Dim xbeta As Integer = dt.Rows(1).Item("ParaValue")
-                        ' 505 means factor 1. Each step above halves the factor and each step
-                        ' below doubles it, e.g. 507 gives 0.25 and 503 gives 4.0. Integer shift
-                        ' counts wrap at 32, so values must stay within 30 of 505.
-                        If (xalpha >= 505) Then
-                            res(0) = 1.0 / (1 << (xalpha - 505))
-                        Else
-                            res(0) = 1.0 * (1 << (505 - xalpha))
-                        End If
-                        If (xbeta >= 505) Then
-                            res(1) = 1.0 / (1 << (xbeta - 505))
-                        Else
-                            res(1) = 1.0 * (1 << (505 - xbeta))
+                    'XALPHA:  index 1031, XBETA: index 1032
+                    str = "SELECT ParaIndex, ParaValue FROM Parameter WHERE (SetID = @MapID) AND (ParaIndex >= 1031) AND (ParaIndex <= 1032) ORDER BY ParaIndex"
+                    sqlComm = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@MapID", mapID)
+                    dt = GetDataTable(sqlComm)
+                    If Not IsNothing(dt) Then
+                        ' ORDER BY ParaIndex puts XALPHA (1031) in row 0 and XBETA (1032) in row 1.
+                        ' Any other row count keeps the defaults.
+                        If dt.Rows.Count = 2 Then
+                            Dim xalpha As Integer = dt.Rows(0).Item("ParaValue")
+                            Dim xbeta As Integer = dt.Rows(1).Item("ParaValue")
+                            ' 505 means factor 1. Each step above halves the factor and each step
+                            ' below doubles it, e.g. 507 gives 0.25 and 503 gives 4.0. Integer shift
+                            ' counts wrap at 32, so values must stay within 30 of 505.
+                            If (xalpha >= 505) Then
+                                res(0) = 1.0 / (1 << (xalpha - 505))
+                            Else
+                                res(0) = 1.0 * (1 << (505 - xalpha))
+                            End If
+                            If (xbeta >= 505) Then
+                                res(1) = 1.0 / (1 << (xbeta - 505))
+                            Else
+                                res(1) = 1.0 * (1 << (505 - xbeta))
+                            End If
                         End If
                     End If
-                End If
 
-                con1.Close()
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("GetAmplificationXY: " + ex.Message)
@@ -198,36 +203,37 @@ Public Class Sharknet2SqlDB
 
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "SELECT MapID from ParaUpdate where (SetID = @SetID)"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@SetID", setID)
-                Dim mapID As Integer = sqlComm.ExecuteScalar()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "SELECT MapID from ParaUpdate where (SetID = @SetID)"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@SetID", setID)
+                    Dim mapID As Integer = sqlComm.ExecuteScalar()
 
-                ' ParaIndex 51 to 66 are the 16 I/O names, in index order.
-                str = "SELECT ParaIndex, ValueString FROM Parameter WHERE (SetID = @MapID) AND (ParaIndex > 50) AND (ParaIndex < 67) ORDER BY ParaIndex"
-                sqlComm = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@MapID", mapID)
-                dt = GetDataTable(sqlComm)
-                Dim ok As Boolean = False
-                If Not IsNothing(dt) Then
-                    ' A partial set is never used: either all 16 names come from the database or
-                    ' all are "N/A".
-                    If dt.Rows.Count = 16 Then
-                        For i = 0 To 15
-                            res(i) = dt.Rows(i).Item("ValueString").ToString.Trim
-                        Next
-                        ok = True
+                    ' ParaIndex 51 to 66 are the 16 I/O names, in index order.
+                    str = "SELECT ParaIndex, ValueString FROM Parameter WHERE (SetID = @MapID) AND (ParaIndex > 50) AND (ParaIndex < 67) ORDER BY ParaIndex"
+                    sqlComm = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@MapID", mapID)
+                    dt = GetDataTable(sqlComm)
+                    Dim ok As Boolean = False
+                    If Not IsNothing(dt) Then
+                        ' A partial set is never used: either all 16 names come from the database or
+                        ' all are "N/A".
+                        If dt.Rows.Count = 16 Then
+                            For i = 0 To 15
+                                res(i) = dt.Rows(i).Item("ValueString").ToString.Trim
+                            Next
+                            ok = True
+                        End If
                     End If
-                End If
 
-                If Not ok Then
-                    For i = 0 To 15
-                        res(i) = "N/A"
-                    Next
-                End If
-                con1.Close()
+                    If Not ok Then
+                        For i = 0 To 15
+                            res(i) = "N/A"
+                        Next
+                    End If
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("GetDigitalInOutNames: " + ex.Message)
@@ -242,12 +248,13 @@ Public Class Sharknet2SqlDB
         Dim dt As DataTable = Nothing
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "SELECT UnitNr, UnitName, Description, ComPort FROM dbo.Units WHERE (UnitType = 2) ORDER BY UnitNr"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                dt = GetDataTable(sqlComm)
-                con1.Close()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "SELECT UnitNr, UnitName, Description, ComPort FROM dbo.Units WHERE (UnitType = 2) ORDER BY UnitNr"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    dt = GetDataTable(sqlComm)
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("GetAllShark2Units: " + ex.Message)
@@ -265,18 +272,19 @@ Public Class Sharknet2SqlDB
         Dim bNew As Boolean = False
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "SELECT Count(*) FROM dbo.Metal WHERE (UnitNr = @UnitNr)"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
-                Dim lastMetalId As Object = sqlComm.ExecuteScalar()
-                ' Or evaluates both sides, and lastMetalId is compared as Object against the
-                ' stored Integer.
-                bNew = ((lastMetalEvents <> lastMetalId) Or unitNr <> lastUnitNr)
-                lastMetalEvents = lastMetalId
-                lastUnitNr = unitNr
-                con1.Close()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "SELECT Count(*) FROM dbo.Metal WHERE (UnitNr = @UnitNr)"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
+                    Dim lastMetalId As Object = sqlComm.ExecuteScalar()
+                    ' Or evaluates both sides, and lastMetalId is compared as Object against the
+                    ' stored Integer.
+                    bNew = ((lastMetalEvents <> lastMetalId) Or unitNr <> lastUnitNr)
+                    lastMetalEvents = lastMetalId
+                    lastUnitNr = unitNr
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("CheckNewMetalEvents: " + ex.Message)
@@ -288,21 +296,22 @@ Public Class Sharknet2SqlDB
         Dim dt As DataTable = Nothing
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
-                Dim str As String = "SELECT Count(*) FROM dbo.Metal WHERE (UnitNr = @UnitNr)"
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
-                ' Stores the count and unit so that a CheckNewMetalEvents call right after this
-                ' load reports no change until new rows arrive.
-                lastMetalEvents = sqlComm.ExecuteScalar()
-                lastUnitNr = unitNr
-                ' Newest 512 events for the unit, newest first.
-                str = "SELECT TOP (" & (512).ToString & ") DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, SetID, ID FROM dbo.Metal WHERE (UnitNr = @UnitNr)  ORDER BY ID DESC"
-                sqlComm = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
-                dt = GetDataTable(sqlComm)
-                con1.Close()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
+                    Dim str As String = "SELECT Count(*) FROM dbo.Metal WHERE (UnitNr = @UnitNr)"
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
+                    ' Stores the count and unit so that a CheckNewMetalEvents call right after this
+                    ' load reports no change until new rows arrive.
+                    lastMetalEvents = sqlComm.ExecuteScalar()
+                    lastUnitNr = unitNr
+                    ' Newest 512 events for the unit, newest first.
+                    str = "SELECT TOP (" & (512).ToString & ") DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, SetID, ID FROM dbo.Metal WHERE (UnitNr = @UnitNr)  ORDER BY ID DESC"
+                    sqlComm = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
+                    dt = GetDataTable(sqlComm)
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("GetMetalAlarms: " + ex.Message)
@@ -321,39 +330,40 @@ Public Class Sharknet2SqlDB
         Dim fileName As String = ""
         Try
             If bSqlConnected Then
-                Dim con1 As New SqlConnection(connectString)
-                con1.Open()
+                Using con1 As New SqlConnection(connectString)
+                    con1.Open()
 
-                Dim str As String = "SELECT FileName, ID, Classification, Comment FROM dbo.AnalysisDataFiles WHERE (DateTimeStart <= @DateTimeStart) AND (DateTimeEnd >= @DateTimeEnd) AND (UnitNr = @UnitNr)"
+                    Dim str As String = "SELECT FileName, ID, Classification, Comment FROM dbo.AnalysisDataFiles WHERE (DateTimeStart <= @DateTimeStart) AND (DateTimeEnd >= @DateTimeEnd) AND (UnitNr = @UnitNr)"
 
-                Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
-                sqlComm.Parameters.AddWithValue("@DateTimeStart", metalTime.AddSeconds(2.0))
-                sqlComm.Parameters.AddWithValue("@DateTimeEnd", metalTime.AddSeconds(-2.0))
-                sqlComm.Parameters.AddWithValue("@UnitNr", My.Settings.LastUnitNr)
-                Dim dt As DataTable = GetDataTable(sqlComm)
-                If Not IsNothing(dt) Then
-                    If dt.Rows.Count > 0 Then
-                        fileName = dt.Rows(0).Item("FileName").ToString
-                        ID = Convert.ToInt32(dt.Rows(0).Item("ID"))
-                        If IsDBNull(dt.Rows(0).Item("Classification")) Then
-                            classInfo = 0
+                    Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
+                    sqlComm.Parameters.AddWithValue("@DateTimeStart", metalTime.AddSeconds(2.0))
+                    sqlComm.Parameters.AddWithValue("@DateTimeEnd", metalTime.AddSeconds(-2.0))
+                    sqlComm.Parameters.AddWithValue("@UnitNr", My.Settings.LastUnitNr)
+                    Dim dt As DataTable = GetDataTable(sqlComm)
+                    If Not IsNothing(dt) Then
+                        If dt.Rows.Count > 0 Then
+                            fileName = dt.Rows(0).Item("FileName").ToString
+                            ID = Convert.ToInt32(dt.Rows(0).Item("ID"))
+                            If IsDBNull(dt.Rows(0).Item("Classification")) Then
+                                classInfo = 0
+                            Else
+                                classInfo = Convert.ToInt32(dt.Rows(0).Item("Classification"))
+                            End If
+                            If IsDBNull(dt.Rows(0).Item("Comment")) Then
+                                comment = ""
+                            Else
+                                comment = Convert.ToString(dt.Rows(0).Item("Comment"))
+                            End If
+
                         Else
-                            classInfo = Convert.ToInt32(dt.Rows(0).Item("Classification"))
+                            ' ID -1 marks "no file" for callers, and the comment carries the message
+                            ' shown to the user.
+                            comment = "No analysis data found!"
+                            ID = -1
                         End If
-                        If IsDBNull(dt.Rows(0).Item("Comment")) Then
-                            comment = ""
-                        Else
-                            comment = Convert.ToString(dt.Rows(0).Item("Comment"))
-                        End If
-
-                    Else
-                        ' ID -1 marks "no file" for callers, and the comment carries the message
-                        ' shown to the user.
-                        comment = "No analysis data found!"
-                        ID = -1
                     End If
-                End If
-                con1.Close()
+                    con1.Close()
+                End Using
             End If
         Catch ex As Exception
             sqlErrorCount += 1 : Form1.NewLogMessage("GetAnalysisDataFilename: " + ex.Message)

@@ -110,4 +110,12 @@ Public Class AlarmDatabaseTests
         Assert.Equal({"IO66", "IO65", "IO64", "IO63", "IO62", "IO61", "IO60", "IO59"}, labels(0))
         Assert.Equal({"IO58", "IO57", "IO56", "IO55", "IO54", "IO53", "IO52", "IO51"}, labels(1))
     End Sub
+
+    <Fact>
+    Public Sub SaveClassification_CommentReadsBackAsText()
+        Sql("INSERT INTO AnalysisDataFiles (UnitNr, DateTimeStart, DateTimeEnd, FileName) VALUES (4, @p0, @p0, 'a.csv')", t0)
+        Dim db As New Sharknet2SqlDB(".", "SHARKNET2", Nothing)
+        Assert.True(db.SetClassification(1, 5, "belt check"))
+        Assert.Equal("belt check", db.GetComment(1))
+    End Sub
 End Class

@@ -126,9 +126,12 @@ Public Class Form1Tests
         Dim f = StartForm()
         SetField(f, "currentADFileName", WriteRecording("rec.csv", 10))
         Invoke(f, "GenerateCharts")
-        Assert.Equal(6, ShownChart(f).ChartAreas.Count)
+        Dim first = ShownChart(f)
+        Assert.Equal(6, first.ChartAreas.Count)
         f.CheckBoxSpeed.Checked = True
         Assert.Equal(7, ShownChart(f).ChartAreas.Count)
+        ' the rebuilt chart replaces the old one, which is disposed
+        Assert.True(first.IsDisposed)
         f.CheckBoxRawX.Checked = False
         Assert.Equal(6, ShownChart(f).ChartAreas.Count)
         AppSettings.Save()
