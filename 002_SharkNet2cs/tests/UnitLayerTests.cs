@@ -2,6 +2,8 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using System.Text;
 using System.Threading;
 using Shark1Interface;
@@ -125,6 +127,53 @@ namespace SharkNet2cs.Tests
             Connected(0);
             _sim.Command("4 status 1");
             Assert.True(WaitFor(() => _co.GetUnitStatus(0) == 5));
+        }
+
+        [Fact]
+        public void ParameterCopyIsAppliedByItsTargetNotSpreadBack()
+        {
+            StartUnit(0, 1, 2, 1);
+            StartUnit(1, 2, 2, 2);
+            Connected(0);
+            Connected(1);
+            _sim.Command("1 param 5 4711");
+            Assert.True(WaitFor(() => _co.UnitConfig[0].par_menu_idx == 5));
+            int nr, value;
+            Assert.True(_co.CheckActiveParameterChange(0, out nr, out value));
+            Assert.Equal(4711, value);
+            Assert.False(_co.CheckActiveParameterChange(1, out nr, out value));   // the copy is unit 2's to apply
+            Assert.True(WaitFor(() => _sim.Output.Contains("unit 2: PARAM 0005 = 4711")));
+            Assert.DoesNotContain("unit 1: PARAM 0005", _sim.Output);
+        }
+
+        [Fact]
+        public void RS485WriterSendsAfterFailedOpenAndKeepsFullQueue()
+        {
+            UnitConfiguration c = new UnitConfiguration();
+            c.comPort = 9;
+            c.baudRate = 9600;
+            RS485Handler h = new RS485Handler();
+            Assert.Throws<IOException>(() => h.Open(c));   // nothing on COM9 yet
+            TcpListener unit = new TcpListener(IPAddress.Loopback, UnitSimFixture.TcpBase + 9);
+            unit.Start();
+            try
+            {
+                Assert.True(h.Open(c));
+                string sent = "";
+                for (int i = 0; i < 64; i++)
+                    if (h.RS485WriteData("#," + i + ",0,&", null)) sent += "#," + i + ",0,&";
+                NetworkStream s = unit.AcceptTcpClient().GetStream();
+                s.ReadTimeout = 30000;
+                StringBuilder got = new StringBuilder();
+                byte[] buf = new byte[4096];
+                while (got.Length < sent.Length) got.Append(Encoding.ASCII.GetString(buf, 0, s.Read(buf, 0, buf.Length)));
+                Assert.Equal(sent, got.ToString());
+            }
+            finally
+            {
+                h.Close();
+                unit.Stop();
+            }
         }
 
         [Fact]

@@ -278,7 +278,7 @@ namespace Shark2Interface
                         // ******************************************************
                         case 0x0014:
 
-							if (_msg.Length >= 16)
+							if (_msg.Length >= 18)
                             {
                                 index = Convert.ToInt32(_msg.Substring(5, 4), 16);
                                 value1 = Convert.ToInt32(_msg.Substring(9, 8), 16);
@@ -332,7 +332,7 @@ namespace Shark2Interface
 						// ******************************************************
 						case 0x0200:
 
-							if (_msg.Length >= 12)
+							if (_msg.Length >= 14)
 							{
 								value1 = Convert.ToInt32(_msg.Substring(5, 8), 16);
 								break;                          
@@ -417,7 +417,7 @@ namespace Shark2Interface
 						// ******************************************************
 						case 0x0800:
 
-							if (_msg.Length >= 80)
+							if (_msg.Length >= 82)
 							{
 								ad.unitNr = Convert.ToInt32(_msg.Substring(5, 2), 16);
 								ad.dataPos = Convert.ToInt32(_msg.Substring(7, 4), 16);

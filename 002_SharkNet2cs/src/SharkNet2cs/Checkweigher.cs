@@ -89,7 +89,7 @@ namespace SharkNet2cs
         bool GetCounterValues(String message, ref int[] Arr)
         {
             int offset_lang = 0;
-            bool ret = false;
+            bool ret = true;
 
             if (Arr.Length >= 5)
             {

@@ -1371,8 +1371,9 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive))
                     {
                         // A par_menu_idx of 0 or more marks a pending parameter change. -1 means
-                        // nothing is pending.
-                        if (_unitConfig[ThreadNr].par_menu_idx >= 0)
+                        // nothing is pending. A copy received from another unit (par_menu_transfer)
+                        // is left for this unit's thread to apply.
+                        if (_unitConfig[ThreadNr].par_menu_idx >= 0 && !_unitConfig[ThreadNr].par_menu_transfer)
                         {
                             /* Parameter changed, copy to others */
                             for (int i = 0; i < MAX_UNITS; i++)

@@ -56,7 +56,7 @@ namespace SharkUnits
                             _syncEvents.ExitThreadEvent.Set();   // signal the thread to terminate
                             _writerThread.Join();
                             _writerThread = null;
-
+                            _syncEvents.ExitThreadEvent.Reset();
                         }
 
                         // The thread starts before the port opens. Its loop checks IsOpen, so it
@@ -173,14 +173,16 @@ namespace SharkUnits
             {
                 lock (queueLock)
                 {
+                    // A full ring takes no more messages and returns false: q_end must not reach
+                    // q_start, which is the same state as an empty queue.
+                    if ((q_end + 1) % MAX_UNITS == q_start)
+                        return false;
                     q_units[q_end] = senderUnit;
                     q_msgs[q_end++] = msg;
                     if (q_end >= MAX_UNITS)
                         q_end = 0;
                 }
-                // Returns false when the write left q_end equal to q_start, which is the same
-                // state as an empty queue.
-                ret = (q_end != q_start);
+                ret = true;
 
             }
             catch (Exception e1)
@@ -211,7 +213,17 @@ namespace SharkUnits
                             // receive handler drops anything that arrives while this flag is set.
                             _ignoreEcho = true;
                             _comPort.DtrEnable = true;
-                            _comPort.Write(q_msgs[q_start]);
+                            try
+                            {
+                                _comPort.Write(q_msgs[q_start]);
+                            }
+                            catch (Exception e1)
+                            {
+                                // A failed write drops only this message: its unit hears of it
+                                // in-band and the writer goes on with the queue.
+                                q_units[q_start].comRecvDataProcess(string.Format("#,RS485ThreadRun(),{0},{1},{2}&", e1.Message, e1.Source , e1.InnerException?.Message));
+                                Global.LogExceptionToFile(Global.GetExceptionString(e1));
+                            }
                             Thread.Sleep(10);// needs 254 bytes at 115,200 baud ~22 ms - start msg - dtr on for ~ 10 ms - transfer ~25 - wait for recvd msg
                             _comPort.DtrEnable = false;
                             _ignoreEcho = false;

@@ -893,7 +893,7 @@ namespace SharkUnits
             try
             {
                 // frame begin
-                comWriteData("#010000\n");
+                comWriteData("#010000!\n");
                 while ((_unitConfig.ldrImage != null) && (_unitConfig.ldrPos < _unitConfig.ldrImage.Length))
                 {
                     int j = _unitConfig.ldrImage.Length - _unitConfig.ldrPos;
@@ -925,7 +925,9 @@ namespace SharkUnits
                     Thread.Sleep(20);
                     _unitConfig.ldrPos += j;
                 }
-                comWriteData(string.Format("#0101{0}!\n", _unitConfig.ldrCRC.ToString("X4")));
+                // The CRC frame closes only a whole image; an aborted transfer sends none.
+                if (errcnt < 15 && _unitConfig.ldrImage != null)
+                    comWriteData(string.Format("#0101{0}!\n", _unitConfig.ldrCRC.ToString("X4")));
                 Updating = false;
             }
             catch (Exception ex)
@@ -1187,7 +1189,7 @@ namespace SharkUnits
                     if (_unitConfig.unitType != 11)
                     {
                         idx_start = _partialCmd.IndexOfAny(new[] { '#', '\x02' });
-                        idx_terminator = _partialCmd.IndexOfAny(new[] { '!', '&', '\x03' });
+                        idx_terminator = _partialCmd.IndexOfAny(new[] { '!', '&', '\x03' }, Math.Max(idx_start, 0));
                     }
                     else
                     {
@@ -1213,10 +1215,9 @@ namespace SharkUnits
                         break;
                     }
 
-                    // The terminator index is taken from the start of the buffer, not searched
-                    // after the start. If a stray terminator comes before the start character, the
-                    // loop stops and waits for more data. That stray terminator is then dropped by
-                    // the trim below, once idx_start is greater than zero.
+                    // The terminator is searched from the start character on, so a stray
+                    // terminator before it does not hold back a complete frame; the text before
+                    // the start is dropped with the frame taken.
                     if (idx_terminator <= idx_start)
                     {
                         break;
