@@ -17,7 +17,7 @@ using SharkNet2cs;
 
 	/// <summary>
 	/// Renders a LocalReport into one EMF stream per page and prints those pages with
-	/// PrintDocument. Streams from doPrint stay open until Dispose.
+	/// PrintDocument. Streams from doPrint stay open until Dispose or the next doPrint.
 	/// </summary>
 	public class DirectReportPrinter : IDisposable
 	{
@@ -74,6 +74,8 @@ using SharkNet2cs;
         "  <MarginRight>0.5in</MarginRight>" +
         "  <MarginBottom>0.5in</MarginBottom>" +
         "</DeviceInfo>";
+        // The page streams of an earlier doPrint are closed before new ones are made.
+        Dispose();
         m_streams = new List<Stream>();
       Warning[] warnings;
 			// The Image renderer with EMF output calls CreateStream once per page, in page order.
@@ -102,6 +104,7 @@ using SharkNet2cs;
 
         // Draw the report content
         ev.Graphics.DrawImage(pageImage, ev.PageBounds);
+        pageImage.Dispose();
 
         // Prepare for the next page. Make sure we haven't hit the end.
         m_currentPageIndex++;

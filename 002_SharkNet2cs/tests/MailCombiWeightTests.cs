@@ -274,6 +274,12 @@ namespace SharkNet2cs.Tests
                 LastMail(2.5);
                 mail.Tick(0);
                 Mails(sink, 11);
+                // A window without signals ends the back-off: the interval is the base of 1 minute again.
+                LastMail(2.5);
+                mail.Tick(0);
+                LastMail(1.5);
+                mail.Tick(1);
+                Mails(sink, 12);
             }
         }
 
@@ -480,23 +486,28 @@ namespace SharkNet2cs.Tests
         }
 
         [Fact]
-        public void ATruncatedBatchFileIsRewrittenWithItsHeader()
+        public void ABatchFileIsAppendedToAfterARestartAndItsStatisticsHold()
         {
             WeightFileHandler handler = new WeightFileHandler();
             CWDataSet.ProductWeightsDataTable table = new CWDataSet.ProductWeightsDataTable();
             string file = "";
-            WeightEntry w = new WeightEntry { BatchIndex = 7, dateTime = DateTime.Now, NumberProduct = 1, WeightProduct = 500.5, GradeProduct = 1 };
+            WeightEntry w = new WeightEntry { BatchIndex = 7, NumberProduct = 1, WeightProduct = 500.5, GradeProduct = 1, WeightPass = 500 };
             Assert.True(handler.AddWeightsDataTableEntry(table, w, dir + "WeightData", "", ref file));
             Assert.True(handler.AddWeightsDataTableEntry(table, w, dir + "WeightData", "", ref file));
-            Assert.Equal(3, File.ReadAllLines(file).Length);
-            // A new table (a batch started again) truncates the file: the header comes first again.
+            // A new table (the program restarted) appends to the batch's file under its one header.
             table = new CWDataSet.ProductWeightsDataTable();
+            w = new WeightEntry { BatchIndex = 7, NumberProduct = 1, WeightProduct = 480, GradeProduct = 0, WeightPass = 500, CountUnder = 1, CountTotal = 5 };
             Assert.True(handler.AddWeightsDataTableEntry(table, w, dir + "WeightData", "", ref file));
             string[] lines = File.ReadAllLines(file);
-            Assert.Equal(2, lines.Length);
-            Assert.StartsWith("CountID;", lines[0]);
-            Assert.StartsWith("0;7;", lines[1]);
+            Assert.Equal(4, lines.Length);
+            Assert.Single(lines, l => l.StartsWith("CountID;"));
+            Assert.StartsWith("0;7;", lines[3]);
             Assert.True(WeightFileHandler.NewBatchIndex(dir + "WeightData") > 7);
+            // The last row has no pass and a total (5) other than the one counted (1): every ratio is still corrected.
+            BatchStatistics stats = new BatchStatistics();
+            stats.Calculate(table);
+            Assert.Equal(20.0, stats.RatioWeightsUnder);
+            Assert.Equal(0.0, stats.RatioGiveAway);
         }
     }
 }

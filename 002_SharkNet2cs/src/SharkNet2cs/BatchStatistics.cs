@@ -116,8 +116,7 @@ namespace SharkNet2cs
         }
 
         /// <summary>
-        /// Guarded only on FirstWeight. A Count of zero with a positive FirstWeight divides by zero
-        /// and throws.
+        /// Returns 0 when Count or FirstWeight is zero or less.
         /// </summary>
         private double GetRatioGiveAway(int Count, double SumWeights, double FirstWeight)
         {
@@ -125,7 +124,7 @@ namespace SharkNet2cs
             decimal dSumWeights = Convert.ToDecimal(SumWeights);
             decimal dFirstWeight = Convert.ToDecimal(FirstWeight);
             decimal dRc = Convert.ToDecimal(0.0);
-            if (dFirstWeight > Convert.ToDecimal(0.0))
+            if (dFirstWeight > Convert.ToDecimal(0.0) && dCount > Convert.ToDecimal(0.0))
                 dRc = (dSumWeights * 100 / (dCount * dFirstWeight)) - 100;
 
             return Convert.ToDouble(dRc);

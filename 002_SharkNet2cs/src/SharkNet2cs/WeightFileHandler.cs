@@ -148,8 +148,8 @@ namespace SharkNet2cs
         /// <summary>
         /// Adds the entry to the table first, then writes it to the batch file and, if the report
         /// directory exists, to the report file. Returns false with the exception logged on any
-        /// failure; the table row stays added even then. FileName receives the batch file name
-        /// actually used.
+        /// failure, also when the batch directory cannot be made; the table row stays added even
+        /// then. FileName receives the batch file name actually used.
         /// </summary>
         public bool AddWeightsDataTableEntry(CWDataSet.ProductWeightsDataTable _weightTable, WeightEntry _newWeight, string _weightFilePath, string _reportFilePath, ref string FileName)
         {
@@ -183,12 +183,13 @@ namespace SharkNet2cs
                 // Save to file
                 string fileName = GetWeightFileName(_weightFilePath, _newWeight.BatchIndex, true);
                 FileName = fileName;
-                if (CheckAndCreateDirectory(System.IO.Path.GetDirectoryName(fileName)))
+                bool directoryMade = CheckAndCreateDirectory(System.IO.Path.GetDirectoryName(fileName));
+                if (directoryMade)
                 {
                     bool FileExist = File.Exists(@fileName);
-                    // Append depends on the table already holding earlier rows, not on the file;
-                    // with only this row in the table an existing file is truncated.
-                    bool appendToExistingFile = _weightTable.Rows.Count > 1;
+                    // An existing file is appended to, also when the table holds only this row
+                    // (after a restart or a cleared table).
+                    bool appendToExistingFile = FileExist;
                     lock (weightFileLock)
                     {
                         using (StreamWriter sw = new StreamWriter(@fileName, appendToExistingFile, System.Text.Encoding.Default))
@@ -196,8 +197,8 @@ namespace SharkNet2cs
                             int ColumnsOfTable = _weightTable.Columns.Count;
                             char csvseperator = ';';
 
-                            // The header is written for a new file and for one that is truncated, in the
-                            // table's column order, which is also the field order of every data row.
+                            // The header is written for a new file, in the table's column order, which
+                            // is also the field order of every data row.
                             if (!FileExist || !appendToExistingFile)
                             {
                                 for (int i = 0; i < ColumnsOfTable; i++)
@@ -290,7 +291,7 @@ namespace SharkNet2cs
                     }
                 }
 
-                retvalue = true;
+                retvalue = directoryMade;
             }
             catch (Exception ex)
             {

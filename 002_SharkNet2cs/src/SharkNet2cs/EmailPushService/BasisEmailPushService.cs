@@ -181,6 +181,10 @@ namespace SharkNet2cs.EmailPushService
                 // SendMail.
                 Form1.LogMessageToFile(" SendMail() : " + GetExceptionMessages(e));
             }
+            finally
+            {
+                message?.Dispose();
+            }
             return OK;
         }
 
@@ -195,7 +199,7 @@ namespace SharkNet2cs.EmailPushService
         //---------------------------------------------------------------------
         protected virtual void DoWork(object sender, DoWorkEventArgs e)
         {
-            SendMail();
+            e.Result = SendMail();
         }
 
         //---------------------------------------------------------------------
@@ -206,8 +210,10 @@ namespace SharkNet2cs.EmailPushService
             // rethrow.
             if (e.Error != null) TextLine = GetExceptionMessages(e.Error);
             else if (e.Cancelled) TextLine = EmailPushServiceStrings.MailStateCancel;
-            else TextLine = EmailPushServiceStrings.MailStateOK;
+            else TextLine = (bool)e.Result ? EmailPushServiceStrings.MailStateOK : "Email not sent.";
             Form1.LogMessageToFile(" SendAsyncMail() : " + TextLine);
+            // Each asynchronous send has a service object of its own, so its client is released here.
+            smtpClient.Dispose();
         }
 
         //+++++++++++++++++++++++++++++++++++++++++++

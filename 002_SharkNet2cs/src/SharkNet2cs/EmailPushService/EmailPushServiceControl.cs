@@ -74,10 +74,11 @@ namespace SharkNet2cs.EmailPushService
                             }
 
                             // MailParamSendPerMinutes darf nie 0 sein
-                            if (MailParamSendPerMinutes == 0)
+                            if (MailParamSendPerMinutes == 0 || MinutesFactor == 1)
                             {
                                 // A zero interval would make the window check below pass on every
-                                // tick, so it falls back to the configured base.
+                                // tick, so it falls back to the configured base; so does a reset
+                                // back-off (MinutesFactor 1), which also takes up a changed base.
                                 MailParamSendPerMinutes = (int)Default.MailParamSendPerMinutes;
                             }
 

@@ -223,8 +223,9 @@ namespace SharkNet2cs.EmailPushService
             string[] MetalSignal;
             foreach (SharkNetIIDataSet.MetalRow row in Metal.Rows)
             {
-                // Rows with zero or negative amplitude are skipped.
-                if (Convert.ToInt32(row["Amplitude"]) > 0)
+                // Rows with zero or negative amplitude are skipped; a row with a null amplitude is
+                // kept and shows 0.
+                if (row.IsAmplitudeNull() || Convert.ToInt32(row["Amplitude"]) > 0)
                 {
                     MetalSignal = new string[10];
                     MetalSignal[0] = row.DateTime.ToString();
