@@ -1066,7 +1066,7 @@ namespace SharkNet2cs
                             {
                                 int Counts = 0;
                                 // Settings arrived in mid-batch: the stored rows get the new
-                                // limits and the file is rewritten from the database. Errors here
+                                // limits and the file is deleted and rewritten from the database. Errors here
                                 // are swallowed so the entry below is still stored.
                                 if (m_HasParameterRequestRunning)
                                 {
@@ -1078,6 +1078,7 @@ namespace SharkNet2cs
                                     if (IsBatchExists(m_BatchIndexNew))
                                     {
                                         m_weightTable.Clear();
+                                        File.Delete(_uc.wfHandler.GetWeightFileName(_uc.weightFilePath, m_BatchIndexNew, false));
                                         TransferWeightDataFromDBInFile(m_BatchIndexNew);
                                     }
                                 }
