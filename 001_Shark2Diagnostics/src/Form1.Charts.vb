@@ -365,7 +365,7 @@ Partial Public Class Form1
         End If
         TextBoxClassComment.Text = comment
     End Sub
-    Private Sub CheckBoxClass0_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass0Edit.CheckedChanged
+    Private Sub CheckBoxClass0Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass0Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             ' Each edit box sets or clears its own bit in currentClassEdit, using the same bit
             ' numbering as the display boxes.
@@ -374,70 +374,70 @@ Partial Public Class Form1
             currentClassEdit = currentClassEdit And Not (1 << 0)
         End If
     End Sub
-    Private Sub CheckBoxClass1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass1Edit.CheckedChanged
+    Private Sub CheckBoxClass1Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass1Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 1)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 1)
         End If
     End Sub
-    Private Sub CheckBoxClass2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass2Edit.CheckedChanged
+    Private Sub CheckBoxClass2Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass2Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 2)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 2)
         End If
     End Sub
-    Private Sub CheckBoxClass3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass3Edit.CheckedChanged
+    Private Sub CheckBoxClass3Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass3Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 3)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 3)
         End If
     End Sub
-    Private Sub CheckBoxClass4_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass4Edit.CheckedChanged
+    Private Sub CheckBoxClass4Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass4Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 4)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 4)
         End If
     End Sub
-    Private Sub CheckBoxClass5_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass5Edit.CheckedChanged
+    Private Sub CheckBoxClass5Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass5Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 5)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 5)
         End If
     End Sub
-    Private Sub CheckBoxClass6_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass6Edit.CheckedChanged
+    Private Sub CheckBoxClass6Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass6Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 6)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 6)
         End If
     End Sub
-    Private Sub CheckBoxClass7_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass7Edit.CheckedChanged
+    Private Sub CheckBoxClass7Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass7Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 7)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 7)
         End If
     End Sub
-    Private Sub CheckBoxClass8_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass8Edit.CheckedChanged
+    Private Sub CheckBoxClass8Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass8Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 8)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 8)
         End If
     End Sub
-    Private Sub CheckBoxClass9_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass9Edit.CheckedChanged
+    Private Sub CheckBoxClass9Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass9Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
             currentClassEdit = currentClassEdit Or (1 << 9)
         Else
             currentClassEdit = currentClassEdit And Not (1 << 9)
         End If
     End Sub
-    Private Sub Button1_Click_1(sender As System.Object, e As System.EventArgs) Handles ButtonSaveClass.Click
+    Private Sub ButtonSaveClass_Click(sender As System.Object, e As System.EventArgs) Handles ButtonSaveClass.Click
         ' A negative selectedDataID means no alarm record is selected, so nothing is saved.
         If selectedDataID >= 0 Then
             Dim comment As String = TextBoxClassComment.Text

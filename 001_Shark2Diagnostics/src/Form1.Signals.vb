@@ -257,7 +257,7 @@ Partial Public Class Form1
         GenerateCharts()
     End Sub
 
-    Private Sub CheckBoxFindAdjY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxFineAdjY.CheckedChanged
+    Private Sub CheckBoxFineAdjY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBoxFineAdjY.CheckedChanged
         If CType(sender, CheckBox).Checked Then
             My.Settings.DisplaySelection = My.Settings.DisplaySelection Or SIGNAL_ADJUST_FINE_Y
         Else
