@@ -279,7 +279,7 @@ Partial Public Class Form1
                 e.IsInputKey = True
             Case Keys.Right
                 ' 511 is the highest marker index allowed by keyboard stepping.
-                If selectedMetalX < 511 Then
+                If selectedMetalX < MAX_ANALYSIS_EVENTS - 1 Then
                     SetNewMarkerPosition(selectedMetalX + 1)
                 End If
                 e.IsInputKey = True
@@ -307,7 +307,7 @@ Partial Public Class Form1
                 End If
                 e.IsInputKey = True
             Case Keys.Right
-                If selectedMetalX < 511 Then
+                If selectedMetalX < MAX_ANALYSIS_EVENTS - 1 Then
                     SetNewMarkerPosition(selectedMetalX + 1)
                 End If
                 e.IsInputKey = True
@@ -369,72 +369,72 @@ Partial Public Class Form1
         If DirectCast(sender, CheckBox).Checked Then
             ' Each edit box sets or clears its own bit in currentClassEdit, using the same bit
             ' numbering as the display boxes.
-            currentClassEdit = currentClassEdit Or (1 << 0)
+            currentClassEdit = currentClassEdit Or CLASS_NORMAL_METAL
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 0)
+            currentClassEdit = currentClassEdit And Not CLASS_NORMAL_METAL
         End If
     End Sub
     Private Sub CheckBoxClass1Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass1Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 1)
+            currentClassEdit = currentClassEdit Or CLASS_MOVING_METAL
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 1)
+            currentClassEdit = currentClassEdit And Not CLASS_MOVING_METAL
         End If
     End Sub
     Private Sub CheckBoxClass2Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass2Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 2)
+            currentClassEdit = currentClassEdit Or CLASS_EM_INTERFERENCE
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 2)
+            currentClassEdit = currentClassEdit And Not CLASS_EM_INTERFERENCE
         End If
     End Sub
     Private Sub CheckBoxClass3Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass3Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 3)
+            currentClassEdit = currentClassEdit Or CLASS_CONTACT_LOOP
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 3)
+            currentClassEdit = currentClassEdit And Not CLASS_CONTACT_LOOP
         End If
     End Sub
     Private Sub CheckBoxClass4Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass4Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 4)
+            currentClassEdit = currentClassEdit Or CLASS_SENSOR_DEFECT
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 4)
+            currentClassEdit = currentClassEdit And Not CLASS_SENSOR_DEFECT
         End If
     End Sub
     Private Sub CheckBoxClass5Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass5Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 5)
+            currentClassEdit = currentClassEdit Or CLASS_VIBRATION_SHOCK
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 5)
+            currentClassEdit = currentClassEdit And Not CLASS_VIBRATION_SHOCK
         End If
     End Sub
     Private Sub CheckBoxClass6Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass6Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 6)
+            currentClassEdit = currentClassEdit Or CLASS_MISSING_GROUND
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 6)
+            currentClassEdit = currentClassEdit And Not CLASS_MISSING_GROUND
         End If
     End Sub
     Private Sub CheckBoxClass7Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass7Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 7)
+            currentClassEdit = currentClassEdit Or CLASS_BELT_CONTAMINATION
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 7)
+            currentClassEdit = currentClassEdit And Not CLASS_BELT_CONTAMINATION
         End If
     End Sub
     Private Sub CheckBoxClass8Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass8Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 8)
+            currentClassEdit = currentClassEdit Or CLASS_DRIFT_PRODUCT
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 8)
+            currentClassEdit = currentClassEdit And Not CLASS_DRIFT_PRODUCT
         End If
     End Sub
     Private Sub CheckBoxClass9Edit_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxClass9Edit.CheckedChanged
         If DirectCast(sender, CheckBox).Checked Then
-            currentClassEdit = currentClassEdit Or (1 << 9)
+            currentClassEdit = currentClassEdit Or CLASS_DRIFT_SENSOR
         Else
-            currentClassEdit = currentClassEdit And Not (1 << 9)
+            currentClassEdit = currentClassEdit And Not CLASS_DRIFT_SENSOR
         End If
     End Sub
     Private Sub ButtonSaveClass_Click(sender As System.Object, e As System.EventArgs) Handles ButtonSaveClass.Click

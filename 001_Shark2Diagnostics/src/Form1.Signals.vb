@@ -375,8 +375,8 @@ Partial Public Class Form1
                 Dim count As Integer = dtMetal.Rows.Count
                 ' At most 512 rows are plotted. Shorter results are padded with amplitude 1 and
                 ' phase 0 up to index 511, so the chart always holds 512 points.
-                If count > 512 Then
-                    count = 512
+                If count > MAX_ANALYSIS_EVENTS Then
+                    count = MAX_ANALYSIS_EVENTS
                 End If
 
                 For Idx As Integer = 0 To count - 1
@@ -390,8 +390,8 @@ Partial Public Class Form1
                     End If
                     ChartMetalAlarms.Series(1).Points.AddXY(Idx, phase)
                 Next
-                If (count < 512) Then
-                    For Idx As Integer = count To 512 - 1
+                If (count < MAX_ANALYSIS_EVENTS) Then
+                    For Idx As Integer = count To MAX_ANALYSIS_EVENTS - 1
                         ChartMetalAlarms.Series(0).Points.AddXY(Idx, 1)
                         ChartMetalAlarms.Series(1).Points.AddXY(Idx, 0)
                     Next
@@ -416,7 +416,7 @@ Partial Public Class Form1
             Dim rand As New Random
             ChartMetalAlarms.Series(0).Points.Clear()
             ChartMetalAlarms.Series(1).Points.Clear()
-            For Idx As Integer = 0 To 512 - 1
+            For Idx As Integer = 0 To MAX_ANALYSIS_EVENTS - 1
 
                 ChartMetalAlarms.Series(0).Points.AddXY(Idx, rand.Next(2222) + 50)
                 ChartMetalAlarms.Series(1).Points.AddXY(Idx, rand.Next(360) - 180)
@@ -560,7 +560,7 @@ Partial Public Class Form1
 
                 Dim periodRange As Integer = 96
                 ' Combo index 0 selects wavelet 0, and every other index selects wavelet 1.
-                Dim waveLetSelect As Integer = If(ComboBox1.SelectedIndex = 0, 0, 1)
+                Dim waveLetSelect As Integer = If(ComboBox1.SelectedIndex = 0, Wavelet.WAVELET_TYPE_HAAR, Wavelet.WAVELET_TYPE_MEXICAN_HAT)
                 spectrumX = wavelet.CWT(CWTinputX, periodRange, waveLetSelect)
                 spectrumY = wavelet.CWT(CWTinputY, periodRange, waveLetSelect)
                 ' Each image has one pixel column per sample and one row per period. Spectrum

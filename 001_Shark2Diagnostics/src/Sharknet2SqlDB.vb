@@ -306,7 +306,7 @@ Public Class Sharknet2SqlDB
                     lastMetalEvents = sqlComm.ExecuteScalar()
                     lastUnitNr = unitNr
                     ' Newest 512 events for the unit, newest first.
-                    str = "SELECT TOP (" & (512).ToString & ") DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, SetID, ID FROM dbo.Metal WHERE (UnitNr = @UnitNr)  ORDER BY ID DESC"
+                    str = "SELECT TOP (" & Form1.MAX_ANALYSIS_EVENTS.ToString & ") DateTime, UnitNr, Amplitude, Phase, MetalPos, MetalCounter, SetID, ID FROM dbo.Metal WHERE (UnitNr = @UnitNr)  ORDER BY ID DESC"
                     sqlComm = New SqlCommand(str, con1)
                     sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
                     dt = GetDataTable(sqlComm)
