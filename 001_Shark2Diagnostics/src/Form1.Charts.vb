@@ -1,5 +1,4 @@
 Imports Accord.Math
-Imports Accord.Math.Transforms
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Globalization.CultureInfo
@@ -25,14 +24,14 @@ Partial Public Class Form1
                 CalculateWaveletTransform(samplesRead)
 
                 If samplesRead > 0 Then
-                    Dim metalNrForLabel As Integer = 0
+                    Dim setId As Integer = 0
                     If Not IsNothing(dtMetal) Then
                         ' The unit-specific names and limits are looked up by the SetID of the
                         ' selected alarm row. With no rows, set 0 is used.
-                        metalNrForLabel = If(dtMetal.Rows.Count > 0, Convert.ToInt32(dtMetal.Rows(selectedMetalX).Item("SetID")), 0)
+                        setId = If(dtMetal.Rows.Count > 0, Convert.ToInt32(dtMetal.Rows(selectedMetalX).Item("SetID")), 0)
                     End If
-                    Dim digitalNames() As String = sqlDB.GetDigitalInOutNames(metalNrForLabel)
-                    Dim stackedChartCurrentLimits() As Double = sqlDB.GetAmplificationXY(metalNrForLabel)
+                    Dim digitalNames() As String = sqlDB.GetDigitalInOutNames(setId)
+                    Dim stackedChartCurrentLimits() As Double = sqlDB.GetAmplificationXY(setId)
                     Dim stackedChartCount As Integer = GetSelectedGraphsCount(stackedChartLabels)
                     ' VB "/" yields a Double, which is rounded into the Integer. For example, a
                     ' panel height of 404 with 3 charts gives 400 / 3 = 133.33, stored as 133.
@@ -208,12 +207,12 @@ Partial Public Class Form1
                 stripMetalAmp.StripWidth = 0
                 stripMetalAmp.BorderDashStyle = DataVisualization.Charting.ChartDashStyle.Solid
                 stripMetalAmp.BorderColor = Color.DimGray
-                stripMetalAmp.IntervalOffset = CDbl(x_pos_axis)
+                stripMetalAmp.IntervalOffset = x_pos_axis
                 stripMetalPhase.BorderWidth = 3
                 stripMetalPhase.StripWidth = 0
                 stripMetalPhase.BorderDashStyle = DataVisualization.Charting.ChartDashStyle.Solid
                 stripMetalPhase.BorderColor = Color.DimGray
-                stripMetalPhase.IntervalOffset = CDbl(x_pos_axis)
+                stripMetalPhase.IntervalOffset = x_pos_axis
                 ChartMetalAlarms.ChartAreas(0).AxisX.StripLines.Add(stripMetalAmp)
                 ChartMetalAlarms.ChartAreas(1).AxisX.StripLines.Add(stripMetalPhase)
                 ' The repaint is forced now, so the marker moves before the database lookup and
@@ -488,19 +487,19 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim ofdArff As OpenFileDialog = New OpenFileDialog()
-        ofdArff.Filter = "csv file (*.csv)|*.csv"
-        ofdArff.RestoreDirectory = True
-        ofdArff.Multiselect = False
-        If ofdArff.ShowDialog() = DialogResult.OK Then
-            currentADFileName = ofdArff.FileName
+        Dim ofdCsv As OpenFileDialog = New OpenFileDialog()
+        ofdCsv.Filter = "csv file (*.csv)|*.csv"
+        ofdCsv.RestoreDirectory = True
+        ofdCsv.Multiselect = False
+        If ofdCsv.ShowDialog() = DialogResult.OK Then
+            currentADFileName = ofdCsv.FileName
             ' A file picked from disk has no alarm row, so its last-modified time stands in for
             ' the alarm time.
             LabelDateTime.Text = FileDateTime(currentADFileName).ToString
             LabelAmpPhase.Text = "N/A"
             GenerateCharts()
         End If
-        ofdArff.Dispose()
+        ofdCsv.Dispose()
     End Sub
 
     'Form overrides dispose to clean up the component list.

@@ -6,7 +6,7 @@ Imports Accord.Math.Wavelets
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Function GetValueByLabel(ByVal LabelName As String, ByVal bufferPos As Integer)
+    Private Function GetValueByLabel(ByVal LabelName As String, ByVal bufferPos As Integer) As Integer
 
         Dim ValReturn As Integer = 0
 
@@ -342,7 +342,7 @@ Partial Public Class Form1
 
         ' Save is enabled only while a nonzero class is being edited and it differs from the
         ' stored one.
-        ButtonSaveClass.Enabled = If(((currentClassEdit <> 0) And (currentClassEdit <> currentClassInfo)), True, False)
+        ButtonSaveClass.Enabled = (currentClassEdit <> 0) And (currentClassEdit <> currentClassInfo)
 
         ' Polling needs a remembered unit number and a loaded form. Charts are rebuilt only when
         ' new metal events are reported.
@@ -536,9 +536,9 @@ Partial Public Class Form1
                 For Idx As Integer = 0 To count - 1
                     ' signalNames(0) feeds the X image and signalNames(1) the Y image.
                     ' amplificationXY(0) scales X and amplificationXY(1) scales Y.
-                    Dim Val As Integer = CType(GetValueByLabel(signalNames(0), Idx), Integer)
+                    Dim Val As Integer = GetValueByLabel(signalNames(0), Idx)
                     DWTdataX(Idx) = Val * amplificationXY(0)
-                    Val = CType(GetValueByLabel(signalNames(1), Idx), Integer)
+                    Val = GetValueByLabel(signalNames(1), Idx)
                     DWTdataY(Idx) = Val * amplificationXY(1)
                 Next
 
@@ -625,8 +625,8 @@ Partial Public Class Form1
 
                 If Not IsNothing(PictureBox1.Image) Then PictureBox1.Image.Dispose()
                 If Not IsNothing(PictureBox2.Image) Then PictureBox2.Image.Dispose()
-                PictureBox1.Image = DirectCast(NewBitmapX, Image)
-                PictureBox2.Image = DirectCast(NewBitmapY, Image)
+                PictureBox1.Image = NewBitmapX
+                PictureBox2.Image = NewBitmapY
 
             End If
         Catch ex As Exception

@@ -72,7 +72,7 @@ Public Class SharkNETDevices
             Item = DeviceList(index)
         End Get
         Set(ByVal entry As SharkNETDevice)
-            DeviceList(index) = CType(entry, SharkNETDevice)
+            DeviceList(index) = entry
         End Set
     End Property
     ''' <summary>
@@ -240,7 +240,7 @@ Public Class SharkNETDevices
         ' An existing file is overwritten.
         Using writer As New System.IO.StreamWriter(FileName)
 
-            writer.WriteLine("Sep=" & CStr(sep))
+            writer.WriteLine("Sep=" & sep)
 
             ' This title must equal titleLine in CheckFile, or a saved file will not load again.
             writer.WriteLine("UnitNr" & sep & "UnitType" & sep & "UID" & sep & "UnitName" & sep & "Description" & sep & "ComPort" & sep & "BaudRate" & sep & "UnitActive" & sep & "DatabaseName" & sep & "AnalysisDataSend" & sep & "ImageDirectory")

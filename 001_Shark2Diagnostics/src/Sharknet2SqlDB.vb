@@ -277,11 +277,11 @@ Public Class Sharknet2SqlDB
                     Dim str As String = "SELECT Count(*) FROM dbo.Metal WHERE (UnitNr = @UnitNr)"
                     Dim sqlComm As SqlCommand = New SqlCommand(str, con1)
                     sqlComm.Parameters.AddWithValue("@UnitNr", unitNr)
-                    Dim lastMetalId As Object = sqlComm.ExecuteScalar()
-                    ' Or evaluates both sides, and lastMetalId is compared as Object against the
+                    Dim metalEventCount As Object = sqlComm.ExecuteScalar()
+                    ' Or evaluates both sides, and metalEventCount is compared as Object against the
                     ' stored Integer.
-                    bNew = ((lastMetalEvents <> lastMetalId) Or unitNr <> lastUnitNr)
-                    lastMetalEvents = lastMetalId
+                    bNew = ((lastMetalEvents <> metalEventCount) Or unitNr <> lastUnitNr)
+                    lastMetalEvents = metalEventCount
                     lastUnitNr = unitNr
                     con1.Close()
                 End Using
