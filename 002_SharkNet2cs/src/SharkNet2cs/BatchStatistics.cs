@@ -53,8 +53,8 @@ namespace SharkNet2cs
             decimal dSumWeights = Convert.ToDecimal(SumWeights);
             decimal dSumSqrProduct = dCount * Convert.ToDecimal(SumSqrWeights);
             decimal dSumSquared = dSumWeights * dSumWeights;
-            decimal dRc = Convert.ToDecimal(0.0);
-            if (dCount > Convert.ToDecimal(0.0))
+            decimal dRc = 0m;
+            if (dCount > 0)
                 dRc = Convert.ToDecimal(Math.Sqrt(Convert.ToDouble(dSumSqrProduct - dSumSquared))) / dCount;
 
             return Convert.ToDouble(dRc);
@@ -67,8 +67,8 @@ namespace SharkNet2cs
         {
             decimal dCount = Convert.ToDecimal(Count);
             decimal dCountTotal = Convert.ToDecimal(CountTotal);
-            decimal dRc = Convert.ToDecimal(0.0);
-            if (dCountTotal > Convert.ToDecimal(0.0))
+            decimal dRc = 0m;
+            if (dCountTotal > 0)
                 dRc = (dCount * 100 / dCountTotal);
 
             return Convert.ToDouble(dRc);
@@ -81,8 +81,8 @@ namespace SharkNet2cs
         {
             decimal dSumWeights = Convert.ToDecimal(SumWeights);
             decimal dCountTotalNoMetal = Convert.ToDecimal(CountTotalNoMetal);
-            decimal dRc = Convert.ToDecimal(0.0);
-            if (dCountTotalNoMetal > Convert.ToDecimal(0.0))
+            decimal dRc = 0m;
+            if (dCountTotalNoMetal > 0)
                 dRc = dSumWeights / dCountTotalNoMetal;
 
             return Convert.ToDouble(dRc);
@@ -97,8 +97,8 @@ namespace SharkNet2cs
             decimal dValue = Convert.ToDecimal(Value);
             decimal dNewCount = Convert.ToDecimal(NewCount);
             decimal dOldCount = Convert.ToDecimal(OldCount);
-            decimal dRc = Convert.ToDecimal(0.0);
-            if (dOldCount > Convert.ToDecimal(0.0))
+            decimal dRc = 0m;
+            if (dOldCount > 0)
                 dRc = (dValue * dNewCount) / dOldCount;
 
             return Convert.ToDouble(dRc);
@@ -123,8 +123,8 @@ namespace SharkNet2cs
             decimal dCount = Convert.ToDecimal(Count);
             decimal dSumWeights = Convert.ToDecimal(SumWeights);
             decimal dFirstWeight = Convert.ToDecimal(FirstWeight);
-            decimal dRc = Convert.ToDecimal(0.0);
-            if (dFirstWeight > Convert.ToDecimal(0.0) && dCount > Convert.ToDecimal(0.0))
+            decimal dRc = 0m;
+            if (dFirstWeight > 0 && dCount > 0)
                 dRc = (dSumWeights * 100 / (dCount * dFirstWeight)) - 100;
 
             return Convert.ToDouble(dRc);

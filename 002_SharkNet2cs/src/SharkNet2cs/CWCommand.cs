@@ -73,7 +73,7 @@ namespace SharkNet2cs
                         {
                             SeqCount = 0;
                             modelName = msg.Substring(1, 3);
-                            msgType = 1;
+                            msgType = (int)CWCmdType.MSG_MODEL;
                             if (msg.Length - 4 > 0) Rest = msg.Substring(4, msg.Length - 4);
                         }
                         else
@@ -89,18 +89,15 @@ namespace SharkNet2cs
                             // then keeps its old fields and returns false.
                             if (msg.Count(x => x.Equals('B')) == 1)
                             {
-                                string s = string.Empty;
-                                string weight = string.Empty;
                                 // The last character is the grade code, so the weight is
                                 // everything between the leading 'B' and that code. Example:
                                 // "B12.341" gives weight "12.34" and grade code '1'.
-                                weight = msg.Substring(1, msg.Length - 2);
-                                s = "" + msg[msg.Length - 1];
+                                string weight = msg.Substring(1, msg.Length - 2);
                                 b = Double.TryParse(weight, NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]);
                                 // Codes '1' and '2' are swapped on purpose so that grade uses the
                                 // same scale as SplitMessageFine: 0 under, 1 for 'P', 2 for 'O',
                                 // -1 for 'M'.
-                                switch (s[0]) // GradeCode
+                                switch (msg[msg.Length - 1]) // GradeCode
                                 {
                                     case '0':
                                         grade = 0;  //Under
@@ -118,7 +115,7 @@ namespace SharkNet2cs
                                         grade = -2;// unknown and never used
                                         break;
                                 }
-                                msgType = 2;
+                                msgType = (int)CWCmdType.MSG_WEIGHT;
                             }
                             else // double command received in one message
                             {
@@ -135,7 +132,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 2)
                         {
                             SeqCount = 0;
-                            if (Int32.TryParse(msg.Substring(1, 1), out send_mode)) { msgType = 3; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, 1), out send_mode)) { msgType = (int)CWCmdType.MSG_SEND_MODE; b = true; }
                             if (msg.Length - 2 > 0) Rest = msg.Substring(2, msg.Length - 2);
                         }
                         else
@@ -145,7 +142,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 2)
                         {
                             SeqCount = 0;
-                            if (Int32.TryParse(msg.Substring(1, 1), out motor_status)) { msgType = 4; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, 1), out motor_status)) { msgType = (int)CWCmdType.MSG_MOTOR_STATUS; b = true; }
                             if (msg.Length - 2 > 0) Rest = msg.Substring(2, msg.Length - 2);
                         }
                         else
@@ -155,7 +152,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 7)
                         {
                             SeqCount = 0;
-                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 5;
+                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_PASS_WEIGHT;
                             if (msg.Length - 9 > 0) Rest = msg.Substring(9, msg.Length - 9);
                         }
                         else
@@ -165,7 +162,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 7)
                         {
                             SeqCount = 0;
-                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[6]); msgType = 6;
+                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[6]); msgType = (int)CWCmdType.MSG_TARE_WEIGHT;
                             if (msg.Length - 9 > 0) Rest = msg.Substring(9, msg.Length - 9);
                         }
                         else
@@ -175,7 +172,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 7)
                         {
                             SeqCount = 0;
-                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[3]); msgType = 7;
+                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[3]); msgType = (int)CWCmdType.MSG_TO1;
                             if (msg.Length - 9 > 0) Rest = msg.Substring(9, msg.Length - 9);
                         }
                         else
@@ -185,7 +182,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 7)
                         {
                             SeqCount = 0;
-                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[1]); msgType = 8;
+                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[1]); msgType = (int)CWCmdType.MSG_TU1;
                             if (msg.Length - 9 > 0) Rest = msg.Substring(9, msg.Length - 9);
                         }
                         else
@@ -195,7 +192,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 2)
                         {
                             SeqCount = 0;
-                            if (Int32.TryParse(msg.Substring(1, 1), out tu2_mode)) { msgType = 9; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, 1), out tu2_mode)) { msgType = (int)CWCmdType.MSG_TU2_MODE; b = true; }
                             if (msg.Length - 2 > 0) Rest = msg.Substring(2, msg.Length - 2);
                         }
                         else
@@ -207,7 +204,7 @@ namespace SharkNet2cs
                             SeqCount = 0;
                             // Only the single digit at index 1 is parsed. The character at index 2
                             // is neither parsed nor logged, and leftover text starts at index 3.
-                            if (Int32.TryParse(msg.Substring(1, 1), out belt_speed)) { msgType = 10; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, 1), out belt_speed)) { msgType = (int)CWCmdType.MSG_BELT_SPEED; b = true; }
                             if (msg.Length - 3 > 0) Rest = msg.Substring(3, msg.Length - 3);
                         }
                         else
@@ -223,7 +220,7 @@ namespace SharkNet2cs
                             SeqCount = (SeqCount == 1) ? (SeqCount + 1) : 0; //set sequence, do not continue.
                             // The counters are not stored in letter order: O goes to Counts[1], P
                             // to Counts[2], Q to Counts[0] and S to Counts[3].
-                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[1])) { msgType = 11; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[1])) { msgType = (int)CWCmdType.MSG_UNDERCNT; b = true; }
                             if (msg.Length - 6 > 0) Rest = msg.Substring(6, msg.Length - 6);
                         }
                         else
@@ -233,7 +230,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 6)
                         {
                             SeqCount = (SeqCount == 2) ? (SeqCount + 1) : 0; //set sequence, do not continue.
-                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[2])) { msgType = 12; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[2])) { msgType = (int)CWCmdType.MSG_OVERCNT; b = true; }
                             if (msg.Length - 6 > 0) Rest = msg.Substring(6, msg.Length - 6);
                         }
                         else
@@ -243,7 +240,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 6)
                         {
                             SeqCount = (SeqCount == 3) ? (SeqCount + 1) : 0; //set sequence, do not continue.
-                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[0])) { msgType = 13; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[0])) { msgType = (int)CWCmdType.MSG_PASSCNT; b = true; }
                             if (msg.Length - 6 > 0) Rest = msg.Substring(6, msg.Length - 6);
                         }
                         else
@@ -253,7 +250,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 6)
                         {
                             SeqCount = (SeqCount == 4) ? (SeqCount + 1) : 0; //set sequence, do not continue.
-                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[3])) { msgType = 14; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out Counts[3])) { msgType = (int)CWCmdType.MSG_INVALIDCNT; b = true; }
                             if (msg.Length - 6 > 0) Rest = msg.Substring(6, msg.Length - 6);
                         }
                         else
@@ -263,7 +260,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 4)
                         {
                             SeqCount = 1; //set sequence, do not continue.
-                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out prodNr)) { msgType = 15; b = true; }
+                            if (Int32.TryParse(msg.Substring(1, msg.Length - 1), out prodNr)) { msgType = (int)CWCmdType.MSG_ACK; b = true; }
                             if (msg.Length - 4 > 0) Rest = msg.Substring(4, msg.Length - 4);
                         }
                         else
@@ -275,13 +272,13 @@ namespace SharkNet2cs
                         else { LogCommandFault(msg, _uc); prodName = ""; }
                         // 'U' always reports success, even when no name follows and prodName is
                         // cleared to an empty string.
-                        b = true; msgType = 16;
+                        b = true; msgType = (int)CWCmdType.MSG_PRODNAME;
                         break;
                     case 'V':
                         if (msg.Length >= 8)
                         {
                             SeqCount = (SeqCount == 5) ? (SeqCount + 1) : 0; //set sequence, do not continue.
-                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[5]); msgType = 17;
+                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[5]); msgType = (int)CWCmdType.MSG_AVGWEIGH;
                             if (msg.Length - 8 > 0) Rest = msg.Substring(8, msg.Length - 8);
                         }
                         else
@@ -291,7 +288,7 @@ namespace SharkNet2cs
                         if (msg.Length >= 5)
                         {
                             SeqCount = (SeqCount == 6) ? (SeqCount + 1) : 0; //set sequence, do not continue.
-                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[7]); msgType = 18;
+                            b = Double.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[7]); msgType = (int)CWCmdType.MSG_STDDEV;
                             if (msg.Length - 5 > 0) Rest = msg.Substring(5, msg.Length - 5);
                         }
                         else
@@ -305,17 +302,17 @@ namespace SharkNet2cs
                         string[] l = msg.Substring(1, msg.Length - 1).Split(',');
                         if (l.Length > 1)
                         {
-                            b = Int32.TryParse(l[0], out listNr); listName = l[1]; msgType = 19;
+                            b = Int32.TryParse(l[0], out listNr); listName = l[1]; msgType = (int)CWCmdType.MSG_PRODITEM;
                         }
                         else
                         {
-                            b = Int32.TryParse(l[0], out listCount); msgType = 20;
+                            b = Int32.TryParse(l[0], out listCount); msgType = (int)CWCmdType.MSG_PRODLISTSIZE;
                         }
                         break;
                     case 'E':
                         SeqCount = 0; //Request for many commands
                         b = true;
-                        msgType = 21; //Reply for this request not as usual with ASCII names AADD
+                        msgType = (int)CWCmdType.MSG_NEWBATCH; //Reply for this request not as usual with ASCII names AADD
                         if (msg.Length - 1 > 0) Rest = msg.Substring(1, msg.Length - 1);
                         break;
                     case 'Y':
@@ -330,7 +327,7 @@ namespace SharkNet2cs
                             if (Int32.TryParse(msg.Substring(1, msg.Length - 1), NumberStyles.Any
                             , CultureInfo.InvariantCulture, out batchNumber))
                             {
-                                msgType = 22;
+                                msgType = (int)CWCmdType.MSG_BATCHNUMBEROK;
                                 b = true;
                             }
                         }
@@ -365,7 +362,7 @@ namespace SharkNet2cs
                 SeqCount = 0;
 
                 // For an empty string, msg[0] throws, and the catch turns that into false.
-                if ((msg == null) || (msg[0] != 0x02)) return false;
+                if ((msg == null) || (msg[0] != (char)CWOperations.STX)) return false;
 
                 // Default message?
                 if (msg.Length >= 11)
@@ -375,10 +372,10 @@ namespace SharkNet2cs
                     b = Int32.TryParse(msg.Substring(1, 2), out prodNr);
                     switch (msg[3])//GradeCode
                     {
-                        case 'O': grade = 2; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
-                        case 'P': grade = 1; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
-                        case 'U': grade = 0; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
-                        case 'M': grade = -1; b |= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = 1; break;
+                        case 'O': grade = 2; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
+                        case 'P': grade = 1; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
+                        case 'U': grade = 0; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
+                        case 'M': grade = -1; b |= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
                         case 'A':
                             // The long form holds seven 6-character weights at offsets 4 to 45,
                             // then counters of 6, 4, 4 and 4 characters at 46 to 63, so 64
@@ -419,7 +416,7 @@ namespace SharkNet2cs
                                 LogCommandFault(msg, _uc);
                                 b = false;
                             }
-                            msgType = 2;
+                            msgType = (int)CWCmdType.MSG_A;
                             break;
                         case 'N':
                             if (msg.Length >= 12)
@@ -428,7 +425,7 @@ namespace SharkNet2cs
                                 // spaces, and the padding is trimmed.
                                 prodName = msg.Substring(4, 8);
                                 prodName = prodName.Trim();
-                                msgType = 3;
+                                msgType = (int)CWCmdType.MSG_C;
                             }
                             else
                                 LogCommandFault(msg, _uc);
@@ -437,7 +434,7 @@ namespace SharkNet2cs
                     }
 
                 }
-                else if (msg.Length >= 3 && msg[1] == 0x06 && msg[2] == 0x03)
+                else if (msg.Length >= 3 && msg[1] == 0x06 && msg[2] == (char)CWOperations.ETX)
                 {
                     msgType = 4; b = true;
                 }

@@ -194,41 +194,41 @@ namespace SharkNet2cs
         /// </summary>
         public void CheckACmd(String LastMsg, String CurrMsg)
         {
-            int[] Arr = { 0, 0, 0, 0, 0 };
-            int[] Arr1 = { 0, 0, 0, 0, 0 };
+            int[] LastArr = { 0, 0, 0, 0, 0 };
+            int[] CurrArr = { 0, 0, 0, 0, 0 };
             int iTotal = 0;
             if (LastMsg == String.Empty)
                 return;
-            GetCounterValues(CurrMsg, ref Arr1);
-            iTotal = Arr1[0] + Arr1[1] + Arr1[2];
+            GetCounterValues(CurrMsg, ref CurrArr);
+            iTotal = CurrArr[0] + CurrArr[1] + CurrArr[2];
             if ((LastMsg != CurrMsg) && (m_WeightCurrent == -1) && (iTotal > 0))
             {
-                GetCounterValues(LastMsg, ref Arr);
-                double dw, dw_tare, dw10;
+                GetCounterValues(LastMsg, ref LastArr);
+                double dw, dw_tu1, dw_to1;
                 // A pass product takes the weight field at position 4 as it stands.
-                if (Arr1[0] > Arr[0])
+                if (CurrArr[0] > LastArr[0])
                 {
                     double.TryParse(CurrMsg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw);
                     m_WeightCurrent = ScaleWeight(dw);
                     m_Grade = 1;
                 }
-                else if (Arr1[1] > Arr[1])
+                else if (CurrArr[1] > LastArr[1])
                 {
                     // An under product is placed 0.5 below the field at 4 minus the field at 10,
                     // so after scaling it stays on the under side of that value.
                     double.TryParse(CurrMsg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw);
-                    double.TryParse(CurrMsg.Substring(10, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw_tare);
-                    m_WeightCurrent = ScaleWeight(dw - dw_tare);
+                    double.TryParse(CurrMsg.Substring(10, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw_tu1);
+                    m_WeightCurrent = ScaleWeight(dw - dw_tu1);
                     m_WeightCurrent -= 0.5;
                     m_Grade = 0;
                 }
-                else if (Arr1[2] > Arr[2])
+                else if (CurrArr[2] > LastArr[2])
                 {
                     // An over product is placed 0.5 above the sum of the field at 4 and the field
                     // at 22 (long messages) or 16 (short ones).
                     double.TryParse(CurrMsg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw);
-                    double.TryParse(CurrMsg.Substring((CurrMsg.Length >= 64) ? 22 : 16, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw10);
-                    m_WeightCurrent = ScaleWeight(dw + dw10);
+                    double.TryParse(CurrMsg.Substring((CurrMsg.Length >= 64) ? 22 : 16, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw_to1);
+                    m_WeightCurrent = ScaleWeight(dw + dw_to1);
                     m_WeightCurrent += 0.5;
                     m_Grade = 2;
                 }
@@ -1197,7 +1197,7 @@ namespace SharkNet2cs
             AddAllWeightsDataTableEntry(_weightTable);
             foreach (CWDataSet.ProductWeightsRow tmp in _weightTable)
             {
-                m_weightTable.ImportRow((DataRow)tmp);
+                m_weightTable.ImportRow(tmp);
             }
         }
     }

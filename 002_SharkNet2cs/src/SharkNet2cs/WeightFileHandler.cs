@@ -170,7 +170,7 @@ namespace SharkNet2cs
                 dr["WeightTU1"] = _newWeight.WeightTU1;
                 dr["WeightTO1"] = _newWeight.WeightTO1;
                 dr["WeightTO2"] = _newWeight.WeightTO2;
-                dr["WeightAvg"] = Convert.ToDouble(_newWeight.WeightAvg);
+                dr["WeightAvg"] = _newWeight.WeightAvg;
                 dr["CountPass"] = _newWeight.CountPass;
                 dr["CountUnder"] = _newWeight.CountUnder;
                 dr["CountOver"] = _newWeight.CountOver;
@@ -485,7 +485,7 @@ namespace SharkNet2cs
                 // Elapsed.Milliseconds is only the millisecond part, so 1.25 s prints "1.25 /
                 // 250"; the output goes to the console only.
                 double elapsedSeconds = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
-                double elapsedMilliseconds = (double)stopWatch.Elapsed.Milliseconds;
+                double elapsedMilliseconds = stopWatch.Elapsed.Milliseconds;
                 Console.WriteLine("Measuretime: " + elapsedSeconds.ToString() + " / " + elapsedMilliseconds.ToString());
             }
 
@@ -629,7 +629,7 @@ namespace SharkNet2cs
             {
                 stopWatch.Stop(); // Beende die Zeitmessung
                 double elapsedSeconds = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
-                double elapsedMilliseconds = (double)stopWatch.Elapsed.Milliseconds;
+                double elapsedMilliseconds = stopWatch.Elapsed.Milliseconds;
                 Console.WriteLine("Measuretime: " + elapsedSeconds.ToString() + " / " + elapsedMilliseconds.ToString());
             }
 
@@ -760,7 +760,7 @@ namespace SharkNet2cs
             {
                 stopWatch.Stop(); // Beende die Zeitmessung
                 double elapsedSeconds = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
-                double elapsedMilliseconds = (double)stopWatch.Elapsed.Milliseconds;
+                double elapsedMilliseconds = stopWatch.Elapsed.Milliseconds;
                 Console.WriteLine("Measuretime: " + elapsedSeconds.ToString() + " / " + elapsedMilliseconds.ToString());
             }
 

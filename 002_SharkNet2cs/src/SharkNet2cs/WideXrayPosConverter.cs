@@ -107,8 +107,8 @@ namespace SharkNet2cs
 
         public Point PixelToMM(Point p, int detectorNr)
         {
-            double pixelX = Convert.ToDouble(p.X);
-            double pixelY = Convert.ToDouble(p.Y);
+            double pixelX = p.X;
+            double pixelY = p.Y;
             try
             {
                 // detectorNr is 1-based and indexes the orientation string; '-' mirrors the pixel,
@@ -119,7 +119,7 @@ namespace SharkNet2cs
                 double b = Math.Atan(409.5 / (Properties.Settings.Default.WideXrayBoardDetectorDistance + Properties.Settings.Default.WideXrayTankBoard));
                 // The correction is zero at the centre pixel and 409.5·D/(D + T) at pixel 0, with
                 // D the board-detector and T the tank-board setting.
-                double mmFactor = Math.Tan(((double)(PixelsPerDetector - 2 * pixelX)) / PixelsPerDetector * b) * Properties.Settings.Default.WideXrayBoardDetectorDistance;
+                double mmFactor = Math.Tan((PixelsPerDetector - 2 * pixelX) / PixelsPerDetector * b) * Properties.Settings.Default.WideXrayBoardDetectorDistance;
                 pixelX = (pixelX * ScaleX) + mmFactor;
 
                 // Detector 1 and numbers above numDetectors get no tank offset.

@@ -79,7 +79,7 @@ namespace SharkNet2cs.EmailPushService
                                 // A zero interval would make the window check below pass on every
                                 // tick, so it falls back to the configured base; so does a reset
                                 // back-off (MinutesFactor 1), which also takes up a changed base.
-                                MailParamSendPerMinutes = (int)Default.MailParamSendPerMinutes;
+                                MailParamSendPerMinutes = Default.MailParamSendPerMinutes;
                             }
 
 
@@ -176,11 +176,11 @@ namespace SharkNet2cs.EmailPushService
 
                                     CurrentDateTime = MetalSignalList[Default.MailParamSendPerMetalCount - 1].MetalDateTime;
 
-                                    string messageCaption = string.Join("<br>", GetMetalCountListPerUnit(MetalSignalList.GetRange(0, (int)Default.MailParamSendPerMetalCount)));
+                                    string messageCaption = string.Join("<br>", GetMetalCountListPerUnit(MetalSignalList.GetRange(0, Default.MailParamSendPerMetalCount)));
 
                                     if (MetalSignalList.Count >= Default.MailParamSendPerMetalCount)
                                     {
-                                        MetalSignalList.RemoveRange(0, (int)Default.MailParamSendPerMetalCount);
+                                        MetalSignalList.RemoveRange(0, Default.MailParamSendPerMetalCount);
                                     }
 
                                     new MetalAlertEmailPushService(_refForm1)
@@ -207,7 +207,7 @@ namespace SharkNet2cs.EmailPushService
                                 {
                                     // Signals that reached the threshold during a back-off are
                                     // dropped without a mail, which keeps the list from growing.
-                                    MetalSignalList.RemoveRange(0, (int)Default.MailParamSendPerMetalCount);
+                                    MetalSignalList.RemoveRange(0, Default.MailParamSendPerMetalCount);
                                 }
                                 LastEventTime = DateTime.Now;
                             }
@@ -275,10 +275,10 @@ namespace SharkNet2cs.EmailPushService
                 group MetalSignal by MetalSignal.UnitNr into MetalSignals
                 select new
                 {
-                    UnitNr = _refForm1.GetUnitName(MetalSignals.Key) + " - " + String.Format(EmailPushServiceStrings.HtmlMetalAlertMetalCount, MetalSignals.Count())
+                    Line = _refForm1.GetUnitName(MetalSignals.Key) + " - " + String.Format(EmailPushServiceStrings.HtmlMetalAlertMetalCount, MetalSignals.Count())
                 };
 
-            StringList.AddRange((from x in Query select x.UnitNr).ToArray());
+            StringList.AddRange((from x in Query select x.Line).ToArray());
             StringList.Sort();
             return StringList;
         }

@@ -225,7 +225,7 @@ namespace SharkNet2cs.EmailPushService
             {
                 // Rows with zero or negative amplitude are skipped; a row with a null amplitude is
                 // kept and shows 0.
-                if (row.IsAmplitudeNull() || Convert.ToInt32(row["Amplitude"]) > 0)
+                if (row.IsAmplitudeNull() || row.Amplitude > 0)
                 {
                     MetalSignal = new string[10];
                     MetalSignal[0] = row.DateTime.ToString();
