@@ -176,7 +176,7 @@ namespace SharkNet2cs
             SumSqrWeightsTotal = dr.Sum(x => x.WeightProduct * x.WeightProduct);
 
             // Under No Metal
-            dr = pwdtTime.FindAll(x => x.GradeProduct == 0);
+            dr = pwdtTime.FindAll(x => x.GradeProduct == (int)ClassifyResult.Under);
             CountUnder = dr.Count;
             SumWeightsUnder = dr.Sum(x => x.WeightProduct);
             SumSqrWeightsUnder = dr.Sum(x => x.WeightProduct * x.WeightProduct);
@@ -184,14 +184,14 @@ namespace SharkNet2cs
             CountTU1Rejects = dr.Count(x => x.WeightProduct < x.WeightTU1 && x.WeightProduct >= x.WeightTU2);
 
             // Pass
-            dr = pwdtTime.FindAll(x => x.GradeProduct == 1);
+            dr = pwdtTime.FindAll(x => x.GradeProduct == (int)ClassifyResult.Okay);
             CountPass = dr.Count;
             SumWeightsPass = dr.Sum(x => x.WeightProduct);
             SumSqrWeightsPass = dr.Sum(x => x.WeightProduct * x.WeightProduct);
             CountTU1Accepts = dr.Count(x => x.WeightProduct < x.WeightTU1);
 
             // Over
-            dr = pwdtTime.FindAll(x => x.GradeProduct == 2);
+            dr = pwdtTime.FindAll(x => x.GradeProduct == (int)ClassifyResult.Over);
             CountOver = dr.Count;
             SumWeightsOver = dr.Sum(x => x.WeightProduct);
             SumSqrWeightsOver = dr.Sum(x => x.WeightProduct * x.WeightProduct);

@@ -100,16 +100,16 @@ namespace SharkNet2cs
                                 switch (msg[msg.Length - 1]) // GradeCode
                                 {
                                     case '0':
-                                        grade = 0;  //Under
+                                        grade = (int)ClassifyResult.Under;
                                         break;
                                     case '1':
-                                        grade = 2;
+                                        grade = (int)ClassifyResult.Over;
                                         break;
                                     case '2':
-                                        grade = 1;
+                                        grade = (int)ClassifyResult.Okay;
                                         break;
                                     case '3':
-                                        grade = -1;// unknown
+                                        grade = (int)ClassifyResult.Invalid;// unknown
                                         break;
                                     default:
                                         grade = -2;// unknown and never used
@@ -372,9 +372,9 @@ namespace SharkNet2cs
                     b = Int32.TryParse(msg.Substring(1, 2), out prodNr);
                     switch (msg[3])//GradeCode
                     {
-                        case 'O': grade = 2; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
-                        case 'P': grade = 1; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
-                        case 'U': grade = 0; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
+                        case 'O': grade = (int)ClassifyResult.Over; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
+                        case 'P': grade = (int)ClassifyResult.Okay; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
+                        case 'U': grade = (int)ClassifyResult.Under; b &= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
                         case 'M': grade = -1; b |= Double.TryParse(msg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out Weights[0]); msgType = (int)CWCmdType.MSG_W; break;
                         case 'A':
                             // The long form holds seven 6-character weights at offsets 4 to 45,

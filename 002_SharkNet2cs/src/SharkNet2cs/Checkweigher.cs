@@ -147,11 +147,11 @@ namespace SharkNet2cs
             // Takes the product graded in CurrMsg out of the current counters, so that product is
             // not also rebuilt as a missing one. Grade 1 is pass (index 0), 0 is under (index 1)
             // and 2 is over (index 2).
-            if (iGrade == 1)
+            if (iGrade == (int)ClassifyResult.Okay)
                 CurrArr[0] -= 1;
-            else if (iGrade == 0)
+            else if (iGrade == (int)ClassifyResult.Under)
                 CurrArr[1] -= 1;
-            else if (iGrade == 2)
+            else if (iGrade == (int)ClassifyResult.Over)
                 CurrArr[2] -= 1;
             if (diffCountTotal > 1)
             {
@@ -163,17 +163,17 @@ namespace SharkNet2cs
                 if (CurrArr[0] > LastArr[0])
                 {
                     NewArr[0] += 1;
-                    NextGrade = 1;
+                    NextGrade = (int)ClassifyResult.Okay;
                 }
                 else if (CurrArr[1] > LastArr[1])
                 {
                     NewArr[1] += 1;
-                    NextGrade = 0;
+                    NextGrade = (int)ClassifyResult.Under;
                 }
                 else if (CurrArr[2] > LastArr[2])
                 {
                     NewArr[2] += 1;
-                    NextGrade = 2;
+                    NextGrade = (int)ClassifyResult.Over;
                 }
                 String newRest = "";
                 // Long messages (64 or more characters) carry four counters after a 46-character
@@ -210,7 +210,7 @@ namespace SharkNet2cs
                 {
                     double.TryParse(CurrMsg.Substring(4, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw);
                     m_WeightCurrent = ScaleWeight(dw);
-                    m_Grade = 1;
+                    m_Grade = (int)ClassifyResult.Okay;
                 }
                 else if (CurrArr[1] > LastArr[1])
                 {
@@ -220,7 +220,7 @@ namespace SharkNet2cs
                     double.TryParse(CurrMsg.Substring(10, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw_tu1);
                     m_WeightCurrent = ScaleWeight(dw - dw_tu1);
                     m_WeightCurrent -= 0.5;
-                    m_Grade = 0;
+                    m_Grade = (int)ClassifyResult.Under;
                 }
                 else if (CurrArr[2] > LastArr[2])
                 {
@@ -230,7 +230,7 @@ namespace SharkNet2cs
                     double.TryParse(CurrMsg.Substring((CurrMsg.Length >= 64) ? 22 : 16, 6), NumberStyles.Any, CultureInfo.InvariantCulture, out dw_to1);
                     m_WeightCurrent = ScaleWeight(dw + dw_to1);
                     m_WeightCurrent += 0.5;
-                    m_Grade = 2;
+                    m_Grade = (int)ClassifyResult.Over;
                 }
             }
         }
@@ -526,10 +526,10 @@ namespace SharkNet2cs
             switch (iGrade)
             {
                 case -2: m_CountMetal++; break;
-                case -1: m_CountInvalid++; break;
-                case 0: m_CountUnder++; break;
-                case 1: m_CountPass++; break;
-                case 2: m_CountOver++; break;
+                case (int)ClassifyResult.Invalid: m_CountInvalid++; break;
+                case (int)ClassifyResult.Under: m_CountUnder++; break;
+                case (int)ClassifyResult.Okay: m_CountPass++; break;
+                case (int)ClassifyResult.Over: m_CountOver++; break;
             }
         }
         /// <summary>
@@ -858,7 +858,7 @@ namespace SharkNet2cs
                 m_lastProductNumber = m_ProductNumber;
                 m_ProductNumber = sCmd.prodNr;
             }
-            if (m_Grade == 1)
+            if (m_Grade == (int)ClassifyResult.Okay)
             {
                 m_WeightSumPass += m_WeightCurrent;
                 m_WeightSumCount += 1;
