@@ -150,7 +150,7 @@ namespace SharkNet2cs
             public bool IsParaNrNull() { return IsNull("ParaNr"); }
         }
 
-        /// <summary>Contamination positions drawn on the wide X-ray board (Form1.9.cs).</summary>
+        /// <summary>Contamination positions drawn on the wide X-ray board (Form1.XrayContamination.cs).</summary>
         public partial class XrayWidePositionsDataTable : TypedTable<XrayWidePositionsRow>
         {
             public XrayWidePositionsDataTable() : base("XrayWidePositions",
