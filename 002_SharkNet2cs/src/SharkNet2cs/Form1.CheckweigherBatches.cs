@@ -46,7 +46,7 @@ public partial class Form1 : Form
             countUnder = Convert.ToInt32(cWDataSet.ProductWeights.Rows[rowCount - 1]["CountUnder"]);
             countOver = Convert.ToInt32(cWDataSet.ProductWeights.Rows[rowCount - 1]["CountOver"]);
 
-            UdpateOverviewCW(); //Schreibt die Uebersicht und den Inhalt der Vollbildanzeige
+            UpdateOverviewCW(); //Schreibt die Uebersicht und den Inhalt der Vollbildanzeige
     
             ZedGraph.GraphPane graphPane = zgc.GraphPane; //Anlegen variable für zed
             graphPane.GraphObjList.Clear(); //GraphObjektlist
@@ -56,10 +56,9 @@ public partial class Form1 : Form
             graphPane.XAxis.Title.Text = SharkNet2cs.Properties.Resources.ProductCount; //X-Achsen Titel
             graphPane.YAxis.Title.Text = SharkNet2cs.Properties.Resources.ProductWeightG; //Y-Achsen titel
             pointCount = 0;
-            for (int j = startRow; j < rowCount; j++)
+            for (int row = startRow; row < rowCount; row++)
             {
                 //Gibt es Daten in den Produkten mit GradeProduct größer gleich 0
-                int row = j;
                 if (Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["GradeProduct"]) >= 0)
                 {
                     if (Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountUnder"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountPass"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountOver"]) > 0)
@@ -76,7 +75,7 @@ public partial class Form1 : Form
             countOffset = countPass + countUnder + countOver - pointCount; //Anzahl Produkte, zu schwer, zu leicht - Anzahl Daten
             // This holds one x slot per graded product in the batch, including products that have
             // no row of their own.
-            pointCount += countOffset + 0; //Produkt anzahl minus Sortiergewichte
+            pointCount += countOffset; //Produkt anzahl minus Sortiergewichte
 
             //Kurvendaten bereit stellen
             double[] weightsProduct = new double[pointCount];
@@ -109,14 +108,14 @@ public partial class Form1 : Form
                 // position. There are countProducts - 1 such slots, as far as the array reaches.
                 for (int k = 0; k < countProducts - 1 && pointIndex < pointCount; k++)
                 {
-                    xValues[pointIndex] = Convert.ToDouble(pointIndex + 1);
+                    xValues[pointIndex] = pointIndex + 1;
                     weightsProduct[pointIndex] = double.NaN;
                     weightsTU2[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[0]["WeightTU2"]);
                     weightsTU1[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[0]["WeightTU1"]);
                     weightsTO1[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[0]["WeightTO1"]);
                     weightsTO2[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[0]["WeightTO2"]);
                     weightsPass[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[0]["WeightPass"]);
-                    if ((pointIndex = pointIndex + 1) >= pointCount)
+                    if (++pointIndex >= pointCount)
                     {
                         break;
                     }
@@ -125,11 +124,10 @@ public partial class Form1 : Form
 
 
             //extrahiere Daten für den Graph
-            for (int l = startRow; l < rowCount && pointIndex < pointCount; l++)
+            for (int row = startRow; row < rowCount && pointIndex < pointCount; row++)
             {
-                int row = l;
                 //graphe wenn untergewicht oder passgewicht oder übergewicht oder GradeProduct < 0?
-                if (Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountUnder"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountPass"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountOver"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[l]["GradeProduct"]) < 0)
+                if (Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountUnder"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountPass"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountOver"]) > 0 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["GradeProduct"]) < 0)
                 {
                     if (Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["GradeProduct"]) >= 0)
                     {
@@ -139,16 +137,16 @@ public partial class Form1 : Form
                         weightsProduct[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[row]["WeightProduct"]);//aktuelles Produkt
                         // Of a run of rows with equal CountTotal, only the last row, or the last
                         // row of the table, gets an x slot.
-                        if (l >= rowCount - 1 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[l + 1]["CountTotal"]) != Convert.ToInt32(cWDataSet.ProductWeights.Rows[l]["CountTotal"])) // Weiteres Sortiergewicht, dann ja kein Produkt !!
+                        if (row >= rowCount - 1 || Convert.ToInt32(cWDataSet.ProductWeights.Rows[row + 1]["CountTotal"]) != Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountTotal"])) // Weiteres Sortiergewicht, dann ja kein Produkt !!
                         {
                             // A row that ends a run of sort weights keeps its slot but gets no
                             // point, so the run shows as a gap in the weight curve.
-                            if (l > 0 && Convert.ToInt32(cWDataSet.ProductWeights.Rows[l - 1]["CountTotal"]) == Convert.ToInt32(cWDataSet.ProductWeights.Rows[l]["CountTotal"])) // vorheriges Sortiergewicht,dann  kein Punkt an diese Stelle beachten
+                            if (row > 0 && Convert.ToInt32(cWDataSet.ProductWeights.Rows[row - 1]["CountTotal"]) == Convert.ToInt32(cWDataSet.ProductWeights.Rows[row]["CountTotal"])) // vorheriges Sortiergewicht,dann  kein Punkt an diese Stelle beachten
                             {
                                 weightsProduct[pointIndex] = double.NaN;
                             }
 
-                            xValues[pointIndex] = Convert.ToDouble(pointIndex + 1); //derzeitiger Index des Arrays
+                            xValues[pointIndex] = pointIndex + 1; //derzeitiger Index des Arrays
                             if (xValues[pointIndex] > xMax) //Maximum der x-Achse
                             {
                                 xMax = xValues[pointIndex];
@@ -176,7 +174,7 @@ public partial class Form1 : Form
                                 yMax = weightsProduct[pointIndex];// aktuelle Produkt
                             }
                             //letzter Graph?
-                            if ((pointIndex = pointIndex + 1) >= pointCount)
+                            if (++pointIndex >= pointCount)
                             {
                                 break;
                             }
@@ -206,7 +204,7 @@ public partial class Form1 : Form
                                     // weight, which keeps the tolerance lines continuous.
                                     for (int m = 0; m < gapCount; m++)
                                     {
-                                        xValues[pointIndex] = Convert.ToDouble(pointIndex + 1); //Arrayindex
+                                        xValues[pointIndex] = pointIndex + 1; //Arrayindex
                                         weightsProduct[pointIndex] = double.NaN;
                                         //übergabe der alten linien
                                         weightsTU2[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[row]["WeightTU2"]);
@@ -214,7 +212,7 @@ public partial class Form1 : Form
                                         weightsTO1[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[row]["WeightTO1"]);
                                         weightsTO2[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[row]["WeightTO2"]);
                                         weightsPass[pointIndex] = Convert.ToDouble(cWDataSet.ProductWeights.Rows[row]["WeightPass"]);
-                                        if ((pointIndex = pointIndex + 1) >= pointCount)
+                                        if (++pointIndex >= pointCount)
                                         {
                                             break;
                                         }
@@ -279,7 +277,7 @@ public partial class Form1 : Form
     // Summary:
     //     Schreibt Key-Kennzahlen aus der CWDataSet.Batches- und ProductWeights-Tabelle
     //     im Overview-Tab. Wird von CreateWeightChart aufgerufen.
-    public void UdpateOverviewCW()
+    public void UpdateOverviewCW()
     {
             // The overview is redrawn whenever there is exactly one row. Otherwise it is redrawn
             // at most once per second, and only while the overview tab is selected.
@@ -386,13 +384,11 @@ public partial class Form1 : Form
 
         private string SplitColumnName(string cText)
     {
-        string text = "";
         int index = cText.IndexOf('=');
         // This returns the text before '=' without the character just before it, trimmed at the
         // end. For example, "Unit name =x" gives "Unit name". Without '=', or with '=' first, the
         // whole text is returned, trimmed at the end.
-        text = ((index <= 0) ? cText.TrimEnd() : cText.Substring(0, index - 1).TrimEnd());
-        return text;
+        return (index <= 0) ? cText.TrimEnd() : cText.Substring(0, index - 1).TrimEnd();
     }
 
     /// <summary>
@@ -512,10 +508,10 @@ public partial class Form1 : Form
         }
         else
         {
-            GraphPane graphPane2 = zgc.GraphPane;
-            graphPane2.GraphObjList.Clear();
-            graphPane2.CurveList.Clear();
-            graphPane2.Legend.IsVisible = false;
+            GraphPane graphPane = zgc.GraphPane;
+            graphPane.GraphObjList.Clear();
+            graphPane.CurveList.Clear();
+            graphPane.Legend.IsVisible = false;
             zgc.Refresh();
         }
     }
@@ -672,7 +668,7 @@ public partial class Form1 : Form
             fullScreenForm.Show();
             // This fills the new window at once. The call only writes text when its throttle
             // condition holds, so the window may stay empty until the next update.
-            UdpateOverviewCW();
+            UpdateOverviewCW();
         }
         else
         {

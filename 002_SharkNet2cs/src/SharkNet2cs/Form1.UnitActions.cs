@@ -37,7 +37,7 @@ namespace SharkNet2cs
                     if (unitId > 0 && !Settings.Default.ProgramLocked)
                     {
                         int rowIdx = getUnitTableRow(unitId);
-                        keyCode = 0x6000;
+                        keyCode = (int)MyMenuState.mIncPlusDec;
                         _coordinator.setKeyPressed(rowIdx, keyCode);
                     }
                 }
@@ -168,10 +168,10 @@ namespace SharkNet2cs
                 // option flags, not checks on the chosen file.
                 if (sfd.ShowDialog() == DialogResult.OK && sfd.CheckPathExists && !sfd.CheckFileExists)
                 {
-                    string st = (sfd.FilterIndex == 1) ? "PDF" : "Excel";
+                    string renderFormat = (sfd.FilterIndex == 1) ? "PDF" : "Excel";
                     // Filter index 1 is PDF, and any other index renders with the "Excel" format,
                     // which matches the .xls extension in the filter.
-                    bytes = report.LocalReport.Render(st, null, out mimeType, out encoding, out extension, out streamids, out warnings);
+                    bytes = report.LocalReport.Render(renderFormat, null, out mimeType, out encoding, out extension, out streamids, out warnings);
 
                     // FileMode.Create truncates an existing file; overwriting has already been
                     // confirmed by OverwritePrompt.
@@ -215,7 +215,7 @@ namespace SharkNet2cs
             myErrorBar.Bar.PenWidth = 2;
             myErrorBar.Bar.Symbol.Type = ZedGraph.SymbolType.None;
             ZedGraph.LineItem myCurve = myPane.AddCurve("", pointlist, Color.Red);
-            _ = myCurve.Line.IsVisible = false;
+            myCurve.Line.IsVisible = false;
             myCurve.Symbol.Type = ZedGraph.SymbolType.Circle;
             myCurve.Symbol.Fill = new ZedGraph.Fill(Color.Red, Color.Red, Color.Red);
             myCurve.Symbol.Size = 10;
@@ -229,19 +229,19 @@ namespace SharkNet2cs
             // width and no horizontal scrollbar appears. Column 1 gets 2.5 shares and column 2
             // gets half a share of Width/(Count+1). Example: with 4 columns and width 500, column
             // 1 is 250-5 = 245.
-            int namebreite = 20 / listView3.Columns.Count;
+            int widthReserve = 20 / listView3.Columns.Count;
             foreach (ColumnHeader ch in listView3.Columns)
             {
                 switch (ch.Index)
                 {
                     case 1:
-                        ch.Width = (listView3.Width * 5 / ((listView3.Columns.Count + 1) * 2)) - namebreite;
+                        ch.Width = (listView3.Width * 5 / ((listView3.Columns.Count + 1) * 2)) - widthReserve;
                         break;
                     case 2:
-                        ch.Width = (listView3.Width / ((listView3.Columns.Count + 1) * 2)) - namebreite;
+                        ch.Width = (listView3.Width / ((listView3.Columns.Count + 1) * 2)) - widthReserve;
                         break;
                     default:
-                        ch.Width = listView3.Width / (listView3.Columns.Count + 1) - namebreite;
+                        ch.Width = listView3.Width / (listView3.Columns.Count + 1) - widthReserve;
                         break;
                 }
             }
@@ -295,10 +295,10 @@ namespace SharkNet2cs
                     int cMode = -1;
                     // SubItems 8 and 3 hold the combi mode and the unit ID. A value that fails to
                     // parse becomes 0, so nothing happens.
-                    _ = int.TryParse(listView2.SelectedItems[0].SubItems[8].Text, out cMode);
+                    int.TryParse(listView2.SelectedItems[0].SubItems[8].Text, out cMode);
                     if (cMode > 0)
                     {
-                        _ = int.TryParse(listView2.SelectedItems[0].SubItems[3].Text, out CombiTUSelectedUnitID);
+                        int.TryParse(listView2.SelectedItems[0].SubItems[3].Text, out CombiTUSelectedUnitID);
                         UpdateCombiTUReport(cMode);
                         tabControl1.SelectedTab = tabPage15;
                     }
@@ -472,7 +472,7 @@ namespace SharkNet2cs
                             }
                             else
                             {
-                                _ = MessageBox.Show(Resources.UpdateNotStarted, Resources.FirmwareUpdate, MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                                MessageBox.Show(Resources.UpdateNotStarted, Resources.FirmwareUpdate, MessageBoxButtons.OK, MessageBoxIcon.Hand);
                             }
                         }
                         catch (Exception err)
@@ -513,12 +513,12 @@ namespace SharkNet2cs
                 long delta = timeEnd.Ticks - timeStart.Ticks;
                 if (e.X >= noteRectangle.Left && e.X <= noteRectangle.Right && e.Y >= noteRectangle.Top && e.Y <= noteRectangle.Bottom)
                 {
-                    int a = e.X - noteRectangle.Left;
+                    int offsetX = e.X - noteRectangle.Left;
                     // Maps the cursor's x offset inside noteRectangle linearly onto the chosen
                     // time span. Example: a width of 200 px and a span of 10 hours puts x offset
                     // 50 at start + 2.5 hours. The multiply happens in long, so a span of many
                     // days does not overflow, but a rectangle of zero width divides by zero.
-                    long result = timeStart.Ticks + (a * delta / (noteRectangle.Right - noteRectangle.Left));
+                    long result = timeStart.Ticks + (offsetX * delta / (noteRectangle.Right - noteRectangle.Left));
                     DateTime r = new DateTime(result);
                     string s = r.ToString();
                     int x = e.X + 8;
@@ -883,7 +883,7 @@ namespace SharkNet2cs
                 // Walks the 128 slots backwards with a rotation of 95, so the first radar point is
                 // slot (127+95)&127 = 94 and the last is slot 95. The & 127 wrap keeps every index
                 // inside taList.
-                for (int i = (127); i >= 0; i--)
+                for (int i = 127; i >= 0; i--)
                 {
                     int j = taList[(i + 95) & 127];
                     // Each RadarPointList entry is a radius; the second argument is the z value
