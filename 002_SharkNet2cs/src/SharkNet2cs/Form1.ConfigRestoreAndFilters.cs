@@ -3,6 +3,7 @@ using Microsoft.Reporting.WinForms;
 using Microsoft.Win32;
 using RichTextBoxPrintCtrl;
 using SharkNet2cs.Properties;
+using SharkUnits;
 using System;
 using System.Data;
 using System.Diagnostics;
@@ -35,7 +36,7 @@ namespace SharkNet2cs
             {
                 // The reject report is opened only for unit type 21 and only when a row is
                 // selected.
-                if (listView6.SelectedItems.Count > 0 && selectedUnitType == 21)
+                if (listView6.SelectedItems.Count > 0 && selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G20_G40_DATABASE)
                 {
                     XrayRejectID = Convert.ToInt32(listView6.SelectedItems[0].SubItems[0].Text);
 
@@ -363,16 +364,16 @@ namespace SharkNet2cs
                         foreach (DataRow row in dataTable.Rows)
                         {
                             // The counter limits only the preview text in the message box to
-                            // REG_RESOURCE_REQUIREMENTS_LIST rows. The whole table is still passed
+                            // 10 rows. The whole table is still passed
                             // to startProductNameUpdate.
-                            if (++c > REG_RESOURCE_REQUIREMENTS_LIST)
+                            if (++c > 10)
                                 break;
 
                             s += row[0].ToString() + " : " + row[1].ToString() + "\r\n";
                         }
                         // c ends above the limit only when the loop broke early, so "..." marks a
                         // preview that was cut short.
-                        if (c > REG_RESOURCE_REQUIREMENTS_LIST)
+                        if (c > 10)
                             s += "...";
 
                         MessageBox.Show("CSV file successfully read:" + "\r\n" + s);
@@ -526,7 +527,7 @@ namespace SharkNet2cs
             
         }
 
-        private void checkBoxFilterProduct_CheckedChanged(object sender, EventArgs e)
+        private void checkBoxFilterMetalProduct_CheckedChanged(object sender, EventArgs e)
         {
             // Init suppresses these handlers while the form is loading, so restoring control
             // values from the settings does not write them back or rebuild the reports.
@@ -540,7 +541,7 @@ namespace SharkNet2cs
             }
         }
 
-        private void numericUpDown3_ValueChanged(object sender, EventArgs e)
+        private void numericUpDownFilterMetalProduct_ValueChanged(object sender, EventArgs e)
         {
             if (!Init)
             {

@@ -1481,7 +1481,7 @@ namespace SharkNet2cs
             this.checkBoxFilterMetalProduct.TabIndex = 1;
             this.checkBoxFilterMetalProduct.Text = "Product";
             this.checkBoxFilterMetalProduct.UseVisualStyleBackColor = true;
-            this.checkBoxFilterMetalProduct.CheckedChanged += new System.EventHandler(this.checkBoxFilterProduct_CheckedChanged);
+            this.checkBoxFilterMetalProduct.CheckedChanged += new System.EventHandler(this.checkBoxFilterMetalProduct_CheckedChanged);
             // 
             // numericUpDownFilterMetalProduct
             // 
@@ -1494,7 +1494,7 @@ namespace SharkNet2cs
             this.numericUpDownFilterMetalProduct.Name = "numericUpDownFilterMetalProduct";
             this.numericUpDownFilterMetalProduct.Size = new System.Drawing.Size(80, 20);
             this.numericUpDownFilterMetalProduct.TabIndex = 2;
-            this.numericUpDownFilterMetalProduct.ValueChanged += new System.EventHandler(this.numericUpDown3_ValueChanged);
+            this.numericUpDownFilterMetalProduct.ValueChanged += new System.EventHandler(this.numericUpDownFilterMetalProduct_ValueChanged);
             // 
             // groupBoxPrintLabel
             // 

@@ -353,7 +353,7 @@ namespace SharkNet2cs
                 string ejInfo = ejectionRate != -1 ? "\r\nEjection Rate: " + ejectionRate.ToString() : string.Empty;
 
                 toolTip1.ShowAlways = true;
-                toolTip1.InitialDelay = REG_RESOURCE_REQUIREMENTS_LIST;
+                toolTip1.InitialDelay = 10;
                 toolTip1.Show("Product Nr. " + activeIndex.ToString() + productinfo + metalInfo + ejInfo, chart1, mousePointSC.X + 10, mousePointSC.Y + 20);
             }
             else

@@ -1,6 +1,7 @@
 using Ionic.Zip;
 using Microsoft.Reporting.WinForms;
 using SharkNet2cs.Properties;
+using SharkUnits;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -564,7 +565,7 @@ namespace SharkNet2cs
             // Unit types 1 and 3 use the Parameter dataset and report; every other type uses the
             // parameter-sheet report. Reset clears the previous definition before the data sources
             // are replaced.
-            if (UnitType == 1 || UnitType == 3)
+            if (UnitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET || UnitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
             {
                 ds.Name = "SharkNetIIDataSet_Parameter";
                 ds.Value = ParameterBindingSource;
@@ -577,7 +578,7 @@ namespace SharkNet2cs
             }
             paraReportViewer.LocalReport.DataSources.Clear();
             paraReportViewer.LocalReport.DataSources.Add(ds);
-            if (UnitType == 1 || UnitType == 3) // Master / SlaveW
+            if (UnitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET || UnitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485) // Master / SlaveW
             {
                 paraReportViewer.LocalReport.ReportEmbeddedResource = "SharkNet2cs.ParameterReport-en.rdlc";
                 ParameterBindingSource.DataSource = ParameterDataSet;

@@ -1,3 +1,4 @@
+using SharkUnits;
 using System;
 using System.Windows.Forms;
 
@@ -50,11 +51,11 @@ namespace SharkNet2cs
         /// </summary>
         public int getDetectorsByUnitType()
         {
-            if (selectedUnitType == 20)
+            if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                 return 5;
-            else if (selectedUnitType == 23)
+            else if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_XPB_DATABASE)
                 return 4;
-            else if (selectedUnitType > 20)
+            else if (selectedUnitType > UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                 return 1;
             else
                 return 0;
@@ -91,7 +92,7 @@ namespace SharkNet2cs
                 // Type 20 keeps its configuration in config2. Other types read the newest
                 // XIA_Configuration row. The column names differ, but the same four values are
                 // read below.
-                if (selectedUnitType == 20)
+                if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                     configCmdPG = String.Format(@"SELECT TOP 1 [Configuration] ,[DetX] ,[Lines], [ScaleX], [ScaleY] FROM [{0}].[dbo].[config2]", selectedXrayDB);
                 else // XIA WIDE Camera
                     configCmdPG = String.Format(@"SELECT TOP 1 [ConfigID] ,[PixelsPerDetector] ,[ScanLines], [PixelSizeMM], [EncoderTicksPerLine] FROM [{0}].[dbo].[XIA_Configuration] order by [ConfigID] desc", selectedXrayDB);
@@ -103,12 +104,12 @@ namespace SharkNet2cs
                 // get the data needed to show the grabbed board with all its contaminations
 
                 string cmdPG = String.Format(@"SELECT [BoardID] ,[Dat_] ,[Tim_] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[board] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
-                if (selectedUnitType != 20) // XIA WIDE Camera
+                if (selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE) // XIA WIDE Camera
                     cmdPG = String.Format(@"SELECT [BoardID] ,[DateTime] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[XIA_Boards] WHERE [BoardID] = @BoardID", selectedXrayDB);
-                System.Data.SqlClient.SqlCommand cmdAlarms = new System.Data.SqlClient.SqlCommand(cmdPG, XrayConnection);
-                cmdAlarms.Parameters.AddWithValue("@BoardID", SelectedBoardIndex);
+                System.Data.SqlClient.SqlCommand cmdBoard = new System.Data.SqlClient.SqlCommand(cmdPG, XrayConnection);
+                cmdBoard.Parameters.AddWithValue("@BoardID", SelectedBoardIndex);
 
-                System.Data.DataTable XrayStatsTable = GetDataTable(cmdAlarms);
+                System.Data.DataTable XrayStatsTable = GetDataTable(cmdBoard);
                 int XrayLength = 0;
 
                 // GetDataTable returns null on a database error. A null table leaves the length at
@@ -141,10 +142,10 @@ namespace SharkNet2cs
                 if ((XrayLength > 0) && (configTable.Rows.Count > 0))
                 {
                     // data needed to convert pixel coordinates to screen coordinates
-                    int pixelsPerDetector = selectedUnitType == 20 ? System.Convert.ToInt32(configTable.Rows[0]["DetX"]) : System.Convert.ToInt32(configTable.Rows[0]["PixelsPerDetector"]);
-                    int scanLines = selectedUnitType == 20 ? System.Convert.ToInt32(configTable.Rows[0]["Lines"]) : System.Convert.ToInt32(configTable.Rows[0]["ScanLines"]);
-                    double scalex = selectedUnitType == 20 ? System.Convert.ToDouble(configTable.Rows[0]["ScaleX"]) : System.Convert.ToDouble(configTable.Rows[0]["PixelSizeMM"]);
-                    double scaley = selectedUnitType == 20 ? System.Convert.ToDouble(configTable.Rows[0]["ScaleY"]) : System.Convert.ToDouble(configTable.Rows[0]["EncoderTicksPerLine"]);
+                    int pixelsPerDetector = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToInt32(configTable.Rows[0]["DetX"]) : System.Convert.ToInt32(configTable.Rows[0]["PixelsPerDetector"]);
+                    int scanLines = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToInt32(configTable.Rows[0]["Lines"]) : System.Convert.ToInt32(configTable.Rows[0]["ScanLines"]);
+                    double scalex = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToDouble(configTable.Rows[0]["ScaleX"]) : System.Convert.ToDouble(configTable.Rows[0]["PixelSizeMM"]);
+                    double scaley = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToDouble(configTable.Rows[0]["ScaleY"]) : System.Convert.ToDouble(configTable.Rows[0]["EncoderTicksPerLine"]);
 
                     // mmPerPixel based at 640 pix for whole x-ray width.
                     // This value is needed by the image save process to keep the appearance in score report unchanged
@@ -168,27 +169,27 @@ namespace SharkNet2cs
                     for (int i = 1; i <= nr_of_detectors; i++)
                     {
                         string cmdGet = "";
-                        if (selectedUnitType == 20)
+                        if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                             cmdGet = String.Format(@"SELECT TOP 1000 [ResNo] ,[BoardID] ,[Frame] ,[Siz_] ,[Encoder] ,[Pixel] FROM [{0}].[dbo].[result{1}] WHERE ([BoardID] = {2})", selectedXrayDB, i.ToString(), SelectedBoardIndex);
                         else // XIA WIDE Camera
                             cmdGet = String.Format(@"SELECT TOP 1000 [ResultID] ,[BoardID] ,[Frame] ,[ContamSize] ,[Encoder] ,[Pixel] FROM [{0}].[dbo].[XIA_WideResults{1}] WHERE ([BoardID] = {2})", selectedXrayDB, i.ToString(), SelectedBoardIndex);
                         System.Data.SqlClient.SqlCommand cmdContam = new System.Data.SqlClient.SqlCommand(cmdGet, XrayConnection);
 
-                        System.Data.DataTable CTDTable = GetDataTable(cmdContam);
+                        System.Data.DataTable resultTable = GetDataTable(cmdContam);
 
-                        foreach (System.Data.DataRow customerRow in CTDTable.Rows)
+                        foreach (System.Data.DataRow resultRow in resultTable.Rows)
                         {
                             itemlv = new string[5] { "", "", "", "", "" };
 
                             // Board ID
-                            itemlv[0] = customerRow["BoardID"].ToString();
+                            itemlv[0] = resultRow["BoardID"].ToString();
 
                             // Pixel
-                            int PixelValue = System.Convert.ToInt32(customerRow["Pixel"]) + ((i - 1) * pixelsPerDetector); // Added shift of pixel by detector buffer index
+                            int PixelValue = System.Convert.ToInt32(resultRow["Pixel"]) + ((i - 1) * pixelsPerDetector); // Added shift of pixel by detector buffer index
                             itemlv[1] = PixelValue.ToString();
 
                             // Encoder
-                            int EncoderValue = System.Convert.ToInt32(System.Convert.ToDouble(customerRow["Encoder"]) / scaley);
+                            int EncoderValue = System.Convert.ToInt32(System.Convert.ToDouble(resultRow["Encoder"]) / scaley);
                             itemlv[2] = EncoderValue.ToString();
 
                             // convert to mm
@@ -206,12 +207,12 @@ namespace SharkNet2cs
                             if (pbx >= 0 && pbx < pictureBoxXray.Size.Width && pby >= 0 && pby < pictureBoxXray.Size.Height)
                             {
                                 // read the contamination size
-                                int size = selectedUnitType == 20 ? System.Convert.ToInt32(customerRow["Siz_"]) : System.Convert.ToInt32(customerRow["ContamSize"]);
+                                int size = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToInt32(resultRow["Siz_"]) : System.Convert.ToInt32(resultRow["ContamSize"]);
 
                                 // Sizes below 1000 get a fixed 5 px marker. Larger sizes get a
                                 // marker whose width comes from the raw in-detector pixel and
                                 // whose height comes from the full scan line count.
-                                int max_size_x = (size < 1000) ? 5 : System.Convert.ToInt32(System.Convert.ToInt32(customerRow["Pixel"]) * xray_ratio_x);
+                                int max_size_x = (size < 1000) ? 5 : System.Convert.ToInt32(System.Convert.ToInt32(resultRow["Pixel"]) * xray_ratio_x);
                                 int max_size_y = (size < 1000) ? 5 : System.Convert.ToInt32(scanLines * xray_ratio_y);
 
                                 // stretch 'invisible' contaminations along y beyond the end of the board
@@ -274,7 +275,7 @@ namespace SharkNet2cs
                 //////////////////////////////////////////////////////////////////////////////////////
                 // get the configuration parameters needed to calculate the contamination positions
                 string configCmdPG = "";
-                if (selectedUnitType == 20)
+                if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                     configCmdPG = String.Format(@"SELECT TOP 1 [Configuration] ,[DetX] ,[Lines], [ScaleX], [ScaleY] FROM [{0}].[dbo].[config2]", selectedXrayDB);
                 else // XIA WIDE Camera
                     configCmdPG = String.Format(@"SELECT TOP 1 [ConfigID] ,[PixelsPerDetector] ,[ScanLines], [PixelSizeMM], [EncoderTicksPerLine] FROM [{0}].[dbo].[XIA_Configuration] order by [ConfigID] desc", selectedXrayDB);
@@ -286,14 +287,14 @@ namespace SharkNet2cs
                 // get the data needed to show the grabbed board with all its contaminations
 
                 string cmdPG = "";
-                if (selectedUnitType == 20)
+                if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                     cmdPG = String.Format(@"SELECT [BoardID] ,[Dat_] ,[Tim_] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[board] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
                 else // XIA WIDE Camera
                     cmdPG = String.Format(@"SELECT [BoardID] ,[DateTime] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[XIA_Boards] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
 
-                System.Data.SqlClient.SqlCommand cmdAlarms = new System.Data.SqlClient.SqlCommand(cmdPG, XrayConnection);
+                System.Data.SqlClient.SqlCommand cmdBoard = new System.Data.SqlClient.SqlCommand(cmdPG, XrayConnection);
 
-                System.Data.DataTable XrayStatsTable = GetDataTable(cmdAlarms);
+                System.Data.DataTable XrayStatsTable = GetDataTable(cmdBoard);
 
                 // The length falls back to 0 for a missing table or row, which skips all drawing
                 // but still saves the empty frame.
@@ -301,7 +302,7 @@ namespace SharkNet2cs
 
                 if (XrayStatsTable != null && XrayStatsTable.Rows.Count > 0)
                 {
-                    if (selectedUnitType == 20)
+                    if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                     {
                         System.Globalization.CultureInfo provider = System.Globalization.CultureInfo.CreateSpecificCulture("en-US");
                         // Dat_ and Tim_ are joined and parsed first as US format, then as UK
@@ -339,15 +340,15 @@ namespace SharkNet2cs
 
                     // The tank distance is the mm step between detector border lines on the Y
                     // axis.
-                    int boardLengthOffset = System.Convert.ToInt32(Properties.Settings.Default.WideXrayTankDistance);
+                    int tankDistance = System.Convert.ToInt32(Properties.Settings.Default.WideXrayTankDistance);
 
                     // data needed to convert pixel coordinates to screen coordinates
-                    int pixelsPerDetector = selectedUnitType == 20 ? System.Convert.ToInt32(configTable.Rows[0]["DetX"]) : System.Convert.ToInt32(configTable.Rows[0]["PixelsPerDetector"]);
+                    int pixelsPerDetector = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToInt32(configTable.Rows[0]["DetX"]) : System.Convert.ToInt32(configTable.Rows[0]["PixelsPerDetector"]);
 
                     int boardLength = System.Convert.ToInt32(Properties.Settings.Default.WideXrayBoardLength);
 
-                    double scalex = selectedUnitType == 20 ? System.Convert.ToDouble(configTable.Rows[0]["ScaleX"]) : System.Convert.ToDouble(configTable.Rows[0]["PixelSizeMM"]);
-                    double scaley = selectedUnitType == 20 ? System.Convert.ToDouble(configTable.Rows[0]["ScaleY"]) : System.Convert.ToDouble(configTable.Rows[0]["EncoderTicksPerLine"]);
+                    double scalex = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToDouble(configTable.Rows[0]["ScaleX"]) : System.Convert.ToDouble(configTable.Rows[0]["PixelSizeMM"]);
+                    double scaley = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToDouble(configTable.Rows[0]["ScaleY"]) : System.Convert.ToDouble(configTable.Rows[0]["EncoderTicksPerLine"]);
 
                     // initialize some coordinate converter objects for ease of use
                     // getting the border lengths, positioning the tank borders
@@ -383,7 +384,7 @@ namespace SharkNet2cs
                         // The border line for detector i sits at i*tankDistance minus the board
                         // offset. For example, a distance of 300 and an offset of 50 put detector
                         // 2 at 550 mm.
-                        int mm_filament = i * boardLengthOffset - System.Convert.ToInt32(Properties.Settings.Default.WideXrayBoardOffset);
+                        int mm_filament = i * tankDistance - System.Convert.ToInt32(Properties.Settings.Default.WideXrayBoardOffset);
 
                         // The last border is pinned to the board width, so the final tick always
                         // marks the board's far edge.
@@ -413,22 +414,22 @@ namespace SharkNet2cs
                     for (int i = 1; i <= detectorsPerUnit; i++)
                     {
                         string cmdGet = "";
-                        if (selectedUnitType == 20)
+                        if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                             cmdGet = String.Format(@"SELECT TOP 1000 [ResNo] ,[BoardID] ,[Frame] ,[Siz_] ,[Encoder] ,[Pixel], [ImagePath], [ImageName] FROM [{0}].[dbo].[result{1}] WHERE ([BoardID] = {2}) AND ([Siz_] > {3}) AND ([Encoder] <= {4})", selectedXrayDB, i.ToString(), SelectedBoardIndex, Properties.Settings.Default.WideXraySizeTol, XrayLength * 21 / 20);
                         else // XIA WIDE Camera
                             cmdGet = String.Format(@"SELECT TOP 1000 [ResultID] ,[BoardID] ,[Frame] ,[ContamSize] ,[Encoder] ,[Pixel], [ImagePath], [ImageName] FROM [{0}].[dbo].[XIA_WideResults{1}] WHERE ([BoardID] = {2}) AND ([ContamSize] > {3}) AND ([Encoder] <= {4})", selectedXrayDB, i.ToString(), SelectedBoardIndex, Properties.Settings.Default.WideXraySizeTol, XrayLength * 21 / 20);
                         System.Data.SqlClient.SqlCommand cmdContam = new System.Data.SqlClient.SqlCommand(cmdGet, XrayConnection);
 
-                        System.Data.DataTable CTDTable = GetDataTable(cmdContam);
+                        System.Data.DataTable resultTable = GetDataTable(cmdContam);
 
                         // With showContaminations false the queries still run, but nothing is
                         // drawn and posTable gets no rows.
                         if (showContaminations)
-                            if (CTDTable != null)
-                                foreach (System.Data.DataRow customerRow in CTDTable.Rows)
+                            if (resultTable != null)
+                                foreach (System.Data.DataRow resultRow in resultTable.Rows)
                                 {
                                     // x-axis is inverted between measurement and new presentation - the extreme position in mm is added now
-                                    int boardY = System.Convert.ToInt32(customerRow["Encoder"]);
+                                    int boardY = System.Convert.ToInt32(resultRow["Encoder"]);
 
                                     // Hits in the 5% allowance are clamped to the board end, so
                                     // they are drawn on the last line instead of past it.
@@ -436,29 +437,28 @@ namespace SharkNet2cs
                                         boardY = XrayLength;
 
                                     // Converts the in-detector pixel and encoder to mm, with
-                                    // detector i selecting the offset. The converter returns mm
-                                    // despite the variable name.
-                                    System.Drawing.Point MMToPixelPoint = tankConv_ul.PixelToMM(new System.Drawing.Point(System.Convert.ToInt32(customerRow["Pixel"]), boardY), i);
-                                    int xx = MMToPixelPoint.X;
-                                    int yy = MMToPixelPoint.Y;
+                                    // detector i selecting the offset.
+                                    System.Drawing.Point mmPoint = tankConv_ul.PixelToMM(new System.Drawing.Point(System.Convert.ToInt32(resultRow["Pixel"]), boardY), i);
+                                    int mmX = mmPoint.X;
+                                    int mmY = mmPoint.Y;
 
                                     // The mm along the encoder is placed on the screen X axis, and
                                     // the mm across the detectors on the screen Y axis.
-                                    int pixXx = tankConv_ul.MMtoPixelX(yy); // here x and y exchange their roles it seems ...
-                                    int pixYy = tankConv_ul.MMtoPixelY(xx);
+                                    int pixXx = tankConv_ul.MMtoPixelX(mmY); // here x and y exchange their roles it seems ...
+                                    int pixYy = tankConv_ul.MMtoPixelY(mmX);
 
                                     // add to position table
                                     System.Data.DataRow newRow = posTable.NewRow();
-                                    newRow["PositionXmm"] = xx;
-                                    newRow["PositionYmm"] = yy;
+                                    newRow["PositionXmm"] = mmX;
+                                    newRow["PositionYmm"] = mmY;
                                     newRow["PositionXImg"] = pixXx;
                                     newRow["PositionYImg"] = pixYy;
-                                    newRow["ImagePath"] = System.Convert.ToString(customerRow["ImagePath"]);
-                                    newRow["ImageName"] = System.Convert.ToString(customerRow["ImageName"]);
+                                    newRow["ImagePath"] = System.Convert.ToString(resultRow["ImagePath"]);
+                                    newRow["ImageName"] = System.Convert.ToString(resultRow["ImageName"]);
                                     posTable.Rows.Add(newRow);
 
                                     // read the contamination size
-                                    int size = selectedUnitType == 20 ? System.Convert.ToInt32(customerRow["Siz_"]) : System.Convert.ToInt32(customerRow["ContamSize"]);
+                                    int size = selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE ? System.Convert.ToInt32(resultRow["Siz_"]) : System.Convert.ToInt32(resultRow["ContamSize"]);
 
                                     // Markers are 32 px square for small hits. Hits of size 1000
                                     // or more are 128 px wide.
@@ -472,8 +472,8 @@ namespace SharkNet2cs
                                         // columns 0 and 1023 at its encoder position, on the axis
                                         // across the detectors.
                                         System.Drawing.Point t1, t2;
-                                        t1 = tankConv_ul.PixelToMM(new System.Drawing.Point(0, System.Convert.ToInt32(customerRow["Encoder"])), i);
-                                        t2 = tankConv_ul.PixelToMM(new System.Drawing.Point(1023, System.Convert.ToInt32(customerRow["Encoder"])), i);
+                                        t1 = tankConv_ul.PixelToMM(new System.Drawing.Point(0, System.Convert.ToInt32(resultRow["Encoder"])), i);
+                                        t2 = tankConv_ul.PixelToMM(new System.Drawing.Point(1023, System.Convert.ToInt32(resultRow["Encoder"])), i);
                                         max_size_y = Math.Abs(tankConv_ul.MMtoPixelY(t1.X) - tankConv_ul.MMtoPixelY(t2.X));
                                     }
 
@@ -486,17 +486,17 @@ namespace SharkNet2cs
                                     g.DrawRectangle(cPen, new System.Drawing.Rectangle(pixXx - (max_size_x / 2), pixYy - (max_size_y / 2), max_size_x, max_size_y));
 
                                     // add colored numbers around the marker
-                                    bool done = true;
+                                    bool enoughDistance = true;
                                     // Labels are drawn only if no earlier labelled hit lies within
                                     // a Manhattan distance of 48 px. This keeps crowded areas
                                     // readable, while the markers themselves are always drawn.
                                     foreach (System.Drawing.Point p in usedLocations)
                                         if (Math.Abs(pixXx - p.X) + Math.Abs(pixYy - p.Y) < 48)
                                         {
-                                            done = false; // not enough distance, won't show the details ...
+                                            enoughDistance = false; // not enough distance, won't show the details ...
                                             break;
                                         }
-                                    if (done) // enough distance
+                                    if (enoughDistance) // enough distance
                                     {
                                         int size_number = size;
                                         // Sizes of 1000 and above are shown as 999.
@@ -507,8 +507,8 @@ namespace SharkNet2cs
 
                                         // The mm X and Y values go below and to the right of the
                                         // marker, and the size goes at its top-left corner.
-                                        g.DrawString(String.Format("X:{0}", xx), fontMin, blackBrush, new System.Drawing.PointF(pixXx + (max_size_x / 2), pixYy + (max_size_y / 2)));
-                                        g.DrawString(String.Format("Y:{0}", yy), fontMin, blackBrush, new System.Drawing.PointF(pixXx + (max_size_x / 2), pixYy + (max_size_y / 2) + 16));
+                                        g.DrawString(String.Format("X:{0}", mmX), fontMin, blackBrush, new System.Drawing.PointF(pixXx + (max_size_x / 2), pixYy + (max_size_y / 2)));
+                                        g.DrawString(String.Format("Y:{0}", mmY), fontMin, blackBrush, new System.Drawing.PointF(pixXx + (max_size_x / 2), pixYy + (max_size_y / 2) + 16));
                                         g.DrawString(String.Format("{0}", size_number), fontCont, blackBrush, new System.Drawing.PointF(pixXx - (max_size_x / 2), pixYy - (max_size_y / 2)));
                                     }
                                 }
@@ -667,11 +667,9 @@ namespace SharkNet2cs
         private void pictureBoxXray_DoubleClick(object sender, System.EventArgs e)
         {
             System.Drawing.Point p = this.pictureBoxXray.PointToClient(System.Windows.Forms.Cursor.Position);
-            int x = p.X;
-            int y = p.Y;
             // Shows the raw client pixel position in the status bar. lastStatusNoteTime records
             // when the note was set.
-            statusStrip1.Items[2].Text = String.Format("X:{0} , Y:{1} ", x, y);
+            statusStrip1.Items[2].Text = String.Format("X:{0} , Y:{1} ", p.X, p.Y);
             lastStatusNoteTime = DateTime.Now;
         }
 
@@ -746,14 +744,14 @@ namespace SharkNet2cs
         private void addNewGroupToolStripMenuItem_Click(object sender, EventArgs e)
         {
             // The new group goes under the tree's top visible node, not under the selected node.
-            System.Windows.Forms.TreeNode selectedNode2 = treeView2.TopNode;
+            System.Windows.Forms.TreeNode topNode = treeView2.TopNode;
 
-            if (selectedNode2 != null)
+            if (topNode != null)
             {
                 treeView2.BeginUpdate();
                 System.Windows.Forms.TreeNode nodeNew = new System.Windows.Forms.TreeNode("New Group", 0, 0);
                 nodeNew.ContextMenuStrip = contextMenuStripGroups;
-                selectedNode2.Nodes.Add(nodeNew);
+                topNode.Nodes.Add(nodeNew);
                 btvGroupAdded = true;
                 treeView2.EndUpdate();
                 treeView2.Refresh();
@@ -837,7 +835,7 @@ namespace SharkNet2cs
         {
             try { 
                 // Only types 20 and 23 have a board map. Other unit types ignore selection here.
-                if (selectedUnitType == 20 || selectedUnitType == 23)
+                if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE || selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_XPB_DATABASE)
                 {
                     // Without a user selection, the last chosen board is shown again, or else the
                     // most recent board.
@@ -890,7 +888,7 @@ namespace SharkNet2cs
             {
                 // Only type 21 opens the image viewer on a double click. The stored path is in
                 // column 4.
-                if (this.selectedUnitType == 21) // XIA DOUBLE XRAY Camera Unit
+                if (this.selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G20_G40_DATABASE) // XIA DOUBLE XRAY Camera Unit
                 {
                     string pName = TranslateXrayImageName(listView6.SelectedItems[0].SubItems[4].Text, this.selectedImageDirectory);
                     if (System.IO.File.Exists(pName))
