@@ -760,11 +760,11 @@ namespace SharkNet2cs
                 UpdateCWDisplay(false);
                 stopWatch.Stop();
 
-                double t1 = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
-                // Elapsed.Milliseconds is only the millisecond component, 0 to 999. t1 holds the
+                double elapsedSeconds = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
+                // Elapsed.Milliseconds is only the millisecond component, 0 to 999. elapsedSeconds holds the
                 // full elapsed time in seconds.
-                double t2 = stopWatch.Elapsed.Milliseconds;
-                Console.WriteLine("UpdateCWDisplay: " + t1.ToString() + " / " + t2.ToString());
+                double millisecondPart = stopWatch.Elapsed.Milliseconds;
+                Console.WriteLine("UpdateCWDisplay: " + elapsedSeconds.ToString() + " / " + millisecondPart.ToString());
 
                 // user has selected a batch (not a "today" summary)?
                 lastBatchSelectTime = DateTime.Now.AddHours(-24);
@@ -781,9 +781,9 @@ namespace SharkNet2cs
                         UpdateBatchReport(richTextBoxBatch, cWDataSet, getSelectedUnitNr(), false);
                         stopWatch2.Stop();
 
-                        double t1_2 = (double)stopWatch2.ElapsedTicks / Stopwatch.Frequency;
-                        double t2_2 = stopWatch2.Elapsed.Milliseconds;
-                        Console.WriteLine("UpdateBatchReport: " + t1_2.ToString() + " / " + t2_2.ToString());
+                        double elapsedSeconds2 = (double)stopWatch2.ElapsedTicks / Stopwatch.Frequency;
+                        double millisecondPart2 = stopWatch2.Elapsed.Milliseconds;
+                        Console.WriteLine("UpdateBatchReport: " + elapsedSeconds2.ToString() + " / " + millisecondPart2.ToString());
                     }
                 }
             } // !bCWUpdateInProgress
@@ -860,9 +860,9 @@ namespace SharkNet2cs
                 {
                     // Replacing ss with ss.ff adds hundredths of a second to the culture's long
                     // time pattern. For example, HH:mm:ss becomes HH:mm:ss.ff.
-                    string ltm_lm_frmt = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                    string timePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
 
-                    w.WriteLine(DateTime.Now.ToString("yyyy-MM-dd " + ltm_lm_frmt) + msg);
+                    w.WriteLine(DateTime.Now.ToString("yyyy-MM-dd " + timePattern) + msg);
                 }
             }
             catch { }
@@ -890,8 +890,8 @@ namespace SharkNet2cs
                 int index = getUnitTableRow(unitNr);
                 if (_coordinator.ParameterSheetReady(index))
                 {
-                    DateTime sdt = _coordinator.ParameterSheetStartDateTime(index);
-                    DateTime edt = _coordinator.ParameterSheetEndDateTime(index);
+                    DateTime startTime = _coordinator.ParameterSheetStartDateTime(index);
+                    DateTime endTime = _coordinator.ParameterSheetEndDateTime(index);
                     string devNumber = _coordinator.ParameterSheetDeviceNo(index);
                     string projNumber = _coordinator.ParameterSheetProjectNo(index);
 
@@ -899,7 +899,7 @@ namespace SharkNet2cs
                     // time if the save takes longer than one tick. The saved flag is set only
                     // after SaveParameterSheet returns.
                     _coordinator.ResetParameterSheetReady(index);
-                    SaveParameterSheet(devNumber, projNumber, -1, unitNr, sdt, edt);
+                    SaveParameterSheet(devNumber, projNumber, -1, unitNr, startTime, endTime);
 
                     _coordinator.SetParameterSheetSaved(index);
                     // The sheet was rendered through paraReportViewer: show the selected unit's sheet there again.

@@ -148,7 +148,7 @@ namespace SharkNet2cs
         private PointPairList FillPointListAndListView(ListView listView, SharkNetIIDataSet.MetalDataTable Metal)
         {
             PointPairList Values = new PointPairList();
-            string[] MetalDataViewer = new string[10];
+            string[] metalItemTexts = new string[10];
             // Only rows with a positive Amplitude are listed and plotted; zero or negative
             // amplitudes are skipped entirely, so the list and the graph always hold the same
             // rows.
@@ -156,33 +156,33 @@ namespace SharkNet2cs
             {
                 if (Convert.ToInt32(item["Amplitude"]) > 0)
                 {
-                    MetalDataViewer[0] = item["DateTime"].ToString();
-                    MetalDataViewer[1] = item["Amplitude"].ToString();
-                    MetalDataViewer[2] = string.Format(new CultureInfo(SharkNet2cs.Properties.Settings.Default.Language), "{0:N2}", item["Phase"]);
-                    MetalDataViewer[3] = item["UnitNr"].ToString();
-                    MetalDataViewer[4] = item["MetalCounter"].ToString();
+                    metalItemTexts[0] = item["DateTime"].ToString();
+                    metalItemTexts[1] = item["Amplitude"].ToString();
+                    metalItemTexts[2] = string.Format(new CultureInfo(SharkNet2cs.Properties.Settings.Default.Language), "{0:N2}", item["Phase"]);
+                    metalItemTexts[3] = item["UnitNr"].ToString();
+                    metalItemTexts[4] = item["MetalCounter"].ToString();
                     // A missing ProductCounter becomes -1, which is shown as "N/A"; a stored value
                     // of zero is still displayed as 0.
                     int ProductCounter = (item["ProductCounter"] != DBNull.Value) ? Convert.ToInt32(item["ProductCounter"]) : -1;
-                    MetalDataViewer[5] = ProductCounter >= 0 ? ProductCounter.ToString() : "N/A";
+                    metalItemTexts[5] = ProductCounter >= 0 ? ProductCounter.ToString() : "N/A";
                     // MetalPos is divided by 1000 and shown with three decimals in the configured
                     // language, e.g. 12345 becomes "12.345" (or "12,345" with a comma decimal
                     // separator). A missing value shows as zero.
                     double MetalPos = (item["MetalPos"] != DBNull.Value) ? Convert.ToDouble(item["MetalPos"]) : 0;
-                    MetalDataViewer[6] = string.Format(new CultureInfo(SharkNet2cs.Properties.Settings.Default.Language), "{0:N3}", MetalPos / 1000);
-                    MetalDataViewer[7] = (item["BoardID"] ?? "N/A").ToString();
-                    MetalDataViewer[8] = (item["BatchNr"] ?? "N/A").ToString();
-                    MetalDataViewer[9] = item.ID.ToString();
+                    metalItemTexts[6] = string.Format(new CultureInfo(SharkNet2cs.Properties.Settings.Default.Language), "{0:N3}", MetalPos / 1000);
+                    metalItemTexts[7] = (item["BoardID"] ?? "N/A").ToString();
+                    metalItemTexts[8] = (item["BatchNr"] ?? "N/A").ToString();
+                    metalItemTexts[9] = item.ID.ToString();
 
                     // A BatchNr of "-1" or an empty string is treated the same as a missing batch
                     // and shown as "N/A".
-                    if (MetalDataViewer[8] == "-1" || MetalDataViewer[8] == "") MetalDataViewer[8] = "N/A";
+                    if (metalItemTexts[8] == "-1" || metalItemTexts[8] == "") metalItemTexts[8] = "N/A";
 
                     // A row is added only when MetalCounter has text. The graph point is added
                     // inside the same check, so every plotted point has a matching list entry.
-                    if (MetalDataViewer[4].Length != 0)
+                    if (metalItemTexts[4].Length != 0)
                     {
-                        listView.Items.Add(new ListViewItem(MetalDataViewer));
+                        listView.Items.Add(new ListViewItem(metalItemTexts));
                         // ZedGraph plots dates as XDate doubles, so the DateTime is converted
                         // before being used as the X value and the amplitude is used as the Y
                         // value.
@@ -197,17 +197,17 @@ namespace SharkNet2cs
         private void FillListView(ListView listView, SharkNetIIDataSet.EventsDataTable Events)
         {
             listView.Items.Clear();
-            string[] EventViewer = new string[3];
+            string[] eventItemTexts = new string[3];
             foreach (DataRow item in Events.Rows)
             {
-                EventViewer[0] = item["DateTime"].ToString();
-                EventViewer[1] = item["EventText"].ToString();
-                EventViewer[2] = item["UnitNr"].ToString();
+                eventItemTexts[0] = item["DateTime"].ToString();
+                eventItemTexts[1] = item["EventText"].ToString();
+                eventItemTexts[2] = item["UnitNr"].ToString();
                 // Events with empty text are not listed, and the list is cleared first, so
                 // repeated calls replace the previous contents rather than adding to them.
-                if (EventViewer[1].Length != 0)
+                if (eventItemTexts[1].Length != 0)
                 {
-                    listView.Items.Add(new ListViewItem(EventViewer));
+                    listView.Items.Add(new ListViewItem(eventItemTexts));
                 }
             }
         }

@@ -97,7 +97,6 @@ namespace SharkNet2cs
                 }
                 else if (rep == ReportTyp.Parameter)
                 {
-                    var newParameterSheet = NewParameterSheet;
                     string tagID = string.Empty;
                     string versionSW = "N/A";
                     string idString = string.Empty;
@@ -129,7 +128,7 @@ namespace SharkNet2cs
                     // The new sheet layout takes identification and network fields. The older
                     // layout takes the global and product parameter headings instead. The two sets
                     // are never sent together.
-                    if (newParameterSheet)
+                    if (NewParameterSheet)
                     {
                         rparms.Add(new ReportParameter("txtGroup", ParameterReport.Group));
                         rparms.Add(new ReportParameter("IDString", idString));
@@ -332,8 +331,7 @@ namespace SharkNet2cs
 
         private List<ReportParameter> GetCombiTUReportParameter()
         {
-            List<ReportParameter> rparms = AddTranslationParameters(ReportTyp.CombiTU);            
-            return rparms;
+            return AddTranslationParameters(ReportTyp.CombiTU);
         }
 
         /// <summary>
@@ -378,8 +376,7 @@ namespace SharkNet2cs
 
         private List<ReportParameter> GetImageReportParameter()
         {
-            List<ReportParameter> rparms = AddTranslationParameters(ReportTyp.Image);            
-            return rparms;
+            return AddTranslationParameters(ReportTyp.Image);
         }
 
         /// <summary>

@@ -62,8 +62,8 @@ namespace SharkNet2cs
                 POWER_REQUEST_CONTEXT Context = new POWER_REQUEST_CONTEXT();
                 // Flag 1 marks the context as carrying a simple reason string, which is stored in
                 // SimpleReasonString.
-                Context.Flags = 0x00000001;
-                Context.Version = 0;
+                Context.Flags = POWER_REQUEST_CONTEXT_SIMPLE_STRING;
+                Context.Version = POWER_REQUEST_CONTEXT_VERSION;
                 Context.SimpleReasonString = "Standby suppressed by SharkNet2.exe";
                 currentPowerRequest = PowerCreateRequest(ref Context);
 
@@ -93,7 +93,7 @@ namespace SharkNet2cs
             {
                 // Fallback when power requests are not supported: ES_CONTINUOUS plus the
                 // system-required flag keeps the system awake until the state is reset.
-                if (SetThreadExecutionState(ES_CONTINUOUS | 0x00000001) == 0)
+                if (SetThreadExecutionState(ES_CONTINUOUS | ES_SYSTEM_REQUIRED) == 0)
                 {
                     int lastError = Marshal.GetLastWin32Error();
                     if (lastError != 0)
@@ -184,7 +184,7 @@ namespace SharkNet2cs
                 activeIndex <= 255)
             {
                 checkBoxStatisticsProdFilter.Checked = true;
-                numericUpDownStatisticsProdFilter.Value = (decimal)activeIndex;
+                numericUpDownStatisticsProdFilter.Value = activeIndex;
                 dateTimePickerStatisticsProdFilter.Value = datePickerEnd.Value;
                 DateTime end = timePickerEnd.Value;
                 // The filter time is the end time rounded up to the next full hour; an end of
@@ -279,27 +279,27 @@ namespace SharkNet2cs
             // The average width per point decides how many axis labels fit; at 10.035 or less
             // every third label is shown, up to 12.010 every second, and above that every label.
             double widthValues = widthTotalValues / chart1.Series[1].Points.Count();
-            int multiplyer = 1;
+            int labelInterval = 1;
 
             if (widthValues != double.NaN)
             {
                 if (widthValues <= 10.035)
                 {
-                    multiplyer = 3;
+                    labelInterval = 3;
                 }
                 else
                 {
                     if (widthValues <= 12.010)
                     {
-                        multiplyer = 2;
+                        labelInterval = 2;
                     }
                 }
 
             }
             // All three chart areas get the same label interval so their X axes stay aligned.
-            chart1.ChartAreas[0].AxisX.LabelStyle.Interval = multiplyer;
-            chart1.ChartAreas[1].AxisX.LabelStyle.Interval = multiplyer;
-            chart1.ChartAreas[2].AxisX.LabelStyle.Interval = multiplyer;
+            chart1.ChartAreas[0].AxisX.LabelStyle.Interval = labelInterval;
+            chart1.ChartAreas[1].AxisX.LabelStyle.Interval = labelInterval;
+            chart1.ChartAreas[2].AxisX.LabelStyle.Interval = labelInterval;
 
         }
 
@@ -453,7 +453,7 @@ namespace SharkNet2cs
         /// <summary>
         /// Depth-first search that returns the first Panel found under c, or null if there is none.
         /// </summary>
-        private Panel FindControls(Control c)
+        private Panel FindFirstPanel(Control c)
         {
             //until the controls are found or until all controls are traversed.
             for (int i = 0; i < c.Controls.Count; i++)
@@ -466,7 +466,7 @@ namespace SharkNet2cs
                 if (ctrl.Controls.Count > 0)
                 {
                     //recursive call if the control has child.
-                    Control foundCtrl = FindControls(ctrl);
+                    Control foundCtrl = FindFirstPanel(ctrl);
                     if (foundCtrl != null)
                         //until the control is found.
                         return foundCtrl as Panel;
@@ -651,11 +651,11 @@ namespace SharkNet2cs
         {
             List<ProductNameBySetID> listprodName = new List<ProductNameBySetID>();
 
-            foreach (DataRow iterator in Metal.Rows)
+            foreach (DataRow metalRow in Metal.Rows)
             {
-                if (iterator["SetID"] != DBNull.Value)
+                if (metalRow["SetID"] != DBNull.Value)
                 {
-                    int setid = Convert.ToInt32(iterator["SetID"]);
+                    int setid = Convert.ToInt32(metalRow["SetID"]);
                     //add new sets
                     var foundEntry = listprodName.Find(x => x.SetID == setid);
                     if (foundEntry == null)
@@ -698,10 +698,10 @@ namespace SharkNet2cs
         private bool SetReportParameter(ref List<ReportParameter> paraList, string ParameterName, string ParameterValue)
         {
             bool foundEntry = false;
-            ReportParameter param1 = paraList.Find(x => x.Name == ParameterName);
-            if (param1 != null && param1.Values.Count > 0)
+            ReportParameter parameter = paraList.Find(x => x.Name == ParameterName);
+            if (parameter != null && parameter.Values.Count > 0)
             {
-                param1.Values[0] = ParameterValue;
+                parameter.Values[0] = ParameterValue;
                 foundEntry = true;
             }
 
