@@ -763,8 +763,8 @@ namespace SharkNet2cs
                 double elapsedSeconds = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
                 // Elapsed.Milliseconds is only the millisecond component, 0 to 999. elapsedSeconds holds the
                 // full elapsed time in seconds.
-                double millisecondPart = stopWatch.Elapsed.Milliseconds;
-                Console.WriteLine("UpdateCWDisplay: " + elapsedSeconds.ToString() + " / " + millisecondPart.ToString());
+                double elapsedMilliseconds = stopWatch.Elapsed.Milliseconds;
+                Console.WriteLine("UpdateCWDisplay: " + elapsedSeconds.ToString() + " / " + elapsedMilliseconds.ToString());
 
                 // user has selected a batch (not a "today" summary)?
                 lastBatchSelectTime = DateTime.Now.AddHours(-24);
@@ -782,8 +782,8 @@ namespace SharkNet2cs
                         stopWatch2.Stop();
 
                         double elapsedSeconds2 = (double)stopWatch2.ElapsedTicks / Stopwatch.Frequency;
-                        double millisecondPart2 = stopWatch2.Elapsed.Milliseconds;
-                        Console.WriteLine("UpdateBatchReport: " + elapsedSeconds2.ToString() + " / " + millisecondPart2.ToString());
+                        double elapsedMilliseconds2 = stopWatch2.Elapsed.Milliseconds;
+                        Console.WriteLine("UpdateBatchReport: " + elapsedSeconds2.ToString() + " / " + elapsedMilliseconds2.ToString());
                     }
                 }
             } // !bCWUpdateInProgress

@@ -88,34 +88,34 @@ namespace SharkNet2cs
 
                 //////////////////////////////////////////////////////////////////////////////////////
                 // get the configuration parameters needed to calculate the contamination positions
-                string configCmdPG = "";
+                string configSql = "";
                 // Type 20 keeps its configuration in config2. Other types read the newest
                 // XIA_Configuration row. The column names differ, but the same four values are
                 // read below.
                 if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
-                    configCmdPG = String.Format(@"SELECT TOP 1 [Configuration] ,[DetX] ,[Lines], [ScaleX], [ScaleY] FROM [{0}].[dbo].[config2]", selectedXrayDB);
+                    configSql = String.Format(@"SELECT TOP 1 [Configuration] ,[DetX] ,[Lines], [ScaleX], [ScaleY] FROM [{0}].[dbo].[config2]", selectedXrayDB);
                 else // XIA WIDE Camera
-                    configCmdPG = String.Format(@"SELECT TOP 1 [ConfigID] ,[PixelsPerDetector] ,[ScanLines], [PixelSizeMM], [EncoderTicksPerLine] FROM [{0}].[dbo].[XIA_Configuration] order by [ConfigID] desc", selectedXrayDB);
-                System.Data.SqlClient.SqlCommand configCmd = new System.Data.SqlClient.SqlCommand(configCmdPG, XrayConnection);
+                    configSql = String.Format(@"SELECT TOP 1 [ConfigID] ,[PixelsPerDetector] ,[ScanLines], [PixelSizeMM], [EncoderTicksPerLine] FROM [{0}].[dbo].[XIA_Configuration] order by [ConfigID] desc", selectedXrayDB);
+                System.Data.SqlClient.SqlCommand configCmd = new System.Data.SqlClient.SqlCommand(configSql, XrayConnection);
 
                 System.Data.DataTable configTable = GetDataTable(configCmd);
 
                 //////////////////////////////////////////////////////////////////////////////////////
                 // get the data needed to show the grabbed board with all its contaminations
 
-                string cmdPG = String.Format(@"SELECT [BoardID] ,[Dat_] ,[Tim_] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[board] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
+                string boardSql = String.Format(@"SELECT [BoardID] ,[Dat_] ,[Tim_] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[board] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
                 if (selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE) // XIA WIDE Camera
-                    cmdPG = String.Format(@"SELECT [BoardID] ,[DateTime] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[XIA_Boards] WHERE [BoardID] = @BoardID", selectedXrayDB);
-                System.Data.SqlClient.SqlCommand cmdBoard = new System.Data.SqlClient.SqlCommand(cmdPG, XrayConnection);
+                    boardSql = String.Format(@"SELECT [BoardID] ,[DateTime] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[XIA_Boards] WHERE [BoardID] = @BoardID", selectedXrayDB);
+                System.Data.SqlClient.SqlCommand cmdBoard = new System.Data.SqlClient.SqlCommand(boardSql, XrayConnection);
                 cmdBoard.Parameters.AddWithValue("@BoardID", SelectedBoardIndex);
 
-                System.Data.DataTable XrayStatsTable = GetDataTable(cmdBoard);
+                System.Data.DataTable boardTable = GetDataTable(cmdBoard);
                 int XrayLength = 0;
 
                 // GetDataTable returns null on a database error. A null table leaves the length at
                 // 0, and then nothing is drawn except the empty frame.
-                if (XrayStatsTable != null)
-                    XrayLength = System.Convert.ToInt32(XrayStatsTable.Rows[0]["Length"]);
+                if (boardTable != null)
+                    XrayLength = System.Convert.ToInt32(boardTable.Rows[0]["Length"]);
 
                 // Drawing goes onto the image already held by the picture box, so that image must
                 // exist before this runs.
@@ -274,48 +274,48 @@ namespace SharkNet2cs
 
                 //////////////////////////////////////////////////////////////////////////////////////
                 // get the configuration parameters needed to calculate the contamination positions
-                string configCmdPG = "";
+                string configSql = "";
                 if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
-                    configCmdPG = String.Format(@"SELECT TOP 1 [Configuration] ,[DetX] ,[Lines], [ScaleX], [ScaleY] FROM [{0}].[dbo].[config2]", selectedXrayDB);
+                    configSql = String.Format(@"SELECT TOP 1 [Configuration] ,[DetX] ,[Lines], [ScaleX], [ScaleY] FROM [{0}].[dbo].[config2]", selectedXrayDB);
                 else // XIA WIDE Camera
-                    configCmdPG = String.Format(@"SELECT TOP 1 [ConfigID] ,[PixelsPerDetector] ,[ScanLines], [PixelSizeMM], [EncoderTicksPerLine] FROM [{0}].[dbo].[XIA_Configuration] order by [ConfigID] desc", selectedXrayDB);
-                System.Data.SqlClient.SqlCommand configCmd = new System.Data.SqlClient.SqlCommand(configCmdPG, XrayConnection);
+                    configSql = String.Format(@"SELECT TOP 1 [ConfigID] ,[PixelsPerDetector] ,[ScanLines], [PixelSizeMM], [EncoderTicksPerLine] FROM [{0}].[dbo].[XIA_Configuration] order by [ConfigID] desc", selectedXrayDB);
+                System.Data.SqlClient.SqlCommand configCmd = new System.Data.SqlClient.SqlCommand(configSql, XrayConnection);
 
                 System.Data.DataTable configTable = GetDataTable(configCmd);
 
                 //////////////////////////////////////////////////////////////////////////////////////
                 // get the data needed to show the grabbed board with all its contaminations
 
-                string cmdPG = "";
+                string boardSql = "";
                 if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
-                    cmdPG = String.Format(@"SELECT [BoardID] ,[Dat_] ,[Tim_] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[board] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
+                    boardSql = String.Format(@"SELECT [BoardID] ,[Dat_] ,[Tim_] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[board] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
                 else // XIA WIDE Camera
-                    cmdPG = String.Format(@"SELECT [BoardID] ,[DateTime] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[XIA_Boards] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
+                    boardSql = String.Format(@"SELECT [BoardID] ,[DateTime] ,[Product], [Contam], [Length] FROM [{0}].[dbo].[XIA_Boards] WHERE [BoardID] = {1}", selectedXrayDB, SelectedBoardIndex.ToString());
 
-                System.Data.SqlClient.SqlCommand cmdBoard = new System.Data.SqlClient.SqlCommand(cmdPG, XrayConnection);
+                System.Data.SqlClient.SqlCommand cmdBoard = new System.Data.SqlClient.SqlCommand(boardSql, XrayConnection);
 
-                System.Data.DataTable XrayStatsTable = GetDataTable(cmdBoard);
+                System.Data.DataTable boardTable = GetDataTable(cmdBoard);
 
                 // The length falls back to 0 for a missing table or row, which skips all drawing
                 // but still saves the empty frame.
-                int XrayLength = XrayStatsTable != null && XrayStatsTable.Rows.Count > 0 ? System.Convert.ToInt32(XrayStatsTable.Rows[0]["Length"]) : 0;
+                int XrayLength = boardTable != null && boardTable.Rows.Count > 0 ? System.Convert.ToInt32(boardTable.Rows[0]["Length"]) : 0;
 
-                if (XrayStatsTable != null && XrayStatsTable.Rows.Count > 0)
+                if (boardTable != null && boardTable.Rows.Count > 0)
                 {
                     if (selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                     {
                         System.Globalization.CultureInfo provider = System.Globalization.CultureInfo.CreateSpecificCulture("en-US");
                         // Dat_ and Tim_ are joined and parsed first as US format, then as UK
                         // format. If both parses fail, TryParse leaves DateTime.MinValue.
-                        if (!DateTime.TryParse(XrayStatsTable.Rows[0]["Dat_"] + " " + XrayStatsTable.Rows[0]["Tim_"], provider, System.Globalization.DateTimeStyles.None, out dateTime))
+                        if (!DateTime.TryParse(boardTable.Rows[0]["Dat_"] + " " + boardTable.Rows[0]["Tim_"], provider, System.Globalization.DateTimeStyles.None, out dateTime))
                         {
                             provider = System.Globalization.CultureInfo.CreateSpecificCulture("en-GB");
-                            DateTime.TryParse(XrayStatsTable.Rows[0]["Dat_"] + " " + XrayStatsTable.Rows[0]["Tim_"], provider, System.Globalization.DateTimeStyles.None, out dateTime);
+                            DateTime.TryParse(boardTable.Rows[0]["Dat_"] + " " + boardTable.Rows[0]["Tim_"], provider, System.Globalization.DateTimeStyles.None, out dateTime);
                         }
                     }
                     else
                     {
-                        dateTime = System.Convert.ToDateTime(XrayStatsTable.Rows[0]["DateTime"]);
+                        dateTime = System.Convert.ToDateTime(boardTable.Rows[0]["DateTime"]);
                     }
                 }
 
