@@ -750,7 +750,7 @@ namespace SharkNet2cs
             this.toolStrip2Buttons.Name = "toolStrip2Buttons";
             this.toolStrip2Buttons.Size = new System.Drawing.Size(1024, 25);
             this.toolStrip2Buttons.TabIndex = 1;
-            this.toolStrip2Buttons.SizeChanged += new System.EventHandler(this.toolStrip1_SizeChanged);
+            this.toolStrip2Buttons.SizeChanged += new System.EventHandler(this.toolStrip2Buttons_SizeChanged);
             // 
             // statusStrip1
             // 

@@ -77,7 +77,7 @@ namespace SharkNet2cs
             lastControlAllUnits = checkBoxAllUnits.Checked;
         }
 
-        private void toolStrip1_SizeChanged(object sender, EventArgs e)
+        private void toolStrip2Buttons_SizeChanged(object sender, EventArgs e)
         {
             // Centres the label in a 320 px block inside the strip, with no negative margin when
             // the strip is narrower.
