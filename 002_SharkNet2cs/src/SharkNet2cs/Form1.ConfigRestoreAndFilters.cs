@@ -3,6 +3,7 @@ using Microsoft.Reporting.WinForms;
 using Microsoft.Win32;
 using RichTextBoxPrintCtrl;
 using SharkNet2cs.Properties;
+using SharkUnits;
 using System;
 using System.Data;
 using System.Diagnostics;
@@ -35,7 +36,7 @@ namespace SharkNet2cs
             {
                 // The reject report is opened only for unit type 21 and only when a row is
                 // selected.
-                if (listView6.SelectedItems.Count > 0 && selectedUnitType == 21)
+                if (listView6.SelectedItems.Count > 0 && selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G20_G40_DATABASE)
                 {
                     XrayRejectID = Convert.ToInt32(listView6.SelectedItems[0].SubItems[0].Text);
 
@@ -363,16 +364,16 @@ namespace SharkNet2cs
                         foreach (DataRow row in dataTable.Rows)
                         {
                             // The counter limits only the preview text in the message box to
-                            // REG_RESOURCE_REQUIREMENTS_LIST rows. The whole table is still passed
+                            // 10 rows. The whole table is still passed
                             // to startProductNameUpdate.
-                            if (++c > REG_RESOURCE_REQUIREMENTS_LIST)
+                            if (++c > 10)
                                 break;
 
                             s += row[0].ToString() + " : " + row[1].ToString() + "\r\n";
                         }
                         // c ends above the limit only when the loop broke early, so "..." marks a
                         // preview that was cut short.
-                        if (c > REG_RESOURCE_REQUIREMENTS_LIST)
+                        if (c > 10)
                             s += "...";
 
                         MessageBox.Show("CSV file successfully read:" + "\r\n" + s);
@@ -526,7 +527,7 @@ namespace SharkNet2cs
             
         }
 
-        private void checkBoxFilterProduct_CheckedChanged(object sender, EventArgs e)
+        private void checkBoxFilterMetalProduct_CheckedChanged(object sender, EventArgs e)
         {
             // Init suppresses these handlers while the form is loading, so restoring control
             // values from the settings does not write them back or rebuild the reports.
@@ -540,7 +541,7 @@ namespace SharkNet2cs
             }
         }
 
-        private void numericUpDown3_ValueChanged(object sender, EventArgs e)
+        private void numericUpDownFilterMetalProduct_ValueChanged(object sender, EventArgs e)
         {
             if (!Init)
             {
@@ -759,11 +760,11 @@ namespace SharkNet2cs
                 UpdateCWDisplay(false);
                 stopWatch.Stop();
 
-                double t1 = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
-                // Elapsed.Milliseconds is only the millisecond component, 0 to 999. t1 holds the
+                double elapsedSeconds = (double)stopWatch.ElapsedTicks / Stopwatch.Frequency;
+                // Elapsed.Milliseconds is only the millisecond component, 0 to 999. elapsedSeconds holds the
                 // full elapsed time in seconds.
-                double t2 = stopWatch.Elapsed.Milliseconds;
-                Console.WriteLine("UpdateCWDisplay: " + t1.ToString() + " / " + t2.ToString());
+                double elapsedMilliseconds = stopWatch.Elapsed.Milliseconds;
+                Console.WriteLine("UpdateCWDisplay: " + elapsedSeconds.ToString() + " / " + elapsedMilliseconds.ToString());
 
                 // user has selected a batch (not a "today" summary)?
                 lastBatchSelectTime = DateTime.Now.AddHours(-24);
@@ -780,9 +781,9 @@ namespace SharkNet2cs
                         UpdateBatchReport(richTextBoxBatch, cWDataSet, getSelectedUnitNr(), false);
                         stopWatch2.Stop();
 
-                        double t1_2 = (double)stopWatch2.ElapsedTicks / Stopwatch.Frequency;
-                        double t2_2 = stopWatch2.Elapsed.Milliseconds;
-                        Console.WriteLine("UpdateBatchReport: " + t1_2.ToString() + " / " + t2_2.ToString());
+                        double elapsedSeconds2 = (double)stopWatch2.ElapsedTicks / Stopwatch.Frequency;
+                        double elapsedMilliseconds2 = stopWatch2.Elapsed.Milliseconds;
+                        Console.WriteLine("UpdateBatchReport: " + elapsedSeconds2.ToString() + " / " + elapsedMilliseconds2.ToString());
                     }
                 }
             } // !bCWUpdateInProgress
@@ -859,9 +860,9 @@ namespace SharkNet2cs
                 {
                     // Replacing ss with ss.ff adds hundredths of a second to the culture's long
                     // time pattern. For example, HH:mm:ss becomes HH:mm:ss.ff.
-                    string ltm_lm_frmt = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                    string timePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
 
-                    w.WriteLine(DateTime.Now.ToString("yyyy-MM-dd " + ltm_lm_frmt) + msg);
+                    w.WriteLine(DateTime.Now.ToString("yyyy-MM-dd " + timePattern) + msg);
                 }
             }
             catch { }
@@ -889,8 +890,8 @@ namespace SharkNet2cs
                 int index = getUnitTableRow(unitNr);
                 if (_coordinator.ParameterSheetReady(index))
                 {
-                    DateTime sdt = _coordinator.ParameterSheetStartDateTime(index);
-                    DateTime edt = _coordinator.ParameterSheetEndDateTime(index);
+                    DateTime startTime = _coordinator.ParameterSheetStartDateTime(index);
+                    DateTime endTime = _coordinator.ParameterSheetEndDateTime(index);
                     string devNumber = _coordinator.ParameterSheetDeviceNo(index);
                     string projNumber = _coordinator.ParameterSheetProjectNo(index);
 
@@ -898,7 +899,7 @@ namespace SharkNet2cs
                     // time if the save takes longer than one tick. The saved flag is set only
                     // after SaveParameterSheet returns.
                     _coordinator.ResetParameterSheetReady(index);
-                    SaveParameterSheet(devNumber, projNumber, -1, unitNr, sdt, edt);
+                    SaveParameterSheet(devNumber, projNumber, -1, unitNr, startTime, endTime);
 
                     _coordinator.SetParameterSheetSaved(index);
                     // The sheet was rendered through paraReportViewer: show the selected unit's sheet there again.
