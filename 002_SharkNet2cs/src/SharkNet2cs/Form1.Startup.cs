@@ -109,11 +109,11 @@ namespace SharkNet2cs
                         // When this build has no user.config yet, the most recently written
                         // user.config from the application's other settings folders is copied in,
                         // so settings carry over.
-                        string oldest_config_file = FindLatestConfigFile();
-                        if (oldest_config_file != "")
+                        string latest_config_file = FindLatestConfigFile();
+                        if (latest_config_file != "")
                         {
                             Directory.CreateDirectory(Path.GetDirectoryName(config_file_path));
-                            System.IO.File.Copy(oldest_config_file, config_file_path);
+                            System.IO.File.Copy(latest_config_file, config_file_path);
                             Properties.Settings.Default.Reload();
                         }
                     }
@@ -242,21 +242,21 @@ namespace SharkNet2cs
 
                 Init = false;
             }
-            catch (System.Data.SqlClient.SqlException e7)
+            catch (System.Data.SqlClient.SqlException ex)
             {
                 splashForm.Hide();
                 // Only this SQL error code shows the "server not connected" message. Every SQL
                 // error is still logged.
-                if (e7.HResult == -2146232060)
+                if (ex.HResult == -2146232060)
                 {
                     System.Windows.Forms.MessageBox.Show(Properties.Resources.SQLServerNotConnected);
                 }
-                LogMessageToFile("Form1() Constructor:  " + e7.Message);
+                LogMessageToFile("Form1() Constructor:  " + ex.Message);
             }
-            catch (Exception er)
+            catch (Exception ex)
             {
                 splashForm.Hide();
-                LogMessageToFile("Form1() Constructor: " + er.Message);
+                LogMessageToFile("Form1() Constructor: " + ex.Message);
                 Init = false;
             }
         }
@@ -543,13 +543,13 @@ namespace SharkNet2cs
                         {
                             if (se.HResult == -2146232060)
                             {
-                                lastExMsg = se.Message + " " + ErrorPos.ToString();
+                                lastExMsg = se.Message + " " + ErrorPos;
                                 loadCnt = 3;
                             }
                         }
-                        catch (Exception ex1)
+                        catch (Exception ex)
                         {
-                            lastExMsg = ex1.Message + " " + ErrorPos.ToString();
+                            lastExMsg = ex.Message + " " + ErrorPos;
                             if (++loadCnt < 3)
                             {
                                 Thread.Sleep(5000);
@@ -575,13 +575,13 @@ namespace SharkNet2cs
                 LogMessageToFile("-> Sharknet2 started.");
                 if (!IsSharkNetViewer)
                 {
-                    startStopSoftwareModeEntry(1);
+                    startStopSoftwareModeEntry(SOFTWARE_START);
                 }
                 return;
             }
-            catch (System.Exception e9)
+            catch (System.Exception ex)
             {
-                LogMessageToFile("Form1_Load(): " + e9.Message + " " + ErrorPos.ToString());
+                LogMessageToFile("Form1_Load(): " + ex.Message + " " + ErrorPos);
             }
             finally
             {
@@ -598,7 +598,7 @@ namespace SharkNet2cs
             try
             {
                 string cmd;
-                string parems;
+                string arguments;
 
                 // Windows versions before 6 use shimgvw.dll. Later ones use Windows Photo Viewer
                 // under Program Files.
@@ -606,20 +606,18 @@ namespace SharkNet2cs
                 {
                     string rootFolder = Environment.GetEnvironmentVariable("windir");
                     cmd = "rundll32.exe";
-                    parems = rootFolder + "\\system32\\shimgvw.dll,ImageView_Fullscreen " + ImageName;
+                    arguments = rootFolder + "\\system32\\shimgvw.dll,ImageView_Fullscreen " + ImageName;
                 }
                 else
                 {
                     string rootFolder = Environment.GetEnvironmentVariable("ProgramFiles");
                     cmd = "rundll32.exe";
-                    parems = rootFolder + "\\Windows Photo Viewer\\PhotoViewer.dll,ImageView_Fullscreen " + ImageName;
+                    arguments = rootFolder + "\\Windows Photo Viewer\\PhotoViewer.dll,ImageView_Fullscreen " + ImageName;
                 }
 
-                ProcessStartInfo startInfo = new ProcessStartInfo(cmd, parems);
+                ProcessStartInfo startInfo = new ProcessStartInfo(cmd, arguments);
                 startInfo.UseShellExecute = false;
                 startInfo.CreateNoWindow = false;
-
-                Process process = new Process();
 
                 Process.Start(startInfo);
 
@@ -876,7 +874,7 @@ namespace SharkNet2cs
                 {
                     if (SNETDevices[i].UnitNr.ToString() == Convert.ToString(unitNr))
                         return -2;
-                    if (Convert.ToInt32(SNETDevices[i].ComPort) == comPort && Convert.ToInt32(SNETDevices[i].UnitType) != 3 && unitType < 20)
+                    if (SNETDevices[i].ComPort == comPort && SNETDevices[i].UnitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485 && unitType < UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                         return -3;
                 }
 
@@ -904,9 +902,9 @@ namespace SharkNet2cs
                 return 0;
 
             }
-            catch (System.Exception er3)
+            catch (System.Exception ex)
             {
-                LogMessageToFile("AddNewUnit() : " + er3.Message);
+                LogMessageToFile("AddNewUnit() : " + ex.Message);
                 return -1;
             }
         }
@@ -921,7 +919,7 @@ namespace SharkNet2cs
                 // match is updated.
                 for (int i = 0; i < SNETDevices.Count; i++)
                 {
-                    if (Convert.ToInt32(SNETDevices[i].UnitNr) == unitNr)
+                    if (SNETDevices[i].UnitNr == unitNr)
                     {
                         foundIndex = i;
                     }
@@ -974,9 +972,9 @@ namespace SharkNet2cs
 
                 return 0;
             }
-            catch (System.Exception er4)
+            catch (System.Exception ex)
             {
-                LogMessageToFile("UpdateUnit() : " + er4.Message);
+                LogMessageToFile("UpdateUnit() : " + ex.Message);
                 return -1;
             }
         }
