@@ -120,11 +120,11 @@ namespace SharkNet2cs
       {
         if (VisualStyleRenderer.IsElementDefined(VisualStyleElement.ListView.Group.Normal))
         {
-          new VisualStyleRenderer(VisualStyleElement.ListView.Group.Normal).DrawBackground((IDeviceContext) e.Graphics, new Rectangle(10, 50, 50, 50));
-          e.Graphics.DrawString("VisualStyleElement.ListView.Group.Normal", this.Font, Brushes.Black, (PointF) new Point(10, 10));
+          new VisualStyleRenderer(VisualStyleElement.ListView.Group.Normal).DrawBackground(e.Graphics, new Rectangle(10, 50, 50, 50));
+          e.Graphics.DrawString("VisualStyleElement.ListView.Group.Normal", this.Font, Brushes.Black, new Point(10, 10));
         }
         else
-          e.Graphics.DrawString("This element is not defined in the current visual style.", this.Font, Brushes.Black, (PointF) new Point(10, 10));
+          e.Graphics.DrawString("This element is not defined in the current visual style.", this.Font, Brushes.Black, new Point(10, 10));
       }
       catch (Exception ex)
       {
@@ -134,7 +134,7 @@ namespace SharkNet2cs
 
     private void updateReports(bool bAdjustTimePickers)
     {
-      int num1 = 0;
+      int errorStage = 0;
       try
       {
         int selectedUnitNr = this.getSelectedUnitNr();
@@ -145,40 +145,38 @@ namespace SharkNet2cs
         {
           if (bAdjustTimePickers)
             this.adjustDateTimePickers(DateTime.Now.AddSeconds(1.0));
-          new DateTime(this.datePickerStart.Value.Year, this.datePickerStart.Value.Month, this.datePickerStart.Value.Day, this.timePickerStart.Value.Hour, this.timePickerStart.Value.Minute, this.timePickerStart.Value.Second);
-          new DateTime(this.datePickerEnd.Value.Year, this.datePickerEnd.Value.Month, this.datePickerEnd.Value.Day, this.timePickerEnd.Value.Hour, this.timePickerEnd.Value.Minute, this.timePickerEnd.Value.Second);
           if (!this.bCWselected && this.tabControl1.SelectedTab != null)
           {
             string name = this.tabControl1.SelectedTab.Name;
             if (name == "tabPage4")
             {
-              int unitNr = this.getUnitTableRow(selectedUnitNr);
+              int unitTableRow = this.getUnitTableRow(selectedUnitNr);
               // The teach area graph is drawn from the old parameter sheet data only.
-              if (this._coordinator.GetOldParameterSheetData(unitNr).Count > 0)
+              if (this._coordinator.GetOldParameterSheetData(unitTableRow).Count > 0)
                 this.updateTeachAreaGraph(this.zedGraphControlTA);
               ReportViewerParameter reportViewerParameter;
               // The new sheet format takes precedence; the old format is used only when no new
               // sheet data exists for the unit.
-              if (this._coordinator.GetParameterSheetData(unitNr).Count > 0)
+              if (this._coordinator.GetParameterSheetData(unitTableRow).Count > 0)
               {
-                reportViewerParameter = (ReportViewerParameter) new ReportViewerParameterNew(this);
+                reportViewerParameter = new ReportViewerParameterNew(this);
                 (reportViewerParameter as ReportViewerParameterNew).IDString = this.order_id_string;
                 SharkNetIIDataSet.ParamSheetDataTable paramSheetTable = (SharkNetIIDataSet.ParamSheetDataTable) reportViewerParameter.GetDataTable();
-                this._coordinator.GetParameterSheetData(unitNr).FillDataTable(ref paramSheetTable);
+                this._coordinator.GetParameterSheetData(unitTableRow).FillDataTable(ref paramSheetTable);
               }
               else
               {
-                reportViewerParameter = (ReportViewerParameter) new ReportViewerParameterOld(this);
+                reportViewerParameter = new ReportViewerParameterOld(this);
                 // Month and Year units fall through to here; the interval is cast to int, so a
                 // value of 2.5 moves the start back exactly 2 months, and AddMonths clamps the
                 // day, so 31 March minus 1 month gives 28 or 29 February.
                 SharkNetIIDataSet.ParameterDataTable parameterTable = (SharkNetIIDataSet.ParameterDataTable) reportViewerParameter.GetDataTable();
-                this._coordinator.GetOldParameterSheetData(unitNr).FillDataTable(ref parameterTable);
+                this._coordinator.GetOldParameterSheetData(unitTableRow).FillDataTable(ref parameterTable);
               }
               // ParameterDataSet holds the shown sheet, which buttonParaSave_Click writes.
               this.ParameterDataSet.Clear();
               this.ParameterDataSet.Merge(reportViewerParameter.GetDataTable());
-              reportViewerParameter.VersionSW = this._coordinator.GetVersionSoftware(unitNr);
+              reportViewerParameter.VersionSW = this._coordinator.GetVersionSoftware(unitTableRow);
               reportViewerParameter.UnitNr = selectedUnitNr;
               reportViewerParameter.UnitName = this.SNETDevices.GetUnitName(selectedUnitNr);
               reportViewerParameter.StartTime = DateTime.Now;
@@ -193,11 +191,11 @@ namespace SharkNet2cs
         }
         // From here on, a logged error carries -1 instead of 0, which shows whether it came from
         // building the report or from updating the status.
-        num1 = -1;
+        errorStage = -1;
         if (selectedUnitNr > 0)
         {
           string unitName = this.SNETDevices.GetUnitName(selectedUnitNr);
-          this.toolStripLabel1.Text = string.Format("{0} {1} - {2}", (object) Properties.Resources.SharkNetUnit, (object) selectedUnitNr, (object) unitName.Trim());
+          this.toolStripLabel1.Text = string.Format("{0} {1} - {2}", Properties.Resources.SharkNetUnit, selectedUnitNr, unitName.Trim());
         }
         else
           this.toolStripLabel1.Text = Properties.Resources.AllUnitsSelected;
@@ -214,7 +212,7 @@ namespace SharkNet2cs
           return;
         this.lastErrorMessage = ex.Message;
         this.LastErrorDateTime = DateTime.Now;
-        LogMessageToFile(" updateReports(" + num1.ToString() + ") : " + ex.Message);
+        LogMessageToFile(" updateReports(" + errorStage.ToString() + ") : " + ex.Message);
       }
     }
 
@@ -236,18 +234,7 @@ namespace SharkNet2cs
 
     private bool isTimedTabPage(TabPage tp)
     {
-      int num = tp != this.tabPage1 ? 0 : 1;
-      bool flag1 = tp == this.tabPage2;
-      bool flag2 = tp == this.tabPage3;
-      bool flag3 = tp == this.tabPage4;
-      bool flag4 = tp == this.tabPage6;
-      bool flag5 = tp == this.tabPage8;
-      bool flag6 = tp == this.tabPage9;
-      bool flag7 = tp == this.tabPage10;
-      bool flag8 = tp == this.tabPage13;
-      bool flag9 = tp == this.tabPage16;
-      bool flag10 = tp == this.tabPage17;
-      return num != 0 || flag1 || flag2 || flag3 || flag4 || flag5 || flag6 || flag7 || flag8 || flag9 || flag10;
+      return tp == this.tabPage1 || tp == this.tabPage2 || tp == this.tabPage3 || tp == this.tabPage4 || tp == this.tabPage6 || tp == this.tabPage8 || tp == this.tabPage9 || tp == this.tabPage10 || tp == this.tabPage13 || tp == this.tabPage16 || tp == this.tabPage17;
     }
 
     private void MetalTimeUnitConversion(DateTime currentTime, bool bStartPicker)
@@ -345,29 +332,29 @@ namespace SharkNet2cs
         {
           this.MetalTimeUnitConversion(currentTime, true);
           this.timePickerEnd.Value = currentTime;
-          this.timePickerEnd.Tag = (object) currentTime;
+          this.timePickerEnd.Tag = currentTime;
           this.datePickerEnd.Value = currentTime;
-          this.datePickerEnd.Tag = (object) currentTime;
+          this.datePickerEnd.Tag = currentTime;
         }
         else if (this.datePickerStart.Value >= this.datePickerEnd.Value && this.timePickerStart.Value >= this.timePickerEnd.Value)
         {
           this.timePickerEnd.Value = DateTime.Now;
           this.datePickerEnd.Value = DateTime.Now;
         }
-        bool flag1 = this.isTimedTabPage(this.tabControl1.SelectedTab);
+        bool timedPage = this.isTimedTabPage(this.tabControl1.SelectedTab);
         // The parameter sheet tab uses only an end time, so the start pickers stay disabled there
         // even though it counts as a timed page.
-        bool flag2 = flag1 && this.tabControl1.SelectedTab != this.tabPage4;
-        this.datePickerStart.Enabled = !Properties.Settings.Default.AutoTimeEnable & flag2;
-        this.timePickerStart.Enabled = !Properties.Settings.Default.AutoTimeEnable & flag2;
-        this.datePickerEnd.Enabled = !Properties.Settings.Default.AutoTimeEnable & flag1;
-        this.timePickerEnd.Enabled = !Properties.Settings.Default.AutoTimeEnable & flag1;
+        bool startPickersUsed = timedPage && this.tabControl1.SelectedTab != this.tabPage4;
+        this.datePickerStart.Enabled = !Properties.Settings.Default.AutoTimeEnable & startPickersUsed;
+        this.timePickerStart.Enabled = !Properties.Settings.Default.AutoTimeEnable & startPickersUsed;
+        this.datePickerEnd.Enabled = !Properties.Settings.Default.AutoTimeEnable & timedPage;
+        this.timePickerEnd.Enabled = !Properties.Settings.Default.AutoTimeEnable & timedPage;
         if (!this.IsSharkNetViewer)
-          this.checkBoxTime.Enabled = flag1;
+          this.checkBoxTime.Enabled = timedPage;
         // The interval controls are usable only in automatic mode, and the pickers only in manual
         // mode, so the two sets are never enabled together.
-        this.numericUpDownTime.Enabled = Properties.Settings.Default.AutoTimeEnable & flag1;
-        this.comboBoxTime.Enabled = Properties.Settings.Default.AutoTimeEnable & flag1;
+        this.numericUpDownTime.Enabled = Properties.Settings.Default.AutoTimeEnable & timedPage;
+        this.comboBoxTime.Enabled = Properties.Settings.Default.AutoTimeEnable & timedPage;
       }
       catch (Exception ex)
       {
@@ -432,7 +419,7 @@ namespace SharkNet2cs
           this.screenRequestType = 2;
           // Only unit type 2 shows the teach area graph and allows parameter transfer, and then
           // only while the program is not locked.
-          if (this.selectedUnitType == 2)
+          if (this.selectedUnitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)
           {
             this.zedGraphControlTA.Visible = true;
             this.buttonParaTransfer.Enabled = !Properties.Settings.Default.ProgramLocked;
@@ -472,10 +459,10 @@ namespace SharkNet2cs
         {
           ListViewItem listViewItem = new ListViewItem();
           // An empty batch number is replaced by the batch index, so each list entry has a label.
-          object obj = this.cWDataSet.Batches.Rows[index]["BatchNumber"] ?? this.cWDataSet.Batches.Rows[index]["BatchIndex"];
-          if (obj.ToString() == string.Empty)
-            obj = this.cWDataSet.Batches.Rows[index]["BatchIndex"];
-          listViewItem.Text = obj.ToString();
+          object batchLabel = this.cWDataSet.Batches.Rows[index]["BatchNumber"] ?? this.cWDataSet.Batches.Rows[index]["BatchIndex"];
+          if (batchLabel.ToString() == string.Empty)
+            batchLabel = this.cWDataSet.Batches.Rows[index]["BatchIndex"];
+          listViewItem.Text = batchLabel.ToString();
           listViewItem.SubItems.Add(this.cWDataSet.Batches.Rows[index]["DateTimeStart"].ToString());
           listViewItem.SubItems.Add(this.cWDataSet.Batches.Rows[index]["DateTimeEnd"].ToString());
           listViewItem.SubItems.Add(this.cWDataSet.Batches.Rows[index]["ProductNr"].ToString());
@@ -503,11 +490,11 @@ namespace SharkNet2cs
       {
         // The batch number column shows the number of the selected batch whenever that batch has a
         // number.
-        string str = this.cWDataSet.Batches.Rows[this.selectedBatchRow]["BatchNumber"].ToString() ?? string.Empty;
-        if (str != string.Empty && e.Value.ToString() != this.cWDataSet.Batches.Rows[this.selectedBatchRow]["BatchNumber"].ToString())
+        string batchNumber = this.cWDataSet.Batches.Rows[this.selectedBatchRow]["BatchNumber"].ToString() ?? string.Empty;
+        if (batchNumber != string.Empty && e.Value.ToString() != this.cWDataSet.Batches.Rows[this.selectedBatchRow]["BatchNumber"].ToString())
         {
           this.dataGridViewCW[e.ColumnIndex, e.RowIndex].ValueType = typeof (string);
-          this.dataGridViewCW[e.ColumnIndex, e.RowIndex].Value = (object) str;
+          this.dataGridViewCW[e.ColumnIndex, e.RowIndex].Value = batchNumber;
         }
       }
       // When the grid holds exactly 1000 rows and the last row is painted, the grid is reloaded
@@ -528,10 +515,10 @@ namespace SharkNet2cs
     {
       grid.Columns[ColumnName].DataPropertyName = DataPropertyName;
       grid.Columns[ColumnName].ValueType = ValueType;
-      grid.Columns[ColumnName].DefaultCellStyle.FormatProvider = (IFormatProvider) culture;
+      grid.Columns[ColumnName].DefaultCellStyle.FormatProvider = culture;
       grid.Columns[ColumnName].DefaultCellStyle.Format = Format;
       // Null cells are shown as empty text and not as a null marker.
-      grid.Columns[ColumnName].DefaultCellStyle.NullValue = (object) "";
+      grid.Columns[ColumnName].DefaultCellStyle.NullValue = "";
       grid.Columns[ColumnName].DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft;
     }
   }
