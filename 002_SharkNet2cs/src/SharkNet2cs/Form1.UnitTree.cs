@@ -13,6 +13,7 @@ using System.Security.Cryptography;
 using System.Collections.Specialized;
 
 using Microsoft.Reporting.WinForms;
+using SharkUnits;
 
 
 using ZedGraph;
@@ -249,11 +250,11 @@ namespace SharkNet2cs
 					int UnitNr = getSelectedUnitNr();
 					if (UnitNr > 0)
 					{
-						int UnitTable = getUnitTableRow(UnitNr);
+						int unitTableRow = getUnitTableRow(UnitNr);
 
 						// Second argument is true when the selected unit changed since the last
 						// call.
-						StringCollection log = _coordinator.GetThreadLog(UnitTable, (UnitNr != lastLogUnitNr));
+						StringCollection log = _coordinator.GetThreadLog(unitTableRow, (UnitNr != lastLogUnitNr));
 						if (log != null)
 						{
 							string[] _log = new string[log.Count];
@@ -262,7 +263,7 @@ namespace SharkNet2cs
 							SetText(richTextBox1, String.Join("", _log));
 
 						}
-						StringCollection _errlog = _coordinator.GetErrorLog(UnitTable, (UnitNr != lastLogUnitNr));
+						StringCollection _errlog = _coordinator.GetErrorLog(unitTableRow, (UnitNr != lastLogUnitNr));
 						if (_errlog != null)
 						{
 							string[] _err_log = new string[_errlog.Count];
@@ -307,8 +308,8 @@ namespace SharkNet2cs
 			int count = 0;
 			try
 			{
-				foreach (CWDataSet.ProductNamesRow code in cWDataSet.ProductNames)
-					if (Convert.ToInt32(code["GroupID"]) == groupID) count++;
+				foreach (CWDataSet.ProductNamesRow row in cWDataSet.ProductNames)
+					if (Convert.ToInt32(row["GroupID"]) == groupID) count++;
 			}
 			catch (Exception err)
 			{
@@ -382,7 +383,7 @@ namespace SharkNet2cs
 		{
 			try
 			{
-				bool isSharkTwo = false;
+				bool hasCheckweigher = false;
 				int i;
 
 				timer1.Enabled = false;
@@ -390,9 +391,9 @@ namespace SharkNet2cs
 
 				// Units beyond the first 64 are removed from the list, so the tree and
 				// LastUnitState never hold more than 64 entries.
-				if(SNETDevices.Count > 64)
+				if(SNETDevices.Count > Coordinator.MAX_UNITS)
                 {
-					for (i = SNETDevices.Count - 1; i >= 64; i--)
+					for (i = SNETDevices.Count - 1; i >= Coordinator.MAX_UNITS; i--)
 					{
 						SNETDevices.Remove(i);
 					}
@@ -405,7 +406,7 @@ namespace SharkNet2cs
 
 				// Index of the selected unit node among the units; it is used again after rebuild
 				// only if it still fits under the root.
-				int selLogUnitnr = (treeView1.SelectedNode != null && treeView1.SelectedNode.Level == 1) ? treeView1.SelectedNode.Index : -1;
+				int selectedUnitIndex = (treeView1.SelectedNode != null && treeView1.SelectedNode.Level == 1) ? treeView1.SelectedNode.Index : -1;
 
 				treeView1.BeginUpdate();
 				treeView1.Nodes.Clear();
@@ -422,10 +423,10 @@ namespace SharkNet2cs
 						string desc = SNETDevices[i].Description;
 						string name = SNETDevices[i].UnitName;
 
-						int type = Convert.ToInt32(SNETDevices[i].UnitType);
-						if (type >= REG_RESOURCE_REQUIREMENTS_LIST && type < 20)
+						int type = SNETDevices[i].UnitType;
+						if (type >= UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET && type < UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
 						{
-							isSharkTwo = true;
+							hasCheckweigher = true;
 						}
 
 						tvSubNode[i] = new TreeNode[3];
@@ -468,9 +469,9 @@ namespace SharkNet2cs
 
 
 				// reselect previously selected node in treeview		
-				if (selLogUnitnr >= 0 && selLogUnitnr < treeView1.Nodes[0].Nodes.Count)
+				if (selectedUnitIndex >= 0 && selectedUnitIndex < treeView1.Nodes[0].Nodes.Count)
 				{
-					treeView1.SelectedNode = treeView1.Nodes[0].Nodes[selLogUnitnr];
+					treeView1.SelectedNode = treeView1.Nodes[0].Nodes[selectedUnitIndex];
 				}
 
 
@@ -479,7 +480,7 @@ namespace SharkNet2cs
 				timer1.Enabled = !IsSharkNetViewer;
 				timerViewer.Enabled = IsSharkNetViewer;
 
-				if (isSharkTwo)
+				if (hasCheckweigher)
 				{
 					tableLayoutPanel14.SetRowSpan(treeView1, 1);
 					treeView2.Visible = true;
@@ -527,7 +528,7 @@ namespace SharkNet2cs
 				// Grid rows are assumed to match the device list by index.
 				for (int i = 0; i < SNETDevices.Count; i++)	
 				{
-					int _diagActive = Convert.ToInt32(SNETDevices[i].AnalysisDataSend);
+					int _diagActive = SNETDevices[i].AnalysisDataSend;
 					dataGridView2.Rows[i].Cells["DiagnosticActiv"].Value = _diagActive;
 
 					int _metalCounter = _coordinator.GetUnitMetalCounter(i);
@@ -540,7 +541,7 @@ namespace SharkNet2cs
 					dataGridView2.Rows[i].Cells["SQLEx"].Value = _sqlErrors.ToString();
 
 					string _exceptionText = _coordinator.GetUnitExceptionText(i);
-					dataGridView2.Rows[i].Cells["ExText"].Value = _exceptionText; ;
+					dataGridView2.Rows[i].Cells["ExText"].Value = _exceptionText;
 
 				}
 			}
@@ -591,8 +592,8 @@ namespace SharkNet2cs
 				bool updateTreeview = false, pendingUpdate = false;
 				int i, cnt, UnitType, myState;
 
-				int unitState = 0;
-				int numErrors = 0;
+				int highestState = 0;
+				int totalCounter = 0;
 				int metalCounter = 0;
 
 				int selectedUnitNr = getSelectedUnitNr();
@@ -686,14 +687,14 @@ namespace SharkNet2cs
 							}
 							// The root icon takes the highest state index of any unit, so with the
 							// list order above an Error (5) anywhere outranks Idle (4).
-							if (myState > unitState) unitState = myState;
+							if (myState > highestState) highestState = myState;
 
 							// With all units selected (unit 0), only units whose type is below
-							// REG_RESOURCE_REQUIREMENTS_LIST can flag a pending report update;
+							// UNIT_TYPE_WS5500_ETHERNET can flag a pending report update;
 							// with one unit selected, only that unit's row can.
 							if (selectedUnitNr == 0)
 							{
-								if (UnitType < REG_RESOURCE_REQUIREMENTS_LIST)
+								if (UnitType < UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET)
 								{
 									pendingUpdate |= _coordinator.GetDBStatus(i);
 								}
@@ -712,7 +713,7 @@ namespace SharkNet2cs
 								updateTreeview = true;
 							}
 
-							if (UnitType < REG_RESOURCE_REQUIREMENTS_LIST)
+							if (UnitType < UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET)
 							{
 								metalCounter = _coordinator.GetUnitMetalCounter(i);
 								if (metalCounter >= 0)
@@ -726,13 +727,13 @@ namespace SharkNet2cs
 							}
 							else
 							{ 
-								numErrors = _coordinator.GetUnitTotalCounter(i);
+								totalCounter = _coordinator.GetUnitTotalCounter(i);
 
 								// Non-metal units show their total counter only when it is
 								// positive; zero or negative leaves the old text.
-								if (numErrors > 0)
+								if (totalCounter > 0)
 								{
-									string s = Properties.Resources.BatchCount + numErrors.ToString();
+									string s = Properties.Resources.BatchCount + totalCounter.ToString();
 									if (s != tvSubNode[i][2].Text)
 									{
 										tvSubNode[i][2].Text = s;
@@ -742,8 +743,8 @@ namespace SharkNet2cs
 						}
 
 
-						tvRootNode.SelectedImageIndex = unitState;
-						tvRootNode.ImageIndex = unitState;
+						tvRootNode.SelectedImageIndex = highestState;
+						tvRootNode.ImageIndex = highestState;
 					
 
 					if (pendingUpdate) reportUpdatePending = true;
