@@ -2,6 +2,7 @@ namespace SharkNet2cs
 {
     using Microsoft.Reporting.WinForms;
     using Microsoft.Win32;
+    using SharkUnits;
     using System;
     using System.Collections.Generic;
     using System.ComponentModel;
@@ -41,7 +42,7 @@ namespace SharkNet2cs
                         // Bit 0 of UnitActive marks an enabled unit. The index is capped at 0x40
                         // because the coordinator's per-unit arrays hold 64 slots, the same limit
                         // addNewUnit enforces.
-                        if (((Convert.ToInt32(this.SNETDevices[i].UnitActive) & 1) != 0) && ((i >= 0) && (i < 0x40)))
+                        if (((this.SNETDevices[i].UnitActive & 1) != 0) && ((i >= 0) && (i < Coordinator.MAX_UNITS)))
                         {
                             if ((this._coordinator.UnitThreads[i] == null) || (!this._coordinator.UnitThreads[i].IsAlive))
                             {
@@ -96,14 +97,14 @@ namespace SharkNet2cs
                     Properties.Settings.Default.SyncTimeNow = false;
                     Properties.Settings.Default.Save();
                 }
-                int ActiveFristNr = this.getSelectedUnitNr();
+                int activeUnitNr = this.getSelectedUnitNr();
                 if (Properties.Settings.Default.CombiSystem && Properties.Settings.Default.AllUnitsControl)
                 {
                     // Unit number 0 or below means nothing, or the whole system, is selected, so
                     // there is no source unit for user level, teach or freeze propagation.
-                    if (ActiveFristNr > 0)
+                    if (activeUnitNr > 0)
                     {
-                        int ConfigIndex = this.getUnitTableRow(ActiveFristNr);
+                        int ConfigIndex = this.getUnitTableRow(activeUnitNr);
                         this._coordinator.CheckUserLevelChangeAllUnits(ConfigIndex);
                         this._coordinator.CheckTeachAllUnits(ConfigIndex);
                         this._coordinator.CheckFreezeAllUnits(ConfigIndex);
@@ -117,13 +118,13 @@ namespace SharkNet2cs
                     }
                     int newBoardID = this._coordinator.GetMaxBoardIDAllUnits();
                     // BoardID only ever increases. After a raise, syncBoardIDTicks holds off
-                    // pushing it to all units for REG_RESOURCE_REQUIREMENTS_LIST ticks. The label
+                    // pushing it to all units for 10 ticks. The label
                     // and roll length use the previous board id, newBoardID - 1.
                     if (newBoardID > Properties.Settings.Default.BoardID)
                     {
                         Properties.Settings.Default.BoardID = newBoardID;
                         Properties.Settings.Default.Save();
-                        this.syncBoardIDTicks = REG_RESOURCE_REQUIREMENTS_LIST;
+                        this.syncBoardIDTicks = 10;
                         if (Properties.Settings.Default.CombiSystem)
                         {
                             if (Properties.Settings.Default.AutoPrintMetalLabel)
@@ -160,7 +161,7 @@ namespace SharkNet2cs
                         int deviceIndex = 0;
                         while (deviceIndex < this.SNETDevices.Count)
                         {
-                            if (((this.SNETDevices[deviceIndex].UnitType == 2) && ((this.SNETDevices[deviceIndex].UnitActive & 1) != 0)) && (this._coordinator.SharkUnitConnection(deviceIndex) && this._coordinator.SharkUnitPortIsOpen(deviceIndex)))
+                            if (((this.SNETDevices[deviceIndex].UnitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) && ((this.SNETDevices[deviceIndex].UnitActive & 1) != 0)) && (this._coordinator.SharkUnitConnection(deviceIndex) && this._coordinator.SharkUnitPortIsOpen(deviceIndex)))
                             {
                                 unitNr = deviceIndex;
                                 break;
@@ -254,7 +255,7 @@ namespace SharkNet2cs
                 }
                 // Direct printing runs as a state machine. State 2 prints the IFS report once and
                 // moves to 3. States from 3 upward count ticks until
-                // REG_RESOURCE_REQUIREMENTS_LIST, then print the wide X-ray report for unit types
+                // 10, then print the wide X-ray report for unit types
                 // 20 and 0x17, or return to tabPage1 for others, and reset to 0.
                 if (this.printIFSdirect == 2)
                 {
@@ -265,23 +266,23 @@ namespace SharkNet2cs
                         printer.doPrint(this.IFSreportViewer.LocalReport, false);
                         printer.Dispose();
                     }
-                    else if ((this.selectedUnitType != 20) && (this.selectedUnitType != 0x17))
+                    else if ((this.selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE) && (this.selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_XPB_DATABASE))
                     {
-                        DirectReportPrinter printer2 = new DirectReportPrinter();
-                        printer2.doPrint(this.xrayIFSreportViewer.LocalReport, false);
-                        printer2.Dispose();
+                        DirectReportPrinter printer = new DirectReportPrinter();
+                        printer.doPrint(this.xrayIFSreportViewer.LocalReport, false);
+                        printer.Dispose();
                     }
                 }
                 else if (this.printIFSdirect >= 3)
                 {
                     this.printIFSdirect++;
-                    if (this.printIFSdirect >= REG_RESOURCE_REQUIREMENTS_LIST)
+                    if (this.printIFSdirect >= 10)
                     {
-                        if ((this.selectedUnitType == 20) || (this.selectedUnitType == 0x17))
+                        if ((this.selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE) || (this.selectedUnitType == UnitConfiguration.UNIT_TYPE_XRAY_XPB_DATABASE))
                         {
-                            DirectReportPrinter printer3 = new DirectReportPrinter();
-                            printer3.doPrint(this.reportViewerWideXray.LocalReport, true);
-                            printer3.Dispose();
+                            DirectReportPrinter printer = new DirectReportPrinter();
+                            printer.doPrint(this.reportViewerWideXray.LocalReport, true);
+                            printer.Dispose();
                         }
                         else
                         {
@@ -313,7 +314,7 @@ namespace SharkNet2cs
                 string toCulture = "en-US";
                 int unitTableRow = this.getUnitTableRow(sharkNetNr);
                 ReportViewerParameter localParameterViewer = new ReportViewerParameterNew(this);
-                ((localParameterViewer as ReportViewerParameterNew)).IDString = this.order_id_string;
+                (localParameterViewer as ReportViewerParameterNew).IDString = this.order_id_string;
                 SharkNetIIDataSet.ParamSheetDataTable dataTable = (SharkNetIIDataSet.ParamSheetDataTable)localParameterViewer.GetDataTable();
                 if (this._coordinator.GetParameterSheetData(unitTableRow) != null)
                 {
@@ -326,16 +327,14 @@ namespace SharkNet2cs
                 });
                 // If the sheet has no language parameter, or its name is not in the table, the
                 // report defaults to EN and en-US.
-                string item = "ENGLISH";
+                string languageName = "ENGLISH";
                 string languageCode = "EN";
                 if (row != null)
                 {
-                    item = row.ParaValue.Trim();
-                    List<string[]> source = list;
-                    Predicate<string[]> match = delegate (string[] x) {
-                        return x[0] == item;
-                    };
-                    string[] languageEntry = source.Find(match);
+                    languageName = row.ParaValue.Trim();
+                    string[] languageEntry = list.Find(delegate (string[] x) {
+                        return x[0] == languageName;
+                    });
                     if (languageEntry != null)
                     {
                         languageCode = languageEntry[1];
@@ -377,7 +376,7 @@ namespace SharkNet2cs
                 }
                 // The file name ends in the stop time to the minute, so two saves of the same
                 // device, project and language within one minute overwrite each other.
-                string fileName = DeviceNr + "_" + ProjectNr + "_" + stopTime.ToString("yyyyMMdd_HHmm_") + languageCode.ToString();
+                string fileName = DeviceNr + "_" + ProjectNr + "_" + stopTime.ToString("yyyyMMdd_HHmm_") + languageCode;
                 localParameterViewer.SavePDF(path + @"\" + fileName + ".pdf");
                 localParameterViewer.SaveWord(path + @"\" + fileName + ".docx");
             }
@@ -399,7 +398,7 @@ namespace SharkNet2cs
         {
             try
             {
-                if (this.SNETDevices.Count < 0x40)
+                if (this.SNETDevices.Count < Coordinator.MAX_UNITS)
                 {
                     UnitConfigForm form = new UnitConfigForm(this, false, this.IsSharkNetViewer);
                     form.ShowDialog();
@@ -426,8 +425,8 @@ namespace SharkNet2cs
                     // Running units are stopped before the device list is rewritten and reloaded,
                     // because unit indices shift after removal. They are restarted only if any
                     // were active before.
-                    bool flag = this.numActiveUnits > 0;
-                    if (flag)
+                    bool unitsWereActive = this.numActiveUnits > 0;
+                    if (unitsWereActive)
                     {
                         this.stopAllUnits();
                     }
@@ -435,7 +434,7 @@ namespace SharkNet2cs
                     this.SNETDevices.Save(SharkNETDevices.FileMode.TextFile, null);
                     this.SNETDevices.Load(SharkNETDevices.FileMode.TextFile, this.dataGridView2);
                     this.FillTreeView();
-                    if (flag)
+                    if (unitsWereActive)
                     {
                         this.startAllUnits();
                     }
@@ -464,12 +463,12 @@ namespace SharkNet2cs
                     int unitTableRow = this.getUnitTableRow(selectedUnitNr);
                     this.selectedUnitType = this.SNETDevices[unitTableRow].UnitType;
                     this.ChangeParameterReport(this.selectedUnitType);
-                    // Unit types of 20 and above are X-ray units, REG_RESOURCE_REQUIREMENTS_LIST
+                    // Unit types of 20 and above are X-ray units, 10
                     // up to 19 are checkweighers, and lower types are metal detectors. Tabs are
                     // rebuilt only when the unit family changes or on the first selection, tracked
                     // by afterSelectEventCount, so switching between units of one family keeps the
                     // current tab.
-                    if (this.selectedUnitType >= 20)
+                    if (this.selectedUnitType >= UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                     {
                         if (!(this.bXRAYselected && (this.afterSelectEventCount != 0)))
                         {
@@ -479,14 +478,14 @@ namespace SharkNet2cs
                                 this.tabControl1.TabPages.Add(this.tabPage5);
                             }
                             // Types 0x16 and 0x17 get no reports tab.
-                            if ((this.selectedUnitType != 0x16) && (this.selectedUnitType != 0x17))
+                            if ((this.selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_XIA_DATABASE) && (this.selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_XPB_DATABASE))
                             {
                                 this.tabControl1.TabPages.Add(this.tabPage4);
                             }
                         }
                         // For types other than 20 and 0x17 the picture box is hidden and the event
                         // list takes over its row; for those two it is shown above the list again.
-                        if ((this.selectedUnitType != 20) && (this.selectedUnitType != 0x17))
+                        if ((this.selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE) && (this.selectedUnitType != UnitConfiguration.UNIT_TYPE_XRAY_XPB_DATABASE))
                         {
                             this.pictureBox5.Visible = false;
                             this.tableLayoutPanel11.SetRow(this.listViewXrayEvents, 1);
@@ -504,7 +503,7 @@ namespace SharkNet2cs
                         this.selectedXrayDB = this.SNETDevices[unitTableRow].DatabaseName.Trim();
                         this.selectedImageDirectory = this.SNETDevices[unitTableRow].ImageDirectory.Trim();
                     }
-                    else if (this.selectedUnitType >= REG_RESOURCE_REQUIREMENTS_LIST)
+                    else if (this.selectedUnitType >= UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET)
                     {
                         if (!(this.bCWselected && (this.afterSelectEventCount != 0)))
                         {
@@ -824,7 +823,7 @@ namespace SharkNet2cs
                 LogMessageToFile("aboutToolStripMenuItem_Click(): " + exception.Message);
             }
         }
-        private void startStopSoftwareModeEntry(int bMode)
+        private void startStopSoftwareModeEntry(int softwareMode)
         {
             try
             {
@@ -833,7 +832,7 @@ namespace SharkNet2cs
                 {
                     if ((this.SNETDevices[i].UnitActive & 1) != 0)
                     {
-                        this._coordinator.AddSoftwareModeUnitEventEntry(bMode, i);
+                        this._coordinator.AddSoftwareModeUnitEventEntry(softwareMode, i);
                     }
                 }
             }
@@ -848,17 +847,17 @@ namespace SharkNet2cs
             {
                 if (!this.IsSharkNetViewer)
                 {
-                    bool flag = true;
+                    bool allStarted = true;
                     int count = this.SNETDevices.Count;
                     for (int i = 0; i < count; i++)
                     {
-                        if ((Convert.ToInt32(this.SNETDevices[i].UnitActive) & 1) != 0)
+                        if ((this.SNETDevices[i].UnitActive & 1) != 0)
                         {
                             int unitNr = this.SNETDevices[i].UnitNr;
-                            flag = this.startSingleUnit(unitNr) && flag;
+                            allStarted = this.startSingleUnit(unitNr) && allStarted;
                         }
                     }
-                    if (!flag)
+                    if (!allStarted)
                     {
                         LogMessageToFile("startAllUnits() :" + SharkNet2cs.Properties.Resources.NotAllUnitsCouldBeStarted);
                     }
