@@ -51,7 +51,7 @@ namespace SharkNet2cs
 					// the controlling instance writes these.
 					if (!this.IsSharkNetViewer)
 					{
-						this.startStopSoftwareModeEntry(0);
+						this.startStopSoftwareModeEntry(SOFTWARE_STOP);
 						this.InsertOpStateByShutDown();
 					}
 				}
@@ -275,7 +275,7 @@ namespace SharkNet2cs
 					// from now.
 					if (!syncTimeCyclically && SharkNet2cs.Properties.Settings.Default.SyncTimeCyclically)
 					{
-						this.nextTimeSync = DateTime.Now.AddHours(1.0);
+						this.nextTimeSync = DateTime.Now.AddHours(TIME_SYNC_HOURS);
 					}
 					// The config dialog can set forcedAppClose after a database restore, so the
 					// application restarts without asking.
@@ -327,7 +327,7 @@ namespace SharkNet2cs
 								int unitType = this.SNETDevices[i].UnitType;
 								// Only units of type 2 receive analysis data, and only when the
 								// global option is on; every other unit gets 0.
-								this.SNETDevices[i].AnalysisDataSend = ((SharkNet2cs.Properties.Settings.Default.AnalysisDataSendAllUnits && unitType == 2) ? 1 : 0);
+								this.SNETDevices[i].AnalysisDataSend = ((SharkNet2cs.Properties.Settings.Default.AnalysisDataSendAllUnits && unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) ? 1 : 0);
 							}
 							this.SNETDevices.Save(SharkNETDevices.FileMode.TextFile, this.dataGridView2);
 						}
@@ -509,7 +509,7 @@ namespace SharkNet2cs
 			// The flag stays false unless the backup form was actually opened, so every other
 			// outcome, including no unit selected, a refused read or an exception, shows the "not
 			// started" message in finally.
-			bool flag = false;
+			bool backupFormOpened = false;
 			try
 			{
 				int selectedUnitNr = this.getSelectedUnitNr();
@@ -527,7 +527,7 @@ namespace SharkNet2cs
 					if (this._coordinator.StartConfigRead(unitTableRow))
 					{
 						new ParameterBackupForm(this, selectedUnitNr, unitTableRow, title).ShowDialog();
-						flag = true;
+						backupFormOpened = true;
 					}
 				}
             }
@@ -537,7 +537,7 @@ namespace SharkNet2cs
 			}
 			finally
 			{
-				if (!flag)
+				if (!backupFormOpened)
 				{
 					MessageBox.Show(Resources.ParameterTransferNotStarted);
 				}
@@ -682,60 +682,60 @@ namespace SharkNet2cs
 			try
 			{
 				Point point = this.pictureBoxS2Screen.PointToClient(Cursor.Position);
-				int num = 0;
+				int keyCode = 0;
 				// Coordinates are in the picture box's client pixels, so the hit zones assume the
 				// screen image is drawn unscaled at its native layout. Each matched zone yields
-				// one single-bit key code; a click outside every zone leaves num at 0.
+				// one single-bit key code; a click outside every zone leaves keyCode at 0.
 				if (point.X >= 28 && point.X <= 82)
 				{
 					if (point.Y >= 75 && point.Y <= 107)
 					{
-						num = 16;
+						keyCode = 16;
 					}
 					if (point.Y >= 116 && point.Y <= 148)
 					{
-						num = 8;
+						keyCode = 8;
 					}
 					if (point.Y >= 157 && point.Y <= 189)
 					{
-						num = 4;
+						keyCode = 4;
 					}
 					if (point.Y >= 198 && point.Y <= 230)
 					{
-						num = 2;
+						keyCode = 2;
 					}
 					if (point.Y >= 239 && point.Y <= 271)
 					{
-						num = 1;
+						keyCode = 1;
 					}
 				}
 				// Right-hand key column. The zones on the left and right never overlap in X, so at
-				// most one branch assigns num for a given click.
+				// most one branch assigns keyCode for a given click.
 				if (point.X >= 424 && point.X <= 456)
 				{
 					if (point.Y >= 32 && point.Y <= 64)
 					{
-						num = 32;
+						keyCode = 32;
 					}
 					if (point.Y >= 72 && point.Y <= 104)
 					{
-						num = 64;
+						keyCode = 64;
 					}
 					if (point.Y >= 108 && point.Y <= 140)
 					{
-						num = 128;
+						keyCode = 128;
 					}
 					if (point.Y >= 156 && point.Y <= 188)
 					{
-						num = 8192;
+						keyCode = 8192;
 					}
 					if (point.Y >= 191 && point.Y <= 223)
 					{
-						num = 16384;
+						keyCode = 16384;
 					}
 					if (point.Y >= 238 && point.Y <= 270)
 					{
-						num = 32768;
+						keyCode = 32768;
 					}
 				}
 				// Holding Ctrl suppresses sending the key to the unit, but focus still moves back
@@ -748,7 +748,7 @@ namespace SharkNet2cs
 					if (selectedUnitNr > 0 && !SharkNet2cs.Properties.Settings.Default.ProgramLocked)
 					{
 						int unitTableRow = this.getUnitTableRow(selectedUnitNr);
-						this._coordinator.setKeyPressed(unitTableRow, num);
+						this._coordinator.setKeyPressed(unitTableRow, keyCode);
 					}
 				}
 				this.tabControl1.Select();

@@ -93,7 +93,7 @@ namespace SharkNet2cs
                 if ((Properties.Settings.Default.SyncTimeCyclically || Properties.Settings.Default.SyncTimeNow) && ((DateTime.Now > this.nextTimeSync) || Properties.Settings.Default.SyncTimeNow))
                 {
                     this._coordinator.SyncTimeAllUnits();
-                    this.nextTimeSync = DateTime.Now.AddHours(1.0);
+                    this.nextTimeSync = DateTime.Now.AddHours(TIME_SYNC_HOURS);
                     Properties.Settings.Default.SyncTimeNow = false;
                     Properties.Settings.Default.Save();
                 }
