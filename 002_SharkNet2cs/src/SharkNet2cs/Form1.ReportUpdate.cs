@@ -138,7 +138,6 @@ namespace SharkNet2cs
       try
       {
         int selectedUnitNr = this.getSelectedUnitNr();
-        this.SNETDevices.GetUnitName(selectedUnitNr);
         // A report is built only when no other update is in progress; the status label and the
         // last unit number are still updated below.
         if (!this.reportUpdateInProgress)

@@ -872,7 +872,7 @@ namespace SharkNet2cs
                 // is 20 or above. 0 means success and -1 means an exception.
                 for (int i = 0; i < SNETDevices.Count; i++)
                 {
-                    if (SNETDevices[i].UnitNr.ToString() == Convert.ToString(unitNr))
+                    if (SNETDevices[i].UnitNr == unitNr)
                         return -2;
                     if (SNETDevices[i].ComPort == comPort && SNETDevices[i].UnitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485 && unitType < UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE)
                         return -3;
