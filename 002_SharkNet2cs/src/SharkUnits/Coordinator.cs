@@ -840,7 +840,7 @@ namespace SharkUnits
             {
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
-                    if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) && (_unitConfig[ThreadNr].unitType == 2))
+                    if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) && (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         int v = _unitConfig[ThreadNr].sw_version;
                         // Four-bit fields at bits 24, 16 and 8 become digits, and the five-bit
@@ -911,7 +911,7 @@ namespace SharkUnits
                     // accepts a configuration write. Otherwise nothing is copied and the method
                     // returns false.
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2) && (_unitConfig[ThreadNr].sw_version >= 0x01010618))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) && (_unitConfig[ThreadNr].sw_version >= 0x01010618))
                     {
                         // Copies exactly 33 * 1024 = 33792 (0x8400) values. Both config_data and
                         // configData must hold at least that many, or the indexer throws; the
@@ -1066,7 +1066,7 @@ namespace SharkUnits
                     // A firmware update also needs an established connection and an open port, not
                     // just a running thread.
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2) &&
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                         (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         // CRC, image and position 0 are stored before Updating is raised, so the
@@ -1098,7 +1098,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         // The table is stored by reference, so the caller should not change it
                         // after handing it over.
@@ -1488,7 +1488,7 @@ namespace SharkUnits
                     // Only running type 2 units get the reset flag. Other types are skipped
                     // without notice.
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive) &&
-                        (_unitConfig[i].unitType == 2))
+                        (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].force_reset = true;
                     }
@@ -1509,7 +1509,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].force_reset = true;
                     }
@@ -1530,7 +1530,7 @@ namespace SharkUnits
                 for (int i = 0; i < MAX_UNITS; i++)
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive) &&
-                            (_unitConfig[i].unitType == 2))
+                            (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].sync_time = true;
                     }
@@ -1551,7 +1551,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].sync_time = true;
                     }
@@ -1572,7 +1572,7 @@ namespace SharkUnits
                 for (int i = 0; i < MAX_UNITS; i++)
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive) &&
-                        (_unitConfig[i].unitType == 2))
+                        (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].reset_metal_counter = true;
                     }
@@ -1600,7 +1600,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].configPos = 0;
                         _unitConfig[ThreadNr].readConfig = true;
@@ -1636,7 +1636,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].ReportFilename = Filename;
                         switch (reportType)
@@ -1675,7 +1675,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         retValue = _unitConfig[ThreadNr].uid;
                     }
@@ -1700,7 +1700,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         retValue = _unitConfig[ThreadNr].configPos;
                     }
@@ -1733,7 +1733,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) && (_unitConfig[ThreadNr].configPos >= 0x008400))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) && (_unitConfig[ThreadNr].configPos >= 0x008400))
                     {
 
                         using (FileStream fstream = new FileStream(filename, FileMode.Create))
@@ -1781,7 +1781,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].reset_metal_counter = true;
                     }
@@ -1803,7 +1803,7 @@ namespace SharkUnits
                 for (int i = 0; i < MAX_UNITS; i++)
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive)
-                        && (_unitConfig[i].unitType == 2))
+                        && (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].reset_product_counter = true;
                     }
@@ -1827,7 +1827,7 @@ namespace SharkUnits
                     {
                         // Accepts type 2 and types 10 to 13, while ResetProductCounterAllUnits
                         // covers only type 2.
-                        if ((_unitConfig[ThreadNr].unitType == 2) || (_unitConfig[ThreadNr].unitType == 10) || (_unitConfig[ThreadNr].unitType == 11) || (_unitConfig[ThreadNr].unitType == 12) || (_unitConfig[ThreadNr].unitType == 13))
+                        if ((_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET))
                         {
                             _unitConfig[ThreadNr].reset_product_counter = true;
                         }
@@ -1852,7 +1852,7 @@ namespace SharkUnits
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive))
                     {
-                        if ((_unitConfig[i].unitType == 10) || (_unitConfig[i].unitType == 11) || (_unitConfig[i].unitType == 12) || (_unitConfig[i].unitType == 13))
+                        if ((_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET))
                         {
                             // Types 10 to 13 take the configured maximum when batching by count is
                             // enabled, and 0 otherwise.
@@ -1878,7 +1878,7 @@ namespace SharkUnits
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive))
                     {
-                        if ((_unitConfig[i].unitType == 10) || (_unitConfig[i].unitType == 11) || (_unitConfig[i].unitType == 12) || (_unitConfig[i].unitType == 13))
+                        if ((_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET))
                         {
                             // Same rule as the batch size, using the time settings instead.
                             _unitConfig[i].max_batch_time = (SharkNet2cs.Properties.Settings.Default.AutoBatchByTimeCW) ? SharkNet2cs.Properties.Settings.Default.MaxBatchTimeCW : 0;
@@ -2335,7 +2335,7 @@ namespace SharkUnits
                         // Types 1 and 3 count here. This needs only a configured slot, not a
                         // running thread.
                         retValue =
-                            (((_unitConfig[ThreadNr].unitType == 1) || (_unitConfig[ThreadNr].unitType == 3)));
+                            (((_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485)));
                     }
                 }
                 return retValue;
@@ -2361,7 +2361,7 @@ namespace SharkUnits
                     // All parameter-sheet accessors need a running type 2 unit with a connection
                     // and an open port. Otherwise they return their neutral value.
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_ready;
@@ -2389,7 +2389,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         _unitConfig[ThreadNr].parameter_sheet_ready = false;
@@ -2415,7 +2415,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_SetId;
@@ -2440,7 +2440,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         _unitConfig[ThreadNr].parameter_sheet_SetId = -1;
@@ -2467,7 +2467,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_project_no;
@@ -2493,7 +2493,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_device_no;
@@ -2519,7 +2519,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_StartDateTime;
@@ -2545,7 +2545,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_EndDateTime;
@@ -2570,7 +2570,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         _unitConfig[ThreadNr].IsParamSheetSave = true;

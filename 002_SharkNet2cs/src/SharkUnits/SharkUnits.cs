@@ -110,7 +110,7 @@ namespace SharkUnits
             // The poll interval defaults to 2.5 s. Unit types 10, 12 and 13 answer requests
             // themselves, so they only need a 30 s fallback poll.
             int send_timeout = 2500;    // [ms]
-            if (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+            if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
             {
                 send_timeout = 30000;
             }
@@ -119,7 +119,7 @@ namespace SharkUnits
 
             // Types below 20 talk over serial or Modbus RTU and use the receive and poll branch.
             // Types 20 and above, the X-ray units, only run the database checks further down.
-            bool IS_RS232_OR_MODBUSRTU = (_unitConfig.unitType < 20);
+            bool IS_RS232_OR_MODBUSRTU = (_unitConfig.unitType < UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE);
             bool StartFirstTime = true;
             bool ChangeLSFirstTimeTeltek = true;
             bool MBatchEventFirstTimeTeltek = true;
@@ -140,12 +140,12 @@ namespace SharkUnits
 
                 _bConnectionMade = false;
 
-                if (_unitConfig.unitType == 10 || _unitConfig.unitType == 11 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+                if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
                 {
                     // For types 10, 12 and 13, a silence of one hour counts as disconnected,
                     // because these units may legitimately stay quiet between batches. Type 11
                     // uses the configured unit timeout.
-                    _unitConfig.time_out_secs = (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13) ? 3600 : Properties.Settings.Default.UnitTimeout;
+                    _unitConfig.time_out_secs = (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET) ? 3600 : Properties.Settings.Default.UnitTimeout;
 
                     _cw_dev.InitFromDB();
                 }
@@ -177,7 +177,7 @@ namespace SharkUnits
                             // Types 3 and above are treated as always open. The RS-485 handler or
                             // the unit's own link owns connection state, so the serial IsOpen
                             // check is skipped for them.
-                            bool portisopen = (_unitConfig.unitType >= 3) ? true : _comPort.IsOpen;
+                            bool portisopen = (_unitConfig.unitType >= UnitConfiguration.UNIT_TYPE_SHARK1_RS485) ? true : _comPort.IsOpen;
                             if (portisopen && i == 0)
                             {
                                 // Every queued frame is handled in one wake-up. The frame is
@@ -185,7 +185,7 @@ namespace SharkUnits
                                 // throughout, while the receive thread can only append.
                                 while (_rcvMsg.Count > 0)
                                 {
-                                    if (_unitConfig.unitType == 2)
+                                    if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)
                                     {
                                         _shark2.ProcessMessage(_rcvMsg[0]);
                                         if (_unitConfig.send_global_config)
@@ -197,7 +197,7 @@ namespace SharkUnits
                                         {
                                         }
                                     }
-                                    else if (_unitConfig.unitType == 1 || _unitConfig.unitType == 3)
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                                     {
                                         _shark1.ProcessMessage(_rcvMsg[0]);
                                         // During a parameter transfer, SHARK-100 frames are
@@ -205,7 +205,7 @@ namespace SharkUnits
                                         // send timeout.
                                         wait_timeout = (_unitConfig.makeParaTransfer) ? _unitConfig.polling_time : send_timeout;
                                     }
-                                    else if (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
                                     {
                                         int result = _cw_dev.ProcessMessage(_rcvMsg[0]);
 
@@ -370,7 +370,7 @@ namespace SharkUnits
                                     // reported as disconnected while it is silent.
                                     LastMsgRcvdLORLERIO = DateTime.Now; // please leave here.. - not anywhere else !
                                     IsErrorMsg = false;
-                                    if (_unitConfig.unitType == 10 || _unitConfig.unitType == 11 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+                                    if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
                                     {
                                         // Every 32nd frame (ok_count & 31 == 31), the time since
                                         // the previous sample is checked. If 32 frames arrived
@@ -393,7 +393,7 @@ namespace SharkUnits
                                 // SHARK-200 operator actions are sent one per wake-up, in this
                                 // priority order. Each flag is cleared or moved to its next state
                                 // once its command is written.
-                                if (_unitConfig.unitType == 2)  // SHARK-200
+                                if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)  // SHARK-200
                                 {
                                     if (_unitConfig.IsParamSheetSave == true)
                                     {
@@ -694,7 +694,7 @@ namespace SharkUnits
                                 // error is pending. Otherwise the port is reopened instead.
                                 if (portisopen && _rw_timeout == 0)
                                 {
-                                    if (_unitConfig.unitType == 2)  // SHARK-200
+                                    if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)  // SHARK-200
                                     {
                                         comWriteData("#000000!\n");
                                         // tell shark200 about data analysis time (== graph time for /prodgraph)
@@ -707,11 +707,11 @@ namespace SharkUnits
                                             comWriteData("#0801" + _unitConfig.sharkNetNr.ToString("X2") + "00!\n");
                                         }
                                     }
-                                    else if (_unitConfig.unitType == 1 || _unitConfig.unitType == 3)    // SHARK-100 || SHARK-mod. bus
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485)    // SHARK-100 || SHARK-mod. bus
                                     {
                                         comWriteData(string.Format("#,0,{0},,&", _unitConfig.sharkNetNr));
                                     }
-                                    else if (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)    // ProdLine | CombiX
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)    // ProdLine | CombiX
                                     {
                                         // For types 10, 12 and 13, a request is sent only when no
                                         // frames are waiting. This avoids asking again while
@@ -763,7 +763,7 @@ namespace SharkUnits
                                         // Type 3 never reopens a serial port here. Only the error
                                         // flag is cleared, and the RS-485 handler keeps its own
                                         // link.
-                                        if (_unitConfig.unitType != 3)
+                                        if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                                         {
                                             if (_comPort.IsOpen)
                                             {
@@ -872,7 +872,7 @@ namespace SharkUnits
                     StartFirstTime = false;
                     AddConnectionEventEntry(false);
                 }
-                if (_unitConfig.unitType != 3)
+                if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                 {
                     _comPort.Dispose();
                 }
@@ -986,7 +986,7 @@ namespace SharkUnits
             try
             {
                 string portname = string.Format("COM{0}", _unitConfig.comPort);
-                if (_unitConfig.unitType != 3)
+                if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                 {
                     if (_comPort.IsOpen)
                     {
@@ -1037,7 +1037,7 @@ namespace SharkUnits
         {
             try
             {
-                if (_unitConfig.unitType != 3)
+                if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                 {
                     // For serial units, a closed port is reopened on demand. Each reopen re-arms
                     // startup_fine_cw, so the next checkweigher request is preceded by a clear
@@ -1186,7 +1186,7 @@ namespace SharkUnits
                     // Unit type 11 frames are lines. The buffer start counts as the frame start,
                     // and only a newline ends a frame. All other types frame on '#' or STX and end
                     // on '!', '&' or ETX.
-                    if (_unitConfig.unitType != 11)
+                    if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET)
                     {
                         idx_start = _partialCmd.IndexOfAny(new[] { '#', '\x02' });
                         idx_terminator = _partialCmd.IndexOfAny(new[] { '!', '&', '\x03' }, Math.Max(idx_start, 0));
