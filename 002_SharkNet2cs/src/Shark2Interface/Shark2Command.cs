@@ -28,7 +28,7 @@ namespace Shark2Interface
         public byte[] rle_buffer;
         public int[] config_buffer;
 
-        // for spliting
+        // for splitting
         public string _msg;
 
         // analysis data
@@ -47,11 +47,11 @@ namespace Shark2Interface
         /// Logs nothing for an empty string; the fault is logged under the unit configuration's net
         /// number, not under unit_nr.
         /// </summary>
-        public void LogCommandFault(string faild_cmd, UnitConfiguration _uc)
+        public void LogCommandFault(string failed_cmd, UnitConfiguration _uc)
         {
-            if (faild_cmd != String.Empty)
+            if (failed_cmd != String.Empty)
             {
-               String msg_str = "LogCommandFault(): Command faulted - << " + faild_cmd;
+               String msg_str = "LogCommandFault(): Command faulted - << " + failed_cmd;
                Global.LogExceptionToFile(msg_str, _uc.sharkNetNr);
             }
         }

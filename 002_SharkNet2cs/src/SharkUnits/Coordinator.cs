@@ -133,7 +133,7 @@ namespace SharkUnits
                         uConfig.LabelPrintLock = globalLabelPrintLock;
                         // The slot keeps its own UnitConfiguration instance, which is the object
                         // the unit thread and all accessors below read and write.
-                        _unitConfig[n].CopyConfiguation(uConfig);
+                        _unitConfig[n].CopyConfiguration(uConfig);
 
                         _syncEvents[n] = null;
                         // A fresh event set per configuration, so a signal left over from an
@@ -1145,9 +1145,9 @@ namespace SharkUnits
             return retValue;
         }
         /**************************************************************************************/
-        /* Get sharkunit connected secondes                                                   */
+        /* Get sharkunit connected seconds                                                    */
         /**************************************************************************************/
-        public int GetSharkUnitConnectedSecondes(int ThreadNr)
+        public int GetSharkUnitConnectedSeconds(int ThreadNr)
         {
             try
             {
@@ -1156,7 +1156,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetConnectedSecondes();
+                        return _sharkUnits[ThreadNr].GetConnectedSeconds();
                     }
                 }
             }
@@ -1169,9 +1169,9 @@ namespace SharkUnits
             return -1;
         }
         /**************************************************************************************/
-        /* Get sharkunit disconnected secondes                                                */
+        /* Get sharkunit disconnected seconds                                                 */
         /**************************************************************************************/
-        public int GetSharkUnitDisconnectedSecondes(int ThreadNr)
+        public int GetSharkUnitDisconnectedSeconds(int ThreadNr)
         {
             try
             {
@@ -1180,7 +1180,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetDisconnectedSecondes();
+                        return _sharkUnits[ThreadNr].GetDisconnectedSeconds();
                     }
                 }
             }
@@ -1195,7 +1195,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Get sharkunit OK status seconds                                                    */
         /**************************************************************************************/
-        public int GetSharkUnitStatusOKSecondes(int ThreadNr)
+        public int GetSharkUnitStatusOKSeconds(int ThreadNr)
         {
             try
             {
@@ -1204,7 +1204,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetStatusOKSecondes();
+                        return _sharkUnits[ThreadNr].GetStatusOKSeconds();
                     }
                 }
             }
@@ -1219,7 +1219,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Get sharkunit ERROR status seconds                                                 */
         /**************************************************************************************/
-        public int GetSharkUnitStatusErrSecondes(int ThreadNr)
+        public int GetSharkUnitStatusErrSeconds(int ThreadNr)
         {
             try
             {
@@ -1228,7 +1228,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetStatusErrSecondes();
+                        return _sharkUnits[ThreadNr].GetStatusErrSeconds();
                     }
                 }
             }
@@ -1243,7 +1243,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit connected seconds                                                    */
         /**************************************************************************************/
-        public void SetSharkUnitConnectedSecondes(int ThreadNr, int value)
+        public void SetSharkUnitConnectedSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1252,7 +1252,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetConnectedSecondes(value);
+                        _sharkUnits[ThreadNr].SetConnectedSeconds(value);
                     }
                 }
             }
@@ -1266,7 +1266,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit disconnected seconds                                                 */
         /**************************************************************************************/
-        public void SetSharkUnitDisconnectedSecondes(int ThreadNr, int value)
+        public void SetSharkUnitDisconnectedSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1275,7 +1275,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetDisconnectedSecondes(value);
+                        _sharkUnits[ThreadNr].SetDisconnectedSeconds(value);
                     }
                 }
             }
@@ -1289,7 +1289,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit OK status seconds                                                    */
         /**************************************************************************************/
-        public void SetSharkUnitStatusOKSecondes(int ThreadNr, int value)
+        public void SetSharkUnitStatusOKSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1298,7 +1298,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetStatusOKSecondes(value);
+                        _sharkUnits[ThreadNr].SetStatusOKSeconds(value);
                     }
                 }
             }
@@ -1312,7 +1312,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit ERROR status seconds                                                 */
         /**************************************************************************************/
-        public void SetSharkUnitStatusErrSecondes(int ThreadNr, int value)
+        public void SetSharkUnitStatusErrSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1321,7 +1321,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetStatusErrSecondes(value);
+                        _sharkUnits[ThreadNr].SetStatusErrSeconds(value);
                     }
                 }
             }

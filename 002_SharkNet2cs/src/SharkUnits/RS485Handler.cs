@@ -31,7 +31,7 @@ namespace SharkUnits
             numConnected = 0;
         }
 
-        public bool Open(UnitConfiguration _unitConfig)
+        public bool Open(UnitConfiguration unitConfig)
         {
             bool ret = false;
 
@@ -64,8 +64,8 @@ namespace SharkUnits
                         _writerThread = new Thread(RS485ThreadRun);
                         _writerThread.IsBackground = true;
                         _writerThread.Start();
-                        string portname = string.Format("COM{0}", _unitConfig.comPort);
-                        _comPort.BaudRate = _unitConfig.baudRate;
+                        string portname = string.Format("COM{0}", unitConfig.comPort);
+                        _comPort.BaudRate = unitConfig.baudRate;
                         _comPort.DataBits = 8;
                         _comPort.StopBits = StopBits.One;
                         _comPort.Parity = Parity.None;
@@ -86,7 +86,7 @@ namespace SharkUnits
             }
             catch (Exception e1)
             {
-                Global.LogExceptionToFile(Global.GetExceptionString(e1), _unitConfig.sharkNetNr);
+                Global.LogExceptionToFile(Global.GetExceptionString(e1), unitConfig.sharkNetNr);
                 throw;
             }
 
@@ -240,7 +240,7 @@ namespace SharkUnits
                         }
                     }
                 }
-                while (evt == 0 || evt == 2 + 256);
+                while (evt == 0 || evt == WaitHandle.WaitTimeout);
 
             }
             catch (Exception e1)

@@ -27,17 +27,17 @@ namespace SharkUnits
 
         private DateTime NameRequestDateTime = DateTime.MinValue;
         private volatile string _partialCmd;
-        private volatile int _rw_timeout;
+        private volatile int _rw_error;
         private object _LockRawCmdText = new object();
         private SerialPort _comPort = new SerialPort();
         private bool _bConnectionMade;
         private bool _PortIsOpen;
         public bool Updating;
 
-        private int ConnectedSecondes;
-        private int DisconnectedSecondes;
-        private int StatusOKSecondes;
-        private int StatusErrSecondes;
+        private int ConnectedSeconds;
+        private int DisconnectedSeconds;
+        private int StatusOKSeconds;
+        private int StatusErrSeconds;
 
         private bool startup_fine_cw = true;
 
@@ -52,7 +52,7 @@ namespace SharkUnits
                 _rcvMsg = new StringCollection();
                 _bufferLock = new object();
                 _partialCmd = "";
-                _rw_timeout = 0;
+                _rw_error = 0;
 
                 _shark1 = new Shark1Interface.Shark1(_unitConfig);
                 _shark2 = new Shark2Interface.Shark2(_unitConfig);
@@ -132,11 +132,11 @@ namespace SharkUnits
 
             try
             {
-                DateTime LastMsgRcvdLORLERIO = DateTime.Now;
+                DateTime LastMsgRcvdDateTime = DateTime.Now;
                 bool IsErrorMsg = false;
                 DateTime LastWeighedDateTime = DateTime.Now;
                 DateTime dtT;
-                _rw_timeout = 0;
+                _rw_error = 0;
 
                 _bConnectionMade = false;
 
@@ -368,7 +368,7 @@ namespace SharkUnits
                                     // This timestamp is the only proof of life used by the timeout
                                     // check below. Moving it elsewhere would stop a unit being
                                     // reported as disconnected while it is silent.
-                                    LastMsgRcvdLORLERIO = DateTime.Now; // please leave here.. - not anywhere else !
+                                    LastMsgRcvdDateTime = DateTime.Now; // please leave here.. - not anywhere else !
                                     IsErrorMsg = false;
                                     if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
                                     {
@@ -511,7 +511,7 @@ namespace SharkUnits
                                         // Time is sent as whole seconds since 2005-01-01 local
                                         // time, in 8 hex digits. A clock set before that date
                                         // sends nothing but still clears the flag.
-                                        DateTime dt0 = new DateTime(2005, 1, 1, 0, 0, 0);
+                                        DateTime dt0 = Shark2Interface.Shark2Protocol.TimeBase;
                                         if (DateTime.Now > dt0)
                                         {
                                             // Convert.ToInt32 rounds to the nearest second and
@@ -672,7 +672,7 @@ namespace SharkUnits
                             if ((!portisopen || i != 0) || MBatchEventFirstTimeTeltek)
                             {
                                 MBatchEventFirstTimeTeltek = false;
-                                if (LastMsgRcvdLORLERIO.AddSeconds(_unitConfig.time_out_secs) <= DateTime.Now)
+                                if (LastMsgRcvdDateTime.AddSeconds(_unitConfig.time_out_secs) <= DateTime.Now)
                                 {
                                     if (!IsErrorMsg)
                                     {
@@ -692,7 +692,7 @@ namespace SharkUnits
 
                                 // Polling happens only while the link is open and no read or write
                                 // error is pending. Otherwise the port is reopened instead.
-                                if (portisopen && _rw_timeout == 0)
+                                if (portisopen && _rw_error == 0)
                                 {
                                     if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)  // SHARK-200
                                     {
@@ -773,7 +773,7 @@ namespace SharkUnits
                                             _comPort.Open();
                                             startup_fine_cw = true;
                                         }
-                                        _rw_timeout = 0;
+                                        _rw_error = 0;
                                     }
                                     catch (Exception ex)
                                     {
@@ -898,7 +898,7 @@ namespace SharkUnits
                 {
                     int j = _unitConfig.ldrImage.Length - _unitConfig.ldrPos;
                     if (j > 128) j = 128;
-                    string Message = "#0102" + "";
+                    string Message = "#0102";
                     for (int i = 0; i < j; i++)
                     {
                         Message += _unitConfig.ldrImage[_unitConfig.ldrPos + i].ToString("X2");
@@ -1030,7 +1030,7 @@ namespace SharkUnits
 
         /// <summary>
         /// Returns false on any failure instead of throwing. The firmware sender counts these
-        /// failures. A successful write clears _rw_timeout, and a failed write sets it to 2, so the
+        /// failures. A successful write clears _rw_error, and a failed write sets it to 2, so the
         /// next timeout tick reopens the port.
         /// </summary>
         public bool comWriteData(string msg)
@@ -1060,7 +1060,7 @@ namespace SharkUnits
                     _unitConfig.rs485Handler.RS485WriteData(msg, this);
                 }
 
-                _rw_timeout = 0;
+                _rw_error = 0;
                 _unitConfig.LogMessage(string.Format(">> {0}", msg));
                 return true;
             }
@@ -1083,7 +1083,7 @@ namespace SharkUnits
                 }
 
                 Thread.Sleep(500);
-                _rw_timeout = 2;
+                _rw_error = 2;
                 // A write failure during a firmware update drops the image and resets the loader
                 // state to -1. This stops the update loop, and the operator is told on the worker
                 // thread with a blocking message box.
@@ -1159,7 +1159,7 @@ namespace SharkUnits
                     }
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                 // if file writing fails, do nothing, otherwise exceptions would flood log file.
             }
@@ -1169,7 +1169,7 @@ namespace SharkUnits
         {
             try
             {
-                _rw_timeout = 0;
+                _rw_error = 0;
                 // This runs on the serial event thread, or through the RS-485 handler, while
                 // ThreadRun reads on its own thread. _partialCmd is touched only here, so it is
                 // not locked. Each complete frame is queued under _bufferLock, and the worker is
@@ -1265,14 +1265,14 @@ namespace SharkUnits
                     _partialCmd + "Memory: " + System.GC.GetTotalMemory(false).ToString(),
                     _unitConfig.sharkNetNr);
                 // The buffer state is logged before rethrowing so the caller can close the port.
-                // comDataReceived catches this and sets _rw_timeout to 1.
+                // comDataReceived catches this and sets _rw_error to 1.
                 throw;
             }
         }
 
         /// <summary>
         /// Called by SerialPort on a thread-pool thread. On any failure the port is closed and
-        /// _rw_timeout is set to a non-zero value. The worker loop then takes its reopen branch
+        /// _rw_error is set to a non-zero value. The worker loop then takes its reopen branch
         /// instead of polling on the next timeout.
         /// </summary>
         private void comDataReceived(object sender, SerialDataReceivedEventArgs e)
@@ -1302,7 +1302,7 @@ namespace SharkUnits
                 // The 500 ms pause gives the port time to release before the worker tries to open
                 // it again.
                 Thread.Sleep(500);
-                _rw_timeout = 1;
+                _rw_error = 1;
             }
         }
 
@@ -1330,37 +1330,37 @@ namespace SharkUnits
             return ((_comPort.IsOpen) || (_PortIsOpen));
         }
 
-        public int GetConnectedSecondes()
+        public int GetConnectedSeconds()
         {
-            return ConnectedSecondes;
+            return ConnectedSeconds;
         }
-        public int GetDisconnectedSecondes()
+        public int GetDisconnectedSeconds()
         {
-            return DisconnectedSecondes;
+            return DisconnectedSeconds;
         }
-        public int GetStatusOKSecondes()
+        public int GetStatusOKSeconds()
         {
-            return StatusOKSecondes;
+            return StatusOKSeconds;
         }
-        public int GetStatusErrSecondes()
+        public int GetStatusErrSeconds()
         {
-            return StatusErrSecondes;
+            return StatusErrSeconds;
         }
-        public void SetConnectedSecondes(int Value)
+        public void SetConnectedSeconds(int Value)
         {
-            ConnectedSecondes = Value;
+            ConnectedSeconds = Value;
         }
-        public void SetDisconnectedSecondes(int Value)
+        public void SetDisconnectedSeconds(int Value)
         {
-            DisconnectedSecondes = Value;
+            DisconnectedSeconds = Value;
         }
-        public void SetStatusOKSecondes(int Value)
+        public void SetStatusOKSeconds(int Value)
         {
-            StatusOKSecondes = Value;
+            StatusOKSeconds = Value;
         }
-        public void SetStatusErrSecondes(int Value)
+        public void SetStatusErrSeconds(int Value)
         {
-            StatusErrSecondes = Value;
+            StatusErrSeconds = Value;
         }
         public int GetSharknetNr()
         {

@@ -110,7 +110,7 @@ namespace SharkUnits
 		/// sync_dataset, dbLock and LabelPrintLock end up as the same instances, shared rather than
 		/// cloned.
 		/// </summary>
-		public void CopyConfiguation(UnitConfiguration uc)
+		public void CopyConfiguration(UnitConfiguration uc)
 		{
 			ThreadNr = uc.ThreadNr;
 			sharkNetNr = uc.sharkNetNr;
@@ -356,13 +356,13 @@ namespace SharkUnits
                     {
                         // Adds milliseconds to the culture's long time pattern, so "HH:mm:ss"
                         // becomes "HH:mm:ss.fff"; a pattern without "ss" is left unchanged.
-                        string tagetLongTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.fff");
+                        string targetLongTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.fff");
                         // Messages that already end in a newline are written as they are, so none
                         // gets a second line break.
                         if (str.EndsWith("\n"))
-                            writer.Write(DateTime.Now.ToString("yyyy-MM-dd " + tagetLongTimePattern) + " " + str);
+                            writer.Write(DateTime.Now.ToString("yyyy-MM-dd " + targetLongTimePattern) + " " + str);
                         else
-                            writer.WriteLine(DateTime.Now.ToString("yyyy-MM-dd " + tagetLongTimePattern) + " " + str);
+                            writer.WriteLine(DateTime.Now.ToString("yyyy-MM-dd " + targetLongTimePattern) + " " + str);
                     }
                 }
                 catch { }
