@@ -7,6 +7,7 @@ using System.Drawing;
 using System.Data;
 using SharkNet2cs;
 using SharkNet2cs.EmailPushService;
+using Shark2Interface;
 
 namespace SharkUnits
 {
@@ -274,9 +275,9 @@ namespace SharkUnits
                     {
                         if (_unitThreads[ThreadNr].IsAlive)
                         {
-                            if (_unitConfig[ThreadNr].status == 1)
+                            if (_unitConfig[ThreadNr].status == Shark2Protocol.STATUS_FAULT)
                                 return 5;
-                            else if (_unitConfig[ThreadNr].status == 2)
+                            else if (_unitConfig[ThreadNr].status == Shark2Protocol.STATUS_IDLE)
                                 return 4;
                             else if (_unitConfig[ThreadNr].status == -1)
                                 return -1;
@@ -701,7 +702,7 @@ namespace SharkUnits
                     {
                         // White placeholder at the same 320 x 240 size used for a unit that is not
                         // running.
-                        bmp = new Bitmap(320, 240);
+                        bmp = new Bitmap(Shark2Protocol.SCREEN_WIDTH, Shark2Protocol.SCREEN_HEIGHT);
                         Graphics g = Graphics.FromImage(bmp);
                         g.Clear(Color.White);
                         g.Dispose();
@@ -709,7 +710,7 @@ namespace SharkUnits
                 }
                 else
                 {
-                    bmp = new Bitmap(320, 240);
+                    bmp = new Bitmap(Shark2Protocol.SCREEN_WIDTH, Shark2Protocol.SCREEN_HEIGHT);
                     Graphics g1 = Graphics.FromImage(bmp);
                     g1.Clear(Color.White);
                     g1.Dispose();
@@ -1907,7 +1908,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive))
                     {
                         int user_level = _unitConfig[ThreadNr].user_level;
-                        if ((_unitConfig[ThreadNr].new_user_level == 1) && (user_level >= 0) && (user_level <= 4))
+                        if ((_unitConfig[ThreadNr].new_user_level == 1) && (user_level >= 0) && (user_level <= Shark2Protocol.MAX_USER_LEVEL))
                         {
                             retValue = 0;
                             for (int i = 0; i < MAX_UNITS; i++)

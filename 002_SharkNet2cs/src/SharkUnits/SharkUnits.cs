@@ -8,6 +8,7 @@ using System.Globalization;
 using System.Windows.Forms;
 using System.Collections.Specialized;
 using SharkNet2cs;
+using Shark2Interface;
 using Properties = SharkNet2cs.Properties;
 
 namespace SharkUnits
@@ -214,7 +215,7 @@ namespace SharkUnits
                                             // The reply frame is STX, ACK (0x06), ETX. The same
                                             // acknowledgement is sent for ACK, NAK and EOT
                                             // results.
-                                            string msg = (char)2 + ((char)0x06).ToString() + ((char)0x03);
+                                            string msg = (char)CWOperations.STX + ((char)0x06).ToString() + ((char)CWOperations.ETX);
                                             comWriteData(msg);
                                             Thread.Sleep(100);
 
@@ -250,12 +251,12 @@ namespace SharkUnits
                                         }
                                         else if (result == 2)   // NAK
                                         {
-                                            string msg = (char)2 + ((char)0x06).ToString() + ((char)0x03);
+                                            string msg = (char)CWOperations.STX + ((char)0x06).ToString() + ((char)CWOperations.ETX);
                                             comWriteData(msg);
                                         }
                                         else if (result == 3)   // EOT
                                         {
-                                            string msg = (char)2 + ((char)0x06).ToString() + ((char)0x03);
+                                            string msg = (char)CWOperations.STX + ((char)0x06).ToString() + ((char)CWOperations.ETX);
                                             comWriteData(msg);
                                             string request = _cw_dev.GetRequestString();
                                             comWriteData(request);
@@ -287,7 +288,7 @@ namespace SharkUnits
                                             _unitConfig.reset_product_counter = false;
                                             _cw_dev.ResetBatchTime();
                                         }
-                                        _unitConfig.status = 0;
+                                        _unitConfig.status = Shark2Protocol.STATUS_OK;
                                     }
                                     else
                                     {
@@ -337,7 +338,7 @@ namespace SharkUnits
                                             }
                                         }
 
-                                        _unitConfig.status = 0;
+                                        _unitConfig.status = Shark2Protocol.STATUS_OK;
                                     }
 
                                     // Connection to unit established.
@@ -354,7 +355,7 @@ namespace SharkUnits
                                     }
 
                                     // Fire an event on Connection OK OR NOT 
-                                    if ((_unitConfig.status == 0 && _unitConfig.last_status == 1) || (_unitConfig.status == 1 && _unitConfig.last_status == 0))
+                                    if ((_unitConfig.status == Shark2Protocol.STATUS_OK && _unitConfig.last_status == Shark2Protocol.STATUS_FAULT) || (_unitConfig.status == Shark2Protocol.STATUS_FAULT && _unitConfig.last_status == Shark2Protocol.STATUS_OK))
                                     {
                                         AddChangedStatusEventEntry(_unitConfig.status);
                                         _unitConfig.last_status = _unitConfig.status;
@@ -511,7 +512,7 @@ namespace SharkUnits
                                         // Time is sent as whole seconds since 2005-01-01 local
                                         // time, in 8 hex digits. A clock set before that date
                                         // sends nothing but still clears the flag.
-                                        DateTime dt0 = Shark2Interface.Shark2Protocol.TimeBase;
+                                        DateTime dt0 = Shark2Protocol.TimeBase;
                                         if (DateTime.Now > dt0)
                                         {
                                             // Convert.ToInt32 rounds to the nearest second and
@@ -680,7 +681,7 @@ namespace SharkUnits
                                         _unitConfig.LogMessage(string.Format("* {0}: Unit not connected.", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat)));
                                         IsErrorMsg = true;
                                     }
-                                    _unitConfig.status = 1;
+                                    _unitConfig.status = Shark2Protocol.STATUS_FAULT;
                                     // Connection to unit lost.
                                     if (_bConnectionMade || StartFirstTime)
                                     {
@@ -815,7 +816,7 @@ namespace SharkUnits
                     }
 
                     // Fire an event on Connection OK 
-                    if ((!_bConnectionMade && _unitConfig.status == 0) || StartFirstTime)
+                    if ((!_bConnectionMade && _unitConfig.status == Shark2Protocol.STATUS_OK) || StartFirstTime)
                     {
                         AddConnectionEventEntry(true);
                         _bConnectionMade = true;
@@ -824,7 +825,7 @@ namespace SharkUnits
                     }
 
                     // fire event on unit connection lost
-                    if ((_bConnectionMade && _unitConfig.status == 1) || StartFirstTime)
+                    if ((_bConnectionMade && _unitConfig.status == Shark2Protocol.STATUS_FAULT) || StartFirstTime)
                     {
                         AddConnectionEventEntry(false);
                         _bConnectionMade = false;

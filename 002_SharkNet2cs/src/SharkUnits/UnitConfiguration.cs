@@ -8,6 +8,7 @@ using System.Collections.Specialized;
 using System.Collections.Generic;
 using SharkNet2cs;
 using SharkNet2cs.EmailPushService;
+using Shark2Interface;
 using System.Collections.Concurrent;
 
 namespace SharkUnits
@@ -39,7 +40,7 @@ namespace SharkUnits
 
 			// A white 320x240 placeholder is shown until the first screen arrives; access to it
 			// goes through bmpLock.
-			screenBMP = new Bitmap(320, 240);
+			screenBMP = new Bitmap(Shark2Protocol.SCREEN_WIDTH, Shark2Protocol.SCREEN_HEIGHT);
 			Graphics g = Graphics.FromImage(screenBMP);
 			g.Clear(Color.White);
 			g.Dispose();
