@@ -118,24 +118,24 @@ namespace XrayInterface {
                      if (strParaName == "ProductFile")
                         strProductFile = strParaValue;
                   }
-                  DataRow mydr = null;
+                  DataRow productRow = null;
                   foreach (DataRow dr in dtProducts.Rows)
                   {
                      // Exact, case-sensitive match. Only the first matching row is used, and no
                      // match means no product parameters are written.
                      if (dr["Product Name"].ToString() == strProductFile)
                      {
-                        mydr = dr;
+                        productRow = dr;
                         break;
                      }
                   }
 
-                  if (mydr != null)
+                  if (productRow != null)
                   {
                      for (int i = 0; i < 3; i++)
                      {
                         string strParaName = dtProducts.Columns[i].Caption;
-                        string strParaValue = mydr[i].ToString();
+                        string strParaValue = productRow[i].ToString();
                         if (strParaValue.Length > 0)
                         {
                            // Config columns use their column index, the first three product
@@ -149,24 +149,24 @@ namespace XrayInterface {
                         string strParaName = dtParam.Rows[i]["ParamName"].ToString();
                         int AlNr = Convert.ToInt32(dtParam.Rows[i]["Alevel"]);
                         // Alevel N reads product column "Al" + N, so Alevel 3 reads "Al3".
-                        string stralaName = string.Format("Al{0}", AlNr);
-                        string strParaValue = mydr[stralaName].ToString();
+                        string strAlevelColumn = string.Format("Al{0}", AlNr);
+                        string strParaValue = productRow[strAlevelColumn].ToString();
                         if (AlNr == 7)//bit-mapped flags
                         {
                            // An empty or non-numeric value throws FormatException.
-                           int temp = Convert.ToInt32(strParaValue);
+                           int flags = Convert.ToInt32(strParaValue);
                            strParaValue = "";
                            // Labels always come out in the order DE, CO, 2D, SP, BF: 0x13 gives
                            // "DE,CO,BF", and no set bit gives "N/A".
-                           if ((temp & 0x01) != 0)
+                           if ((flags & 0x01) != 0)
                               strParaValue += "DE,";
-                           if ((temp & 0x10) != 0)
+                           if ((flags & 0x10) != 0)
                               strParaValue += "CO,";
-                           if ((temp & 0x0080) != 0)
+                           if ((flags & 0x0080) != 0)
                               strParaValue += "2D,";
-                           if ((temp & 0x04) != 0)
+                           if ((flags & 0x04) != 0)
                               strParaValue += "SP,";
-                           if ((temp & 0x02) != 0)
+                           if ((flags & 0x02) != 0)
                               strParaValue += "BF,";
                            if (strParaValue.Length > 0)
                               strParaValue = strParaValue.Remove(strParaValue.Length - 1);
@@ -222,9 +222,9 @@ namespace XrayInterface {
          {
             // Adds hundredths to the seconds field of the long time pattern. A pattern without
             // "ss" gets no fraction.
-            string strCurrentTime = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+            string strTimePattern = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
             _uc.LogMessage(string.Format("* Unit {0} exception at {1}: {2}",
-               _uc.sharkNetNr, DateTime.Now.ToString("yyyy-MM-dd " + strCurrentTime), ex.Message));
+               _uc.sharkNetNr, DateTime.Now.ToString("yyyy-MM-dd " + strTimePattern), ex.Message));
                _uc.threadExMessage = String.Copy(ex.Message);
 
             Global.LogExceptionToFile(Global.GetExceptionString(ex), _uc.sharkNetNr);

@@ -67,9 +67,9 @@ namespace XrayInterface {
          catch (Exception ex)
          {
             // Shows seconds with hundredths by extending the "ss" field of the long time pattern.
-            string strCurrentTime = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+            string strTimePattern = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
             _uc.LogMessage(string.Format("* Unit {0} exception at {1}: {2}",
-               _uc.sharkNetNr, DateTime.Now.ToString("yyyy-MM-dd " + strCurrentTime), ex.Message));
+               _uc.sharkNetNr, DateTime.Now.ToString("yyyy-MM-dd " + strTimePattern), ex.Message));
                _uc.threadExMessage = String.Copy(ex.Message);
 
             Global.LogExceptionToFile(Global.GetExceptionString(ex), _uc.sharkNetNr);
