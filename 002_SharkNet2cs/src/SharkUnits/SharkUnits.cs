@@ -240,8 +240,8 @@ namespace SharkUnits
                                                 if (NameRequestDateTime < DateTime.Now || !Properties.Settings.Default.FineCWAdjust)
                                                 {
                                                     NameRequestDateTime = DateTime.Now.AddMinutes(1);
-                                                    var msglsdata = _cw_dev.GetNameRequestString();
-                                                    comWriteData(msglsdata);
+                                                    var nameRequest = _cw_dev.GetNameRequestString();
+                                                    comWriteData(nameRequest);
                                                 }
                                                 if (!Properties.Settings.Default.FineCWAdjust)
                                                 {
@@ -350,8 +350,8 @@ namespace SharkUnits
 
                                         _unitConfig.last_status = _unitConfig.status;
 
-                                        string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                        _unitConfig.LogMessage(string.Format("* {0}: Unit connected.", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat)));
+                                        string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                        _unitConfig.LogMessage(string.Format("* {0}: Unit connected.", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern)));
                                     }
 
                                     // Fire an event on Connection OK OR NOT 
@@ -383,8 +383,8 @@ namespace SharkUnits
                                             LastWeighedDateTime = DateTime.Now;
                                             if (dtT.AddSeconds(2) >= LastWeighedDateTime)
                                             {
-                                                string fstr = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                                _unitConfig.LogMessage(string.Format("* {0}: Messages too fast", DateTime.Now.ToString("yyyy-MM-dd " + fstr)));
+                                                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                                _unitConfig.LogMessage(string.Format("* {0}: Messages too fast", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern)));
                                             }
                                         }
                                     }
@@ -677,8 +677,8 @@ namespace SharkUnits
                                 {
                                     if (!IsErrorMsg)
                                     {
-                                        string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                        _unitConfig.LogMessage(string.Format("* {0}: Unit not connected.", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat)));
+                                        string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                        _unitConfig.LogMessage(string.Format("* {0}: Unit not connected.", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern)));
                                         IsErrorMsg = true;
                                     }
                                     _unitConfig.status = Shark2Protocol.STATUS_FAULT;
@@ -783,8 +783,8 @@ namespace SharkUnits
                                         // log.
                                         if (ex.Message != _unitConfig.threadExMessage)
                                         {
-                                            string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                            _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                                            string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                            _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                                             _unitConfig.threadExMessage = string.Copy(ex.Message);
                                             Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
                                             if (Updating)
@@ -843,8 +843,8 @@ namespace SharkUnits
 
                 _unitConfig.threadResult = ok_count;
 
-                string finalDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} terminated normally", DateTime.Now.ToString("yyyy-MM-dd " + finalDateFormat), _unitConfig.sharkNetNr));
+                string finalTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} terminated normally", DateTime.Now.ToString("yyyy-MM-dd " + finalTimePattern), _unitConfig.sharkNetNr));
             }
             catch (Exception ex)
             {
@@ -856,8 +856,8 @@ namespace SharkUnits
                     _unitConfig.LastThreadException = ex.Message;
                     _unitConfig.LastThreadExceptDateTime = DateTime.Now;
 
-                    string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                    string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                     _unitConfig.threadExMessage = string.Copy(ex.Message);
                     Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
                 }
@@ -933,8 +933,8 @@ namespace SharkUnits
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
                 errcnt = 15;
@@ -974,8 +974,8 @@ namespace SharkUnits
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
             }
@@ -1012,16 +1012,16 @@ namespace SharkUnits
                     _PortIsOpen = _unitConfig.rs485Handler.Open(_unitConfig);
                 }
 
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} opened port", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} opened port", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr));
                 _unitConfig.threadExMessage = "OK";
             }
             catch (Exception ex)
             {
                 if (ex.Message != _unitConfig.threadExMessage)
                 {
-                    string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} OpenPort() exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                    string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} OpenPort() exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                     _unitConfig.threadExMessage = string.Copy(ex.Message);
                 }
                 return false;
@@ -1067,8 +1067,8 @@ namespace SharkUnits
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: comWriteData(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: comWriteData(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
 
@@ -1155,8 +1155,8 @@ namespace SharkUnits
                     // threads from interleaving inside one file.
                     using (BinaryWriter writer = new BinaryWriter(new FileStream(path_file_log, FileMode.Append), Encoding.Default))
                     {
-                        string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.fff");
-                        writer.Write(DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat) + " " + str);
+                        string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.fff");
+                        writer.Write(DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern) + " " + str);
                     }
                 }
             }
@@ -1286,8 +1286,8 @@ namespace SharkUnits
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: comDataReceived(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: comDataReceived(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
 
