@@ -13,8 +13,6 @@ public class Crc32
 
 	public ulong ComputeChecksum(byte[] bytes)
 	{
-		ulong crc;
-		
 		// Empty input leaves both states at 0xFFFFFFFF, so the result is 0.
 		ulong[] checksum = new ulong[]{0xFFFFFFFF, 0xFFFFFFFF};
 
@@ -27,15 +25,11 @@ public class Crc32
 				checksum[j] = (uint)((checksum[j] >> 8) ^ table[j][index]);
 			}
 		}
-		crc = ~(checksum[0] | (checksum[1] << 32));  // return 1's complement value (concatenated)
-		
-		return crc;
+		return ~(checksum[0] | (checksum[1] << 32));  // return 1's complement value (concatenated)
 	}
 
 	public ulong ComputeChecksum( int[] ints )
 	{
-		ulong crc;
-
 		ulong[] checksum = new ulong[]{0xFFFFFFFF, 0xFFFFFFFF};
 		uint index = 0;
 
@@ -66,9 +60,7 @@ public class Crc32
 				checksum[j] = (uint)((checksum[j] >> 8) ^ table[j][lookup]);
 			}
 		}
-		crc = ~(checksum[0] | (checksum[1] << 32));  // return 1's complement value (concatenated)
-
-		return crc;
+		return ~(checksum[0] | (checksum[1] << 32));  // return 1's complement value (concatenated)
 	}
 		
 	// Initialize for beginning of new checksum
@@ -85,7 +77,6 @@ public class Crc32
 	{
 		// Continues from whatever state earlier calls on this instance left. Call StartChecksum
 		// first to begin a new sequence.
-		ulong res;
 		// four bytes of data in one function call
 		for (int l = 0; l<2; l++)
 		{
@@ -108,14 +99,12 @@ public class Crc32
 			lookup = (byte)(sCRC[l] & 0xFF ^ index);
 			sCRC[l] = (uint)((sCRC[l] >> 8) ^ table[l][lookup]);
 		}
-		res = ~(sCRC[0] | (sCRC[1] << 32));
-		return res; // return 1's complement value (concatenated)
+		return ~(sCRC[0] | (sCRC[1] << 32)); // return 1's complement value (concatenated)
 	}
 		
 	// Use when you need to add more data to an existing checksum
 	public ulong UpdateChecksum( string asciiString )
 	{
-		ulong res;
 		// Encoding.ASCII turns characters outside 0-127 into '?', and a null string throws
 		// ArgumentNullException.
 		byte[] bytes = System.Text.Encoding.ASCII.GetBytes(asciiString);
@@ -125,11 +114,10 @@ public class Crc32
 			for (int i = 0; i < bytes.Length; ++i)
 			{
 				byte index = (byte)(sCRC[j] & 0xFF ^ bytes[i]);
-				sCRC[j] = (ulong)((sCRC[j] >> 8) ^ table[j][index]);
+				sCRC[j] = (sCRC[j] >> 8) ^ table[j][index];
 			}
 		}
-		res = ~(sCRC[0] | (sCRC[1] << 32));
-		return res; // return 1's complement value (concatenated)
+		return ~(sCRC[0] | (sCRC[1] << 32)); // return 1's complement value (concatenated)
 	}
 		
 	public Crc32()
@@ -150,7 +138,7 @@ public class Crc32
 				for (int k = 8; k > 0; --k)
 				{
 					if ((value & 1) == 1)
-						value = (uint)((value >> 1) ^ polynomial[j]);
+						value = (value >> 1) ^ polynomial[j];
 					else
 						value >>= 1;
 				}
