@@ -2103,10 +2103,10 @@ namespace SharkUnits
                     {
                         // An empty Parameter table gives zero-length arrays and still starts a
                         // transfer.
-                        int v = paraDataSet.Parameter.Rows.Count;
-                        _unitConfig[ThreadNr].paraIndex = new int[v];
-                        _unitConfig[ThreadNr].paraValue = new int[v];
-                        for (int i = 0; i < v; i++)
+                        int rowCount = paraDataSet.Parameter.Rows.Count;
+                        _unitConfig[ThreadNr].paraIndex = new int[rowCount];
+                        _unitConfig[ThreadNr].paraValue = new int[rowCount];
+                        for (int i = 0; i < rowCount; i++)
                         {
                             _unitConfig[ThreadNr].paraIndex[i] = Convert.ToInt32(paraDataSet.Parameter.Rows[i]["ParaIndex"]);
                             _unitConfig[ThreadNr].paraValue[i] = Convert.ToInt32(paraDataSet.Parameter.Rows[i]["ParaValue"]);

@@ -644,11 +644,11 @@ namespace SharkUnits
                                         {
                                             // read only 1 line of product information inside one command
                                             int ProductID = Convert.ToInt32(_unitConfig.dtProductNames.Rows[max_rows_read - 1][0]);
-                                            string ss = _unitConfig.dtProductNames.Rows[max_rows_read - 1][1].ToString();
+                                            string name = _unitConfig.dtProductNames.Rows[max_rows_read - 1][1].ToString();
                                             string product_name = "";
-                                            for (int i2 = 0; i2 < ss.Length; i2++)
+                                            for (int i2 = 0; i2 < name.Length; i2++)
                                             {
-                                                product_name += ((byte)ss[i2]).ToString("X2");
+                                                product_name += ((byte)name[i2]).ToString("X2");
                                             }
                                             product_name += "00";
                                             string Message =
@@ -1203,8 +1203,8 @@ namespace SharkUnits
                     // frames is not reported.
                     if (idx_start > 0)
                     {
-                        char[] trimmstr = new[] { '\n', '\r', ' ' };
-                        string cmd_faulted = _partialCmd.Substring(0, idx_start).Trim(trimmstr);
+                        char[] trimChars = new[] { '\n', '\r', ' ' };
+                        string cmd_faulted = _partialCmd.Substring(0, idx_start).Trim(trimChars);
                         if (cmd_faulted != string.Empty)
                         {
                             Global.LogExceptionToFile("comRecvDataProcess(): Command faulted - << " + cmd_faulted, _unitConfig.sharkNetNr);
