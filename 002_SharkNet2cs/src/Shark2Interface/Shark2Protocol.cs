@@ -3,7 +3,7 @@ using System;
 namespace Shark2Interface
 {
     /// <summary>
-    /// The readings of the unit frames that the code itself leaves open, kept in this one place.
+    /// The readings of the unit frames that Shark2Command does not fix, kept in this one place.
     /// The program parses with Shark2Command and this class; the unit stand-in (stubs/UnitSim)
     /// compiles this file as source beside its own frame builders, so it must not use other program types.
     /// </summary>
