@@ -7,6 +7,7 @@ using System.Drawing;
 using System.Data;
 using SharkNet2cs;
 using SharkNet2cs.EmailPushService;
+using Shark2Interface;
 
 namespace SharkUnits
 {
@@ -133,7 +134,7 @@ namespace SharkUnits
                         uConfig.LabelPrintLock = globalLabelPrintLock;
                         // The slot keeps its own UnitConfiguration instance, which is the object
                         // the unit thread and all accessors below read and write.
-                        _unitConfig[n].CopyConfiguation(uConfig);
+                        _unitConfig[n].CopyConfiguration(uConfig);
 
                         _syncEvents[n] = null;
                         // A fresh event set per configuration, so a signal left over from an
@@ -274,9 +275,9 @@ namespace SharkUnits
                     {
                         if (_unitThreads[ThreadNr].IsAlive)
                         {
-                            if (_unitConfig[ThreadNr].status == 1)
+                            if (_unitConfig[ThreadNr].status == Shark2Protocol.STATUS_FAULT)
                                 return 5;
-                            else if (_unitConfig[ThreadNr].status == 2)
+                            else if (_unitConfig[ThreadNr].status == Shark2Protocol.STATUS_IDLE)
                                 return 4;
                             else if (_unitConfig[ThreadNr].status == -1)
                                 return -1;
@@ -701,7 +702,7 @@ namespace SharkUnits
                     {
                         // White placeholder at the same 320 x 240 size used for a unit that is not
                         // running.
-                        bmp = new Bitmap(320, 240);
+                        bmp = new Bitmap(Shark2Protocol.SCREEN_WIDTH, Shark2Protocol.SCREEN_HEIGHT);
                         Graphics g = Graphics.FromImage(bmp);
                         g.Clear(Color.White);
                         g.Dispose();
@@ -709,7 +710,7 @@ namespace SharkUnits
                 }
                 else
                 {
-                    bmp = new Bitmap(320, 240);
+                    bmp = new Bitmap(Shark2Protocol.SCREEN_WIDTH, Shark2Protocol.SCREEN_HEIGHT);
                     Graphics g1 = Graphics.FromImage(bmp);
                     g1.Clear(Color.White);
                     g1.Dispose();
@@ -840,7 +841,7 @@ namespace SharkUnits
             {
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
-                    if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) && (_unitConfig[ThreadNr].unitType == 2))
+                    if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) && (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         int v = _unitConfig[ThreadNr].sw_version;
                         // Four-bit fields at bits 24, 16 and 8 become digits, and the five-bit
@@ -911,7 +912,7 @@ namespace SharkUnits
                     // accepts a configuration write. Otherwise nothing is copied and the method
                     // returns false.
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2) && (_unitConfig[ThreadNr].sw_version >= 0x01010618))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) && (_unitConfig[ThreadNr].sw_version >= 0x01010618))
                     {
                         // Copies exactly 33 * 1024 = 33792 (0x8400) values. Both config_data and
                         // configData must hold at least that many, or the indexer throws; the
@@ -1066,7 +1067,7 @@ namespace SharkUnits
                     // A firmware update also needs an established connection and an open port, not
                     // just a running thread.
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2) &&
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                         (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         // CRC, image and position 0 are stored before Updating is raised, so the
@@ -1098,7 +1099,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         // The table is stored by reference, so the caller should not change it
                         // after handing it over.
@@ -1145,9 +1146,9 @@ namespace SharkUnits
             return retValue;
         }
         /**************************************************************************************/
-        /* Get sharkunit connected secondes                                                   */
+        /* Get sharkunit connected seconds                                                    */
         /**************************************************************************************/
-        public int GetSharkUnitConnectedSecondes(int ThreadNr)
+        public int GetSharkUnitConnectedSeconds(int ThreadNr)
         {
             try
             {
@@ -1156,7 +1157,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetConnectedSecondes();
+                        return _sharkUnits[ThreadNr].GetConnectedSeconds();
                     }
                 }
             }
@@ -1169,9 +1170,9 @@ namespace SharkUnits
             return -1;
         }
         /**************************************************************************************/
-        /* Get sharkunit disconnected secondes                                                */
+        /* Get sharkunit disconnected seconds                                                 */
         /**************************************************************************************/
-        public int GetSharkUnitDisconnectedSecondes(int ThreadNr)
+        public int GetSharkUnitDisconnectedSeconds(int ThreadNr)
         {
             try
             {
@@ -1180,7 +1181,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetDisconnectedSecondes();
+                        return _sharkUnits[ThreadNr].GetDisconnectedSeconds();
                     }
                 }
             }
@@ -1195,7 +1196,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Get sharkunit OK status seconds                                                    */
         /**************************************************************************************/
-        public int GetSharkUnitStatusOKSecondes(int ThreadNr)
+        public int GetSharkUnitStatusOKSeconds(int ThreadNr)
         {
             try
             {
@@ -1204,7 +1205,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetStatusOKSecondes();
+                        return _sharkUnits[ThreadNr].GetStatusOKSeconds();
                     }
                 }
             }
@@ -1219,7 +1220,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Get sharkunit ERROR status seconds                                                 */
         /**************************************************************************************/
-        public int GetSharkUnitStatusErrSecondes(int ThreadNr)
+        public int GetSharkUnitStatusErrSeconds(int ThreadNr)
         {
             try
             {
@@ -1228,7 +1229,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        return _sharkUnits[ThreadNr].GetStatusErrSecondes();
+                        return _sharkUnits[ThreadNr].GetStatusErrSeconds();
                     }
                 }
             }
@@ -1243,7 +1244,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit connected seconds                                                    */
         /**************************************************************************************/
-        public void SetSharkUnitConnectedSecondes(int ThreadNr, int value)
+        public void SetSharkUnitConnectedSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1252,7 +1253,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetConnectedSecondes(value);
+                        _sharkUnits[ThreadNr].SetConnectedSeconds(value);
                     }
                 }
             }
@@ -1266,7 +1267,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit disconnected seconds                                                 */
         /**************************************************************************************/
-        public void SetSharkUnitDisconnectedSecondes(int ThreadNr, int value)
+        public void SetSharkUnitDisconnectedSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1275,7 +1276,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetDisconnectedSecondes(value);
+                        _sharkUnits[ThreadNr].SetDisconnectedSeconds(value);
                     }
                 }
             }
@@ -1289,7 +1290,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit OK status seconds                                                    */
         /**************************************************************************************/
-        public void SetSharkUnitStatusOKSecondes(int ThreadNr, int value)
+        public void SetSharkUnitStatusOKSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1298,7 +1299,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetStatusOKSecondes(value);
+                        _sharkUnits[ThreadNr].SetStatusOKSeconds(value);
                     }
                 }
             }
@@ -1312,7 +1313,7 @@ namespace SharkUnits
         /**************************************************************************************/
         /* Set sharkunit ERROR status seconds                                                 */
         /**************************************************************************************/
-        public void SetSharkUnitStatusErrSecondes(int ThreadNr, int value)
+        public void SetSharkUnitStatusErrSeconds(int ThreadNr, int value)
         {
             try
             {
@@ -1321,7 +1322,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
                             (ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                     {
-                        _sharkUnits[ThreadNr].SetStatusErrSecondes(value);
+                        _sharkUnits[ThreadNr].SetStatusErrSeconds(value);
                     }
                 }
             }
@@ -1488,7 +1489,7 @@ namespace SharkUnits
                     // Only running type 2 units get the reset flag. Other types are skipped
                     // without notice.
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive) &&
-                        (_unitConfig[i].unitType == 2))
+                        (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].force_reset = true;
                     }
@@ -1509,7 +1510,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].force_reset = true;
                     }
@@ -1530,7 +1531,7 @@ namespace SharkUnits
                 for (int i = 0; i < MAX_UNITS; i++)
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive) &&
-                            (_unitConfig[i].unitType == 2))
+                            (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].sync_time = true;
                     }
@@ -1551,7 +1552,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].sync_time = true;
                     }
@@ -1572,7 +1573,7 @@ namespace SharkUnits
                 for (int i = 0; i < MAX_UNITS; i++)
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive) &&
-                        (_unitConfig[i].unitType == 2))
+                        (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].reset_metal_counter = true;
                     }
@@ -1600,7 +1601,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].configPos = 0;
                         _unitConfig[ThreadNr].readConfig = true;
@@ -1636,7 +1637,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].ReportFilename = Filename;
                         switch (reportType)
@@ -1675,7 +1676,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         retValue = _unitConfig[ThreadNr].uid;
                     }
@@ -1700,7 +1701,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         retValue = _unitConfig[ThreadNr].configPos;
                     }
@@ -1733,7 +1734,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) && (_unitConfig[ThreadNr].configPos >= 0x008400))
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) && (_unitConfig[ThreadNr].configPos >= 0x008400))
                     {
 
                         using (FileStream fstream = new FileStream(filename, FileMode.Create))
@@ -1781,7 +1782,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                        (_unitConfig[ThreadNr].unitType == 2))
+                        (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[ThreadNr].reset_metal_counter = true;
                     }
@@ -1803,7 +1804,7 @@ namespace SharkUnits
                 for (int i = 0; i < MAX_UNITS; i++)
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive)
-                        && (_unitConfig[i].unitType == 2))
+                        && (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET))
                     {
                         _unitConfig[i].reset_product_counter = true;
                     }
@@ -1827,7 +1828,7 @@ namespace SharkUnits
                     {
                         // Accepts type 2 and types 10 to 13, while ResetProductCounterAllUnits
                         // covers only type 2.
-                        if ((_unitConfig[ThreadNr].unitType == 2) || (_unitConfig[ThreadNr].unitType == 10) || (_unitConfig[ThreadNr].unitType == 11) || (_unitConfig[ThreadNr].unitType == 12) || (_unitConfig[ThreadNr].unitType == 13))
+                        if ((_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET))
                         {
                             _unitConfig[ThreadNr].reset_product_counter = true;
                         }
@@ -1852,7 +1853,7 @@ namespace SharkUnits
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive))
                     {
-                        if ((_unitConfig[i].unitType == 10) || (_unitConfig[i].unitType == 11) || (_unitConfig[i].unitType == 12) || (_unitConfig[i].unitType == 13))
+                        if ((_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET))
                         {
                             // Types 10 to 13 take the configured maximum when batching by count is
                             // enabled, and 0 otherwise.
@@ -1878,7 +1879,7 @@ namespace SharkUnits
                 {
                     if ((_unitThreads[i] != null) && (_unitThreads[i].IsAlive))
                     {
-                        if ((_unitConfig[i].unitType == 10) || (_unitConfig[i].unitType == 11) || (_unitConfig[i].unitType == 12) || (_unitConfig[i].unitType == 13))
+                        if ((_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET) || (_unitConfig[i].unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET))
                         {
                             // Same rule as the batch size, using the time settings instead.
                             _unitConfig[i].max_batch_time = (SharkNet2cs.Properties.Settings.Default.AutoBatchByTimeCW) ? SharkNet2cs.Properties.Settings.Default.MaxBatchTimeCW : 0;
@@ -1907,7 +1908,7 @@ namespace SharkUnits
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive))
                     {
                         int user_level = _unitConfig[ThreadNr].user_level;
-                        if ((_unitConfig[ThreadNr].new_user_level == 1) && (user_level >= 0) && (user_level <= 4))
+                        if ((_unitConfig[ThreadNr].new_user_level == 1) && (user_level >= 0) && (user_level <= Shark2Protocol.MAX_USER_LEVEL))
                         {
                             retValue = 0;
                             for (int i = 0; i < MAX_UNITS; i++)
@@ -2102,10 +2103,10 @@ namespace SharkUnits
                     {
                         // An empty Parameter table gives zero-length arrays and still starts a
                         // transfer.
-                        int v = paraDataSet.Parameter.Rows.Count;
-                        _unitConfig[ThreadNr].paraIndex = new int[v];
-                        _unitConfig[ThreadNr].paraValue = new int[v];
-                        for (int i = 0; i < v; i++)
+                        int rowCount = paraDataSet.Parameter.Rows.Count;
+                        _unitConfig[ThreadNr].paraIndex = new int[rowCount];
+                        _unitConfig[ThreadNr].paraValue = new int[rowCount];
+                        for (int i = 0; i < rowCount; i++)
                         {
                             _unitConfig[ThreadNr].paraIndex[i] = Convert.ToInt32(paraDataSet.Parameter.Rows[i]["ParaIndex"]);
                             _unitConfig[ThreadNr].paraValue[i] = Convert.ToInt32(paraDataSet.Parameter.Rows[i]["ParaValue"]);
@@ -2335,7 +2336,7 @@ namespace SharkUnits
                         // Types 1 and 3 count here. This needs only a configured slot, not a
                         // running thread.
                         retValue =
-                            (((_unitConfig[ThreadNr].unitType == 1) || (_unitConfig[ThreadNr].unitType == 3)));
+                            (((_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET) || (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485)));
                     }
                 }
                 return retValue;
@@ -2361,7 +2362,7 @@ namespace SharkUnits
                     // All parameter-sheet accessors need a running type 2 unit with a connection
                     // and an open port. Otherwise they return their neutral value.
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_ready;
@@ -2389,7 +2390,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         _unitConfig[ThreadNr].parameter_sheet_ready = false;
@@ -2415,7 +2416,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_SetId;
@@ -2440,7 +2441,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         _unitConfig[ThreadNr].parameter_sheet_SetId = -1;
@@ -2467,7 +2468,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_project_no;
@@ -2493,7 +2494,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_device_no;
@@ -2519,7 +2520,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_StartDateTime;
@@ -2545,7 +2546,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         return _unitConfig[ThreadNr].parameter_sheet_EndDateTime;
@@ -2570,7 +2571,7 @@ namespace SharkUnits
                 if ((ThreadNr >= 0) && (ThreadNr < MAX_UNITS))
                 {
                     if ((_unitThreads[ThreadNr] != null) && (_unitThreads[ThreadNr].IsAlive) &&
-                            (_unitConfig[ThreadNr].unitType == 2) &&
+                            (_unitConfig[ThreadNr].unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET) &&
                             (_sharkUnits[ThreadNr].GetConnectionMade()) && (_sharkUnits[ThreadNr].PortIsOpen()))
                     {
                         _unitConfig[ThreadNr].IsParamSheetSave = true;

@@ -8,6 +8,7 @@ using System.Globalization;
 using System.Windows.Forms;
 using System.Collections.Specialized;
 using SharkNet2cs;
+using Shark2Interface;
 using Properties = SharkNet2cs.Properties;
 
 namespace SharkUnits
@@ -27,17 +28,17 @@ namespace SharkUnits
 
         private DateTime NameRequestDateTime = DateTime.MinValue;
         private volatile string _partialCmd;
-        private volatile int _rw_timeout;
+        private volatile int _rw_error;
         private object _LockRawCmdText = new object();
         private SerialPort _comPort = new SerialPort();
         private bool _bConnectionMade;
         private bool _PortIsOpen;
         public bool Updating;
 
-        private int ConnectedSecondes;
-        private int DisconnectedSecondes;
-        private int StatusOKSecondes;
-        private int StatusErrSecondes;
+        private int ConnectedSeconds;
+        private int DisconnectedSeconds;
+        private int StatusOKSeconds;
+        private int StatusErrSeconds;
 
         private bool startup_fine_cw = true;
 
@@ -52,7 +53,7 @@ namespace SharkUnits
                 _rcvMsg = new StringCollection();
                 _bufferLock = new object();
                 _partialCmd = "";
-                _rw_timeout = 0;
+                _rw_error = 0;
 
                 _shark1 = new Shark1Interface.Shark1(_unitConfig);
                 _shark2 = new Shark2Interface.Shark2(_unitConfig);
@@ -110,7 +111,7 @@ namespace SharkUnits
             // The poll interval defaults to 2.5 s. Unit types 10, 12 and 13 answer requests
             // themselves, so they only need a 30 s fallback poll.
             int send_timeout = 2500;    // [ms]
-            if (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+            if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
             {
                 send_timeout = 30000;
             }
@@ -119,7 +120,7 @@ namespace SharkUnits
 
             // Types below 20 talk over serial or Modbus RTU and use the receive and poll branch.
             // Types 20 and above, the X-ray units, only run the database checks further down.
-            bool IS_RS232_OR_MODBUSRTU = (_unitConfig.unitType < 20);
+            bool IS_RS232_OR_MODBUSRTU = (_unitConfig.unitType < UnitConfiguration.UNIT_TYPE_XRAY_G160_DATABASE);
             bool StartFirstTime = true;
             bool ChangeLSFirstTimeTeltek = true;
             bool MBatchEventFirstTimeTeltek = true;
@@ -132,20 +133,20 @@ namespace SharkUnits
 
             try
             {
-                DateTime LastMsgRcvdLORLERIO = DateTime.Now;
+                DateTime LastMsgRcvdDateTime = DateTime.Now;
                 bool IsErrorMsg = false;
                 DateTime LastWeighedDateTime = DateTime.Now;
                 DateTime dtT;
-                _rw_timeout = 0;
+                _rw_error = 0;
 
                 _bConnectionMade = false;
 
-                if (_unitConfig.unitType == 10 || _unitConfig.unitType == 11 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+                if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
                 {
                     // For types 10, 12 and 13, a silence of one hour counts as disconnected,
                     // because these units may legitimately stay quiet between batches. Type 11
                     // uses the configured unit timeout.
-                    _unitConfig.time_out_secs = (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13) ? 3600 : Properties.Settings.Default.UnitTimeout;
+                    _unitConfig.time_out_secs = (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET) ? 3600 : Properties.Settings.Default.UnitTimeout;
 
                     _cw_dev.InitFromDB();
                 }
@@ -177,7 +178,7 @@ namespace SharkUnits
                             // Types 3 and above are treated as always open. The RS-485 handler or
                             // the unit's own link owns connection state, so the serial IsOpen
                             // check is skipped for them.
-                            bool portisopen = (_unitConfig.unitType >= 3) ? true : _comPort.IsOpen;
+                            bool portisopen = (_unitConfig.unitType >= UnitConfiguration.UNIT_TYPE_SHARK1_RS485) ? true : _comPort.IsOpen;
                             if (portisopen && i == 0)
                             {
                                 // Every queued frame is handled in one wake-up. The frame is
@@ -185,7 +186,7 @@ namespace SharkUnits
                                 // throughout, while the receive thread can only append.
                                 while (_rcvMsg.Count > 0)
                                 {
-                                    if (_unitConfig.unitType == 2)
+                                    if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)
                                     {
                                         _shark2.ProcessMessage(_rcvMsg[0]);
                                         if (_unitConfig.send_global_config)
@@ -197,7 +198,7 @@ namespace SharkUnits
                                         {
                                         }
                                     }
-                                    else if (_unitConfig.unitType == 1 || _unitConfig.unitType == 3)
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                                     {
                                         _shark1.ProcessMessage(_rcvMsg[0]);
                                         // During a parameter transfer, SHARK-100 frames are
@@ -205,7 +206,7 @@ namespace SharkUnits
                                         // send timeout.
                                         wait_timeout = (_unitConfig.makeParaTransfer) ? _unitConfig.polling_time : send_timeout;
                                     }
-                                    else if (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
                                     {
                                         int result = _cw_dev.ProcessMessage(_rcvMsg[0]);
 
@@ -214,7 +215,7 @@ namespace SharkUnits
                                             // The reply frame is STX, ACK (0x06), ETX. The same
                                             // acknowledgement is sent for ACK, NAK and EOT
                                             // results.
-                                            string msg = (char)2 + ((char)0x06).ToString() + ((char)0x03);
+                                            string msg = (char)CWOperations.STX + ((char)0x06).ToString() + ((char)CWOperations.ETX);
                                             comWriteData(msg);
                                             Thread.Sleep(100);
 
@@ -239,8 +240,8 @@ namespace SharkUnits
                                                 if (NameRequestDateTime < DateTime.Now || !Properties.Settings.Default.FineCWAdjust)
                                                 {
                                                     NameRequestDateTime = DateTime.Now.AddMinutes(1);
-                                                    var msglsdata = _cw_dev.GetNameRequestString();
-                                                    comWriteData(msglsdata);
+                                                    var nameRequest = _cw_dev.GetNameRequestString();
+                                                    comWriteData(nameRequest);
                                                 }
                                                 if (!Properties.Settings.Default.FineCWAdjust)
                                                 {
@@ -250,12 +251,12 @@ namespace SharkUnits
                                         }
                                         else if (result == 2)   // NAK
                                         {
-                                            string msg = (char)2 + ((char)0x06).ToString() + ((char)0x03);
+                                            string msg = (char)CWOperations.STX + ((char)0x06).ToString() + ((char)CWOperations.ETX);
                                             comWriteData(msg);
                                         }
                                         else if (result == 3)   // EOT
                                         {
-                                            string msg = (char)2 + ((char)0x06).ToString() + ((char)0x03);
+                                            string msg = (char)CWOperations.STX + ((char)0x06).ToString() + ((char)CWOperations.ETX);
                                             comWriteData(msg);
                                             string request = _cw_dev.GetRequestString();
                                             comWriteData(request);
@@ -287,7 +288,7 @@ namespace SharkUnits
                                             _unitConfig.reset_product_counter = false;
                                             _cw_dev.ResetBatchTime();
                                         }
-                                        _unitConfig.status = 0;
+                                        _unitConfig.status = Shark2Protocol.STATUS_OK;
                                     }
                                     else
                                     {
@@ -337,7 +338,7 @@ namespace SharkUnits
                                             }
                                         }
 
-                                        _unitConfig.status = 0;
+                                        _unitConfig.status = Shark2Protocol.STATUS_OK;
                                     }
 
                                     // Connection to unit established.
@@ -349,12 +350,12 @@ namespace SharkUnits
 
                                         _unitConfig.last_status = _unitConfig.status;
 
-                                        string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                        _unitConfig.LogMessage(string.Format("* {0}: Unit connected.", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat)));
+                                        string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                        _unitConfig.LogMessage(string.Format("* {0}: Unit connected.", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern)));
                                     }
 
                                     // Fire an event on Connection OK OR NOT 
-                                    if ((_unitConfig.status == 0 && _unitConfig.last_status == 1) || (_unitConfig.status == 1 && _unitConfig.last_status == 0))
+                                    if ((_unitConfig.status == Shark2Protocol.STATUS_OK && _unitConfig.last_status == Shark2Protocol.STATUS_FAULT) || (_unitConfig.status == Shark2Protocol.STATUS_FAULT && _unitConfig.last_status == Shark2Protocol.STATUS_OK))
                                     {
                                         AddChangedStatusEventEntry(_unitConfig.status);
                                         _unitConfig.last_status = _unitConfig.status;
@@ -368,9 +369,9 @@ namespace SharkUnits
                                     // This timestamp is the only proof of life used by the timeout
                                     // check below. Moving it elsewhere would stop a unit being
                                     // reported as disconnected while it is silent.
-                                    LastMsgRcvdLORLERIO = DateTime.Now; // please leave here.. - not anywhere else !
+                                    LastMsgRcvdDateTime = DateTime.Now; // please leave here.. - not anywhere else !
                                     IsErrorMsg = false;
-                                    if (_unitConfig.unitType == 10 || _unitConfig.unitType == 11 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)
+                                    if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)
                                     {
                                         // Every 32nd frame (ok_count & 31 == 31), the time since
                                         // the previous sample is checked. If 32 frames arrived
@@ -382,8 +383,8 @@ namespace SharkUnits
                                             LastWeighedDateTime = DateTime.Now;
                                             if (dtT.AddSeconds(2) >= LastWeighedDateTime)
                                             {
-                                                string fstr = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                                _unitConfig.LogMessage(string.Format("* {0}: Messages too fast", DateTime.Now.ToString("yyyy-MM-dd " + fstr)));
+                                                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                                _unitConfig.LogMessage(string.Format("* {0}: Messages too fast", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern)));
                                             }
                                         }
                                     }
@@ -393,7 +394,7 @@ namespace SharkUnits
                                 // SHARK-200 operator actions are sent one per wake-up, in this
                                 // priority order. Each flag is cleared or moved to its next state
                                 // once its command is written.
-                                if (_unitConfig.unitType == 2)  // SHARK-200
+                                if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)  // SHARK-200
                                 {
                                     if (_unitConfig.IsParamSheetSave == true)
                                     {
@@ -511,7 +512,7 @@ namespace SharkUnits
                                         // Time is sent as whole seconds since 2005-01-01 local
                                         // time, in 8 hex digits. A clock set before that date
                                         // sends nothing but still clears the flag.
-                                        DateTime dt0 = new DateTime(2005, 1, 1, 0, 0, 0);
+                                        DateTime dt0 = Shark2Protocol.TimeBase;
                                         if (DateTime.Now > dt0)
                                         {
                                             // Convert.ToInt32 rounds to the nearest second and
@@ -643,11 +644,11 @@ namespace SharkUnits
                                         {
                                             // read only 1 line of product information inside one command
                                             int ProductID = Convert.ToInt32(_unitConfig.dtProductNames.Rows[max_rows_read - 1][0]);
-                                            string ss = _unitConfig.dtProductNames.Rows[max_rows_read - 1][1].ToString();
+                                            string name = _unitConfig.dtProductNames.Rows[max_rows_read - 1][1].ToString();
                                             string product_name = "";
-                                            for (int i2 = 0; i2 < ss.Length; i2++)
+                                            for (int i2 = 0; i2 < name.Length; i2++)
                                             {
-                                                product_name += ((byte)ss[i2]).ToString("X2");
+                                                product_name += ((byte)name[i2]).ToString("X2");
                                             }
                                             product_name += "00";
                                             string Message =
@@ -672,15 +673,15 @@ namespace SharkUnits
                             if ((!portisopen || i != 0) || MBatchEventFirstTimeTeltek)
                             {
                                 MBatchEventFirstTimeTeltek = false;
-                                if (LastMsgRcvdLORLERIO.AddSeconds(_unitConfig.time_out_secs) <= DateTime.Now)
+                                if (LastMsgRcvdDateTime.AddSeconds(_unitConfig.time_out_secs) <= DateTime.Now)
                                 {
                                     if (!IsErrorMsg)
                                     {
-                                        string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                        _unitConfig.LogMessage(string.Format("* {0}: Unit not connected.", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat)));
+                                        string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                        _unitConfig.LogMessage(string.Format("* {0}: Unit not connected.", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern)));
                                         IsErrorMsg = true;
                                     }
-                                    _unitConfig.status = 1;
+                                    _unitConfig.status = Shark2Protocol.STATUS_FAULT;
                                     // Connection to unit lost.
                                     if (_bConnectionMade || StartFirstTime)
                                     {
@@ -692,9 +693,9 @@ namespace SharkUnits
 
                                 // Polling happens only while the link is open and no read or write
                                 // error is pending. Otherwise the port is reopened instead.
-                                if (portisopen && _rw_timeout == 0)
+                                if (portisopen && _rw_error == 0)
                                 {
-                                    if (_unitConfig.unitType == 2)  // SHARK-200
+                                    if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK2_ETHERNET)  // SHARK-200
                                     {
                                         comWriteData("#000000!\n");
                                         // tell shark200 about data analysis time (== graph time for /prodgraph)
@@ -707,11 +708,11 @@ namespace SharkUnits
                                             comWriteData("#0801" + _unitConfig.sharkNetNr.ToString("X2") + "00!\n");
                                         }
                                     }
-                                    else if (_unitConfig.unitType == 1 || _unitConfig.unitType == 3)    // SHARK-100 || SHARK-mod. bus
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_SHARK1_RS485)    // SHARK-100 || SHARK-mod. bus
                                     {
                                         comWriteData(string.Format("#,0,{0},,&", _unitConfig.sharkNetNr));
                                     }
-                                    else if (_unitConfig.unitType == 10 || _unitConfig.unitType == 12 || _unitConfig.unitType == 13)    // ProdLine | CombiX
+                                    else if (_unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5500_KG_ETHERNET || _unitConfig.unitType == UnitConfiguration.UNIT_TYPE_WS5900_ETHERNET)    // ProdLine | CombiX
                                     {
                                         // For types 10, 12 and 13, a request is sent only when no
                                         // frames are waiting. This avoids asking again while
@@ -763,7 +764,7 @@ namespace SharkUnits
                                         // Type 3 never reopens a serial port here. Only the error
                                         // flag is cleared, and the RS-485 handler keeps its own
                                         // link.
-                                        if (_unitConfig.unitType != 3)
+                                        if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                                         {
                                             if (_comPort.IsOpen)
                                             {
@@ -773,7 +774,7 @@ namespace SharkUnits
                                             _comPort.Open();
                                             startup_fine_cw = true;
                                         }
-                                        _rw_timeout = 0;
+                                        _rw_error = 0;
                                     }
                                     catch (Exception ex)
                                     {
@@ -782,8 +783,8 @@ namespace SharkUnits
                                         // log.
                                         if (ex.Message != _unitConfig.threadExMessage)
                                         {
-                                            string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                                            _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                                            string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                                            _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                                             _unitConfig.threadExMessage = string.Copy(ex.Message);
                                             Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
                                             if (Updating)
@@ -815,7 +816,7 @@ namespace SharkUnits
                     }
 
                     // Fire an event on Connection OK 
-                    if ((!_bConnectionMade && _unitConfig.status == 0) || StartFirstTime)
+                    if ((!_bConnectionMade && _unitConfig.status == Shark2Protocol.STATUS_OK) || StartFirstTime)
                     {
                         AddConnectionEventEntry(true);
                         _bConnectionMade = true;
@@ -824,7 +825,7 @@ namespace SharkUnits
                     }
 
                     // fire event on unit connection lost
-                    if ((_bConnectionMade && _unitConfig.status == 1) || StartFirstTime)
+                    if ((_bConnectionMade && _unitConfig.status == Shark2Protocol.STATUS_FAULT) || StartFirstTime)
                     {
                         AddConnectionEventEntry(false);
                         _bConnectionMade = false;
@@ -842,8 +843,8 @@ namespace SharkUnits
 
                 _unitConfig.threadResult = ok_count;
 
-                string finalDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} terminated normally", DateTime.Now.ToString("yyyy-MM-dd " + finalDateFormat), _unitConfig.sharkNetNr));
+                string finalTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} terminated normally", DateTime.Now.ToString("yyyy-MM-dd " + finalTimePattern), _unitConfig.sharkNetNr));
             }
             catch (Exception ex)
             {
@@ -855,8 +856,8 @@ namespace SharkUnits
                     _unitConfig.LastThreadException = ex.Message;
                     _unitConfig.LastThreadExceptDateTime = DateTime.Now;
 
-                    string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                    string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                     _unitConfig.threadExMessage = string.Copy(ex.Message);
                     Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
                 }
@@ -872,7 +873,7 @@ namespace SharkUnits
                     StartFirstTime = false;
                     AddConnectionEventEntry(false);
                 }
-                if (_unitConfig.unitType != 3)
+                if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                 {
                     _comPort.Dispose();
                 }
@@ -898,7 +899,7 @@ namespace SharkUnits
                 {
                     int j = _unitConfig.ldrImage.Length - _unitConfig.ldrPos;
                     if (j > 128) j = 128;
-                    string Message = "#0102" + "";
+                    string Message = "#0102";
                     for (int i = 0; i < j; i++)
                     {
                         Message += _unitConfig.ldrImage[_unitConfig.ldrPos + i].ToString("X2");
@@ -932,8 +933,8 @@ namespace SharkUnits
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
                 errcnt = 15;
@@ -973,8 +974,8 @@ namespace SharkUnits
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
             }
@@ -986,7 +987,7 @@ namespace SharkUnits
             try
             {
                 string portname = string.Format("COM{0}", _unitConfig.comPort);
-                if (_unitConfig.unitType != 3)
+                if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                 {
                     if (_comPort.IsOpen)
                     {
@@ -1011,16 +1012,16 @@ namespace SharkUnits
                     _PortIsOpen = _unitConfig.rs485Handler.Open(_unitConfig);
                 }
 
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} opened port", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: Unit {1} opened port", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr));
                 _unitConfig.threadExMessage = "OK";
             }
             catch (Exception ex)
             {
                 if (ex.Message != _unitConfig.threadExMessage)
                 {
-                    string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} OpenPort() exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), _unitConfig.sharkNetNr, ex.Message));
+                    string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                    _unitConfig.LogMessage(string.Format("* {0}: Unit {1} OpenPort() exception: {2}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), _unitConfig.sharkNetNr, ex.Message));
                     _unitConfig.threadExMessage = string.Copy(ex.Message);
                 }
                 return false;
@@ -1030,14 +1031,14 @@ namespace SharkUnits
 
         /// <summary>
         /// Returns false on any failure instead of throwing. The firmware sender counts these
-        /// failures. A successful write clears _rw_timeout, and a failed write sets it to 2, so the
+        /// failures. A successful write clears _rw_error, and a failed write sets it to 2, so the
         /// next timeout tick reopens the port.
         /// </summary>
         public bool comWriteData(string msg)
         {
             try
             {
-                if (_unitConfig.unitType != 3)
+                if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_SHARK1_RS485)
                 {
                     // For serial units, a closed port is reopened on demand. Each reopen re-arms
                     // startup_fine_cw, so the next checkweigher request is preceded by a clear
@@ -1060,14 +1061,14 @@ namespace SharkUnits
                     _unitConfig.rs485Handler.RS485WriteData(msg, this);
                 }
 
-                _rw_timeout = 0;
+                _rw_error = 0;
                 _unitConfig.LogMessage(string.Format(">> {0}", msg));
                 return true;
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: comWriteData(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: comWriteData(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
 
@@ -1083,7 +1084,7 @@ namespace SharkUnits
                 }
 
                 Thread.Sleep(500);
-                _rw_timeout = 2;
+                _rw_error = 2;
                 // A write failure during a firmware update drops the image and resets the loader
                 // state to -1. This stops the update loop, and the operator is told on the worker
                 // thread with a blocking message box.
@@ -1154,12 +1155,12 @@ namespace SharkUnits
                     // threads from interleaving inside one file.
                     using (BinaryWriter writer = new BinaryWriter(new FileStream(path_file_log, FileMode.Append), Encoding.Default))
                     {
-                        string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.fff");
-                        writer.Write(DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat) + " " + str);
+                        string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.fff");
+                        writer.Write(DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern) + " " + str);
                     }
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                 // if file writing fails, do nothing, otherwise exceptions would flood log file.
             }
@@ -1169,7 +1170,7 @@ namespace SharkUnits
         {
             try
             {
-                _rw_timeout = 0;
+                _rw_error = 0;
                 // This runs on the serial event thread, or through the RS-485 handler, while
                 // ThreadRun reads on its own thread. _partialCmd is touched only here, so it is
                 // not locked. Each complete frame is queued under _bufferLock, and the worker is
@@ -1186,7 +1187,7 @@ namespace SharkUnits
                     // Unit type 11 frames are lines. The buffer start counts as the frame start,
                     // and only a newline ends a frame. All other types frame on '#' or STX and end
                     // on '!', '&' or ETX.
-                    if (_unitConfig.unitType != 11)
+                    if (_unitConfig.unitType != UnitConfiguration.UNIT_TYPE_WSTKC60_ETHERNET)
                     {
                         idx_start = _partialCmd.IndexOfAny(new[] { '#', '\x02' });
                         idx_terminator = _partialCmd.IndexOfAny(new[] { '!', '&', '\x03' }, Math.Max(idx_start, 0));
@@ -1202,8 +1203,8 @@ namespace SharkUnits
                     // frames is not reported.
                     if (idx_start > 0)
                     {
-                        char[] trimmstr = new[] { '\n', '\r', ' ' };
-                        string cmd_faulted = _partialCmd.Substring(0, idx_start).Trim(trimmstr);
+                        char[] trimChars = new[] { '\n', '\r', ' ' };
+                        string cmd_faulted = _partialCmd.Substring(0, idx_start).Trim(trimChars);
                         if (cmd_faulted != string.Empty)
                         {
                             Global.LogExceptionToFile("comRecvDataProcess(): Command faulted - << " + cmd_faulted, _unitConfig.sharkNetNr);
@@ -1265,14 +1266,14 @@ namespace SharkUnits
                     _partialCmd + "Memory: " + System.GC.GetTotalMemory(false).ToString(),
                     _unitConfig.sharkNetNr);
                 // The buffer state is logged before rethrowing so the caller can close the port.
-                // comDataReceived catches this and sets _rw_timeout to 1.
+                // comDataReceived catches this and sets _rw_error to 1.
                 throw;
             }
         }
 
         /// <summary>
         /// Called by SerialPort on a thread-pool thread. On any failure the port is closed and
-        /// _rw_timeout is set to a non-zero value. The worker loop then takes its reopen branch
+        /// _rw_error is set to a non-zero value. The worker loop then takes its reopen branch
         /// instead of polling on the next timeout.
         /// </summary>
         private void comDataReceived(object sender, SerialDataReceivedEventArgs e)
@@ -1285,8 +1286,8 @@ namespace SharkUnits
             }
             catch (Exception ex)
             {
-                string longDateFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
-                _unitConfig.LogMessage(string.Format("* {0}: comDataReceived(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longDateFormat), ex.Message));
+                string longTimePattern = Thread.CurrentThread.CurrentCulture.DateTimeFormat.LongTimePattern.Replace("ss", "ss.ff");
+                _unitConfig.LogMessage(string.Format("* {0}: comDataReceived(): {1}", DateTime.Now.ToString("yyyy-MM-dd " + longTimePattern), ex.Message));
                 _unitConfig.threadExMessage = string.Copy(ex.Message);
                 Global.LogExceptionToFile(Global.GetExceptionString(ex), _unitConfig.sharkNetNr);
 
@@ -1302,7 +1303,7 @@ namespace SharkUnits
                 // The 500 ms pause gives the port time to release before the worker tries to open
                 // it again.
                 Thread.Sleep(500);
-                _rw_timeout = 1;
+                _rw_error = 1;
             }
         }
 
@@ -1330,37 +1331,37 @@ namespace SharkUnits
             return ((_comPort.IsOpen) || (_PortIsOpen));
         }
 
-        public int GetConnectedSecondes()
+        public int GetConnectedSeconds()
         {
-            return ConnectedSecondes;
+            return ConnectedSeconds;
         }
-        public int GetDisconnectedSecondes()
+        public int GetDisconnectedSeconds()
         {
-            return DisconnectedSecondes;
+            return DisconnectedSeconds;
         }
-        public int GetStatusOKSecondes()
+        public int GetStatusOKSeconds()
         {
-            return StatusOKSecondes;
+            return StatusOKSeconds;
         }
-        public int GetStatusErrSecondes()
+        public int GetStatusErrSeconds()
         {
-            return StatusErrSecondes;
+            return StatusErrSeconds;
         }
-        public void SetConnectedSecondes(int Value)
+        public void SetConnectedSeconds(int Value)
         {
-            ConnectedSecondes = Value;
+            ConnectedSeconds = Value;
         }
-        public void SetDisconnectedSecondes(int Value)
+        public void SetDisconnectedSeconds(int Value)
         {
-            DisconnectedSecondes = Value;
+            DisconnectedSeconds = Value;
         }
-        public void SetStatusOKSecondes(int Value)
+        public void SetStatusOKSeconds(int Value)
         {
-            StatusOKSecondes = Value;
+            StatusOKSeconds = Value;
         }
-        public void SetStatusErrSecondes(int Value)
+        public void SetStatusErrSeconds(int Value)
         {
-            StatusErrSecondes = Value;
+            StatusErrSeconds = Value;
         }
         public int GetSharknetNr()
         {
