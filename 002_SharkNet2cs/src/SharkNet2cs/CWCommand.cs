@@ -33,11 +33,11 @@ namespace SharkNet2cs
         /// Empty text is not logged. CR/LF and whitespace are stripped, and ExtStr is put in front
         /// of the text so leftover fragments can be told apart in the log.
         /// </summary>
-        public void LogCommandFault(string faild_cmd, UnitConfiguration _uc, string ExtStr = "")
+        public void LogCommandFault(string failed_cmd, UnitConfiguration _uc, string ExtStr = "")
         {
-            if (faild_cmd != string.Empty)
+            if (failed_cmd != string.Empty)
             {
-                string failed = faild_cmd.TrimEnd('\r', '\n').TrimEnd('\r', '\n').Trim();
+                string failed = failed_cmd.TrimEnd('\r', '\n').TrimEnd('\r', '\n').Trim();
                 Global.LogExceptionToFile("LogCommandFault(): " + ExtStr + " Command faulted - << " + failed, _uc.sharkNetNr);
             }
 

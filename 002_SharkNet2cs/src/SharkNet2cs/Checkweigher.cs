@@ -234,11 +234,11 @@ namespace SharkNet2cs
                 }
             }
         }
-        public void LogCommandFault(String faild_cmd, UnitConfiguration _uc, String ExtStr = "")
+        public void LogCommandFault(String failed_cmd, UnitConfiguration _uc, String ExtStr = "")
         {
-            if (faild_cmd != String.Empty)
+            if (failed_cmd != String.Empty)
             {
-                string cmd = faild_cmd.TrimEnd('\r', '\n').TrimEnd('\r', '\n').Trim();
+                string cmd = failed_cmd.TrimEnd('\r', '\n').TrimEnd('\r', '\n').Trim();
                 Global.LogExceptionToFile("LogCommandFault(): " + ExtStr + " Command faulted - << " + cmd, _uc.sharkNetNr);
             }
         }
@@ -912,7 +912,7 @@ namespace SharkNet2cs
         public static void DeleteBatchFromCache(int BatchIndex)
         {
         }
-        public static int GetOldtestBatchIndex()
+        public static int GetOldestBatchIndex()
         {
             return 0;
         }
@@ -929,7 +929,7 @@ namespace SharkNet2cs
             int CacheSize = Properties.Settings.Default.CWSQLCacheSizeMax;
             int CurrentCacheSize = 0;
             while ((CurrentCacheSize = GetCurrentDatabaseCacheSize()) > CacheSize)
-                DeleteBatchFromCache(GetOldtestBatchIndex());
+                DeleteBatchFromCache(GetOldestBatchIndex());
             return (CacheSize - CurrentCacheSize);
         }
         public static void LoadBatches(int BatchIndex, CWDataSet.ProductWeightsDataTable weightTable)

@@ -315,11 +315,7 @@ namespace SharkNet2cs
 					// units are restarted.
 					if (analysisDataSendAllUnits != SharkNet2cs.Properties.Settings.Default.AnalysisDataSendAllUnits)
 					{
-						bool flag = true;
-						if (flag)
-						{
-							this.stopAllUnits();
-						}
+						this.stopAllUnits();
 						lock (this)
 						{
 							for (int i = 0; i < this.SNETDevices.Count; i++)
@@ -331,10 +327,7 @@ namespace SharkNet2cs
 							}
 							this.SNETDevices.Save(SharkNETDevices.FileMode.TextFile, this.dataGridView2);
 						}
-						if (flag)
-						{
-							this.startAllUnits();
-						}
+						this.startAllUnits();
 					}
 				}
 			}

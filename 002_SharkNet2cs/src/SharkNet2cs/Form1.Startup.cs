@@ -878,11 +878,7 @@ namespace SharkNet2cs
                         return -3;
                 }
 
-                bool wasRunning = true;
-                if (wasRunning)
-                {
-                    stopAllUnits();
-                }
+                stopAllUnits();
 
                 // In viewer mode the list is not changed or saved, only reloaded from the text
                 // file.
@@ -896,8 +892,7 @@ namespace SharkNet2cs
                 // written.
                 SNETDevices.Load(SharkNETDevices.FileMode.TextFile, dataGridView2);
 
-                if (wasRunning)
-                    startAllUnits();
+                startAllUnits();
 
                 return 0;
 
@@ -927,11 +922,7 @@ namespace SharkNet2cs
 
                 if (foundIndex >= 0)
                 {
-                    bool wasRunning = true;
-                    if (wasRunning)
-                    {
-                        stopAllUnits();
-                    }
+                    stopAllUnits();
                     // Devices are changed and saved under the form lock while all units are
                     // stopped, and are started again only after the save.
                     lock (this)
@@ -959,8 +950,7 @@ namespace SharkNet2cs
                         }
                         SNETDevices.Save(SharkNETDevices.FileMode.TextFile, dataGridView2);
                     }
-                    if (wasRunning)
-                        startAllUnits();
+                    startAllUnits();
                 }
                 else
                 {
